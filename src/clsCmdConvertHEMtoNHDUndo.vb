@@ -139,7 +139,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                 MsgBox("ERROR: The HEM_EVENT_TABLES table does not exist.", MsgBoxStyle.Critical, "Convert to NHD")
                 Exit Sub
             End If
-            m_pHEMEventTables = GetTableByName("HEM_EVENT_TABLES", pWorkspace)
+            m_pHEMEventTables = GetTableByName("HEM_EVENT_TABLES", pWorkspace, "")
 
 
             Dim fieldCount As Integer
@@ -390,8 +390,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
             ' Roll back changes to NHDPointEventFC
             '******************************************************************
             If pWorkspace2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDPointEventFC") Then
-                pPointEventFCBackup = GetFCByName2("NHDPointEventFC_Backup", pFeatWorkspace)
-                pPointEventFC = GetFCByName2("NHDPointEventFC", pFeatWorkspace)
+                pPointEventFCBackup = GetFCByName2("NHDPointEventFC_Backup", pFeatWorkspace, "")
+                pPointEventFC = GetFCByName2("NHDPointEventFC", pFeatWorkspace, "")
 
                 'first delete all changed items from the NHDPointEventFC
                 pQueryFilterDelete3 = New QueryFilterClass
@@ -424,7 +424,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                     pFeatureBuffer = pPointEventFC.CreateFeatureBuffer
                     ' A False return ends the whole undo here, before the remaining feature
                     ' classes and tables are touched.
-                    bRTN = CopyFeature(pFeature, pFeatureBuffer)
+                    bRTN = CopyFeature(pFeature, pFeatureBuffer, False)
                     If bRTN = False Then
                         UndoConvertHEMToNHD = False
                         Exit Function
@@ -446,8 +446,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
             ' Roll back changes to NHDLineEventFC 
             '******************************************************************
             If pWorkspace2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDLineEventFC") Then
-                pLineEventFCBackup = GetFCByName2("NHDLineEventFC_Backup", pFeatWorkspace)
-                pLineEventFC = GetFCByName2("NHDLineEventFC", pFeatWorkspace)
+                pLineEventFCBackup = GetFCByName2("NHDLineEventFC_Backup", pFeatWorkspace, "")
+                pLineEventFC = GetFCByName2("NHDLineEventFC", pFeatWorkspace, "")
 
                 'first delete all changed items from the NHDLineEventFC
                 pQueryFilterDelete2 = New QueryFilterClass
@@ -470,7 +470,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                 pFeature = pFeatureCursor.NextFeature
                 Do Until pFeature Is Nothing
                     pFeatureBuffer = pLineEventFC.CreateFeatureBuffer
-                    bRTN = CopyFeature(pFeature, pFeatureBuffer)
+                    bRTN = CopyFeature(pFeature, pFeatureBuffer, False)
                     If bRTN = False Then
                         UndoConvertHEMToNHD = False
                         Exit Function
@@ -491,8 +491,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
             ' Roll back changes to NHDAreaEventFC 
             '******************************************************************
             If pWorkspace2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDAreaEventFC") Then
-                pAreaEventFCBackup = GetFCByName2("NHDAreaEventFC_Backup", pFeatWorkspace)
-                pAreaEventFC = GetFCByName2("NHDAreaEventFC", pFeatWorkspace)
+                pAreaEventFCBackup = GetFCByName2("NHDAreaEventFC_Backup", pFeatWorkspace, "")
+                pAreaEventFC = GetFCByName2("NHDAreaEventFC", pFeatWorkspace, "")
 
                 'first delete all changed items from the NHDAreaEventFC
                 pQueryFilterDelete = New QueryFilterClass
@@ -515,7 +515,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                 pFeature = pFeatureCursor.NextFeature
                 Do Until pFeature Is Nothing
                     pFeatureBuffer = pAreaEventFC.CreateFeatureBuffer
-                    bRTN = CopyFeature(pFeature, pFeatureBuffer)
+                    bRTN = CopyFeature(pFeature, pFeatureBuffer, False)
                     If bRTN = False Then
                         UndoConvertHEMToNHD = False
                         Exit Function
@@ -647,7 +647,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
         Dim pTable As ITable
 
         Try
-            pTable = GetTableByName("NHDProcessingParameters", pWorkspace)
+            pTable = GetTableByName("NHDProcessingParameters", pWorkspace, "")
 
             'Update any parameters with values
             pQueryFilter = New QueryFilter

@@ -10,7 +10,6 @@ Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.Editor
 Imports ESRI.ArcGIS.Display
-Imports ESRI.ArcGIS.esriSystem.ISet
 Imports ESRI.ArcGIS.esriSystem.UID
 Imports ESRI.ArcGIS.Catalog
 Imports ESRI.ArcGIS.CatalogUI

@@ -23,8 +23,6 @@ Imports ESRI.ArcGIS.GeoDatabaseUI
 ''' command by that CLSID.
 ''' </summary>
 <ComClass(clsCmdRepairCont.ClassId, clsCmdRepairCont.InterfaceId, clsCmdRepairCont.EventsId), _
-Guid("1ff9c7b8-0560-4709-9238-d0f450918d5a"), _
-ClassInterface(ClassInterfaceType.None), _
 ProgId("DORDEZO.clsCmdRepairCont")> _
 Public NotInheritable Class clsCmdRepairCont
     Inherits BaseCommand

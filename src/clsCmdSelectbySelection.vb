@@ -15,9 +15,7 @@ Imports ESRI.ArcGIS.DataSourcesFile
 ''' <summary>
 ''' The Guid attribute and ClassId below must hold the same value.
 ''' </summary>
-<ComClass(clsCmdSelectbySelection.ClassId, clsCmdSelectbySelection.InterfaceId, clsCmdSelectbySelection.EventsId), _
-Guid("574844C0-D4EF-4385-B97A-F58BB3752DD1"), _
-ClassInterface(ClassInterfaceType.None)> _
+<ComClass(clsCmdSelectbySelection.ClassId, clsCmdSelectbySelection.InterfaceId, clsCmdSelectbySelection.EventsId)> _
 Public Class clsCmdSelectbySelection
     Inherits BaseCommand
     Private m_pActiveView As IActiveView

@@ -20,8 +20,6 @@ Imports System.Windows.Forms
 ''' </summary>
 <ComClass(clsCmdSetSrcFeatID.ClassId, clsCmdSetSrcFeatID.InterfaceId, clsCmdSetSrcFeatID.EventsId)> _
 <ProgId("DORDEZO.clsCmdSetSrcFeatID")> _
-<Guid("9ff4ef1a-17f4-41bc-b5fb-a4b1aeff92c0")> _
-<ClassInterface(ClassInterfaceType.None)> _
 Public NotInheritable Class clsCmdSetSrcFeatID
     Inherits BaseCommand
 #Region "COM Registration Function(s)"

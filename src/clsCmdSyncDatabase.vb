@@ -22,9 +22,7 @@ Imports ESRI.ArcGIS.Geodatabase
 ''' Toolbar command that opens the batch event synchronization dialog. It is registered for both
 ''' ArcCatalog and ArcMap, unlike the other two commands.
 ''' </summary>
-<Guid("9a12f55c-209b-4e67-8b1f-cf710c08c524"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass("9a12f55c-209b-4e67-8b1f-cf710c08c524", _
+<ComClass("9a12f55c-209b-4e67-8b1f-cf710c08c524", _
       "00d5505c-d62f-4802-bac0-57b384d7bd2f", _
       "dd810ed6-2aa6-40ce-9fb9-5715dea87fa4"), _
 ProgId("DORDEZO.clsCmdSyncDatabase")> _

@@ -17,9 +17,7 @@ Imports System.Windows.Forms
 ''' Toolbar command that opens the QA/QC dialog used with batch synchronization. It is available in
 ''' ArcMap only.
 ''' </summary>
-<Guid("6bc44cf7-4b41-481d-a946-1d0d327c4719"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass("6bc44cf7-4b41-481d-a946-1d0d327c4719", _
+<ComClass("6bc44cf7-4b41-481d-a946-1d0d327c4719", _
       "0eff0807-f1c0-4e53-bb43-eea73d5b37bc", _
       "5796a502-869f-4948-83b5-ad6dbce5044a"), _
 ProgId("DORDEZO.clsCmdSyncQAQC")> _

@@ -26,9 +26,7 @@ Imports ESRI.ArcGIS.Geometry
 ''' ArcMap command that snaps each point of the selected layer to the nearest edge of the current
 ''' geometric network. It then adds an edge flag or an edge barrier there for tracing.
 ''' </summary>
-<Guid("25e6c727-26c1-4e8e-b747-e59e4dee0c4b"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass("25e6c727-26c1-4e8e-b747-e59e4dee0c4b", _
+<ComClass("25e6c727-26c1-4e8e-b747-e59e4dee0c4b", _
            "8e76ef4e-1bac-4da9-8dcc-0cbe075ea0ca", _
            "1e41c730-651e-4bc8-9a4c-2da5e26a2a79"), _
 ProgId("DORDEZO.clsConvPtToFlag")> _

@@ -350,7 +350,7 @@ Public Class clsSyncPoint
                 'Else find the projected distance on the closest polyline
                 dMeas = GetDistMeters(Clone(m_pInPoint), Clone(m_pClosestPoint))
                 m_dClosestDist = dMeas
-                MakeAware(m_pClosestPoint)
+                MakeAware(m_pClosestPoint, False, False)
                 ' The forced result takes no attributes from a feature: GNISID is cleared, while
                 ' ComID, PermID and ClosestRoute keep their earlier values.
                 If ForceEndMeasures = True Then
@@ -388,7 +388,7 @@ Public Class clsSyncPoint
                     m_dMeas = mMeas
 
                     m_pClosestPoint = syncPoint
-                    MakeAware(m_pClosestPoint)
+                    MakeAware(m_pClosestPoint, False, False)
                     SyncPointToTarget = True
                     Exit Function
                 Else
@@ -472,7 +472,7 @@ Public Class clsSyncPoint
                 'Else find the projected distance on the closest polyline
                 dClosestValue = GetDistMeters(Clone(m_pInPoint), Clone(m_pClosestPoint))
                 m_dClosestDist = dClosestValue
-                MakeAware(m_pClosestPoint)
+                MakeAware(m_pClosestPoint, False, False)
 
                 m_sRch = CStr(m_pClosestRoute.Value(m_pClosestRoute.Fields.FindField("ReachCode")))
                 ' A point feature has no measure range, so the measure is always 0.

@@ -12,10 +12,8 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Editor
-<ClassInterface(ClassInterfaceType.None)> _
 <ProgId("DORDEZO.clsToolHEMSketcher10")> _
 <ComClass(clsToolHEMSketcher10.ClassId, clsToolHEMSketcher10.InterfaceId, clsToolHEMSketcher10.EventsId)> _
-<Guid("8b3726e2-48f6-4e19-90e2-4dc18a5136eb")> _
 Public NotInheritable Class clsToolHEMSketcher10
     Inherits BaseTool
     Implements IShapeConstructorTool

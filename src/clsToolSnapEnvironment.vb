@@ -16,7 +16,7 @@ Imports System.IO
 ''' The Guid attribute repeats ClassId, and ArcMap finds this command by that COM identity, so the
 ''' two must stay equal and unchanged.
 ''' </summary>
-<System.Runtime.InteropServices.Guid("619C86FA-E838-49FD-BF91-016758310E68"), ComClass(clsToolSnapEnvironment.ClassId, clsToolSnapEnvironment.InterfaceId, clsToolSnapEnvironment.EventsId)> _
+<ComClass(clsToolSnapEnvironment.ClassId, clsToolSnapEnvironment.InterfaceId, clsToolSnapEnvironment.EventsId)> _
 Public Class clsToolSnapEnvironment
     Inherits BaseCommand
 

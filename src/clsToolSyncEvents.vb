@@ -15,7 +15,7 @@ Imports System.IO
 ''' The Guid attribute repeats ClassId, and both must stay equal and unchanged to keep the COM
 ''' registration valid.
 ''' </summary>
-<System.Runtime.InteropServices.Guid("D355B08A-D80E-4A3C-B5AC-4EF4E3A47849"), ComClass(clsToolSyncEvents.ClassId, clsToolSyncEvents.InterfaceId, clsToolSyncEvents.EventsId)> _
+<ComClass(clsToolSyncEvents.ClassId, clsToolSyncEvents.InterfaceId, clsToolSyncEvents.EventsId)> _
 Public Class clsToolSyncEvents
     Inherits BaseCommand
 

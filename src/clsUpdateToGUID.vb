@@ -13,7 +13,6 @@ Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.ArcCatalog
 Imports ESRI.ArcGIS.Catalog
 Imports ESRI.ArcGIS.CatalogUI
-<Guid("c9694f46-33bc-4a20-9990-0a9bc122183c")> _
 <ProgId("DORDEZO.clsUpdateToGUID")> _
 <ComClass(clsUpdateToGUID.ClassId, clsUpdateToGUID.InterfaceId, clsUpdateToGUID.EventsId)> _
 Public NotInheritable Class clsUpdateToGUID

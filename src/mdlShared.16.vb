@@ -262,8 +262,6 @@ End Function
 ''' Shared by both create functions. A caller may set ConfigKeyword and ConfigKeySet = True
 ''' beforehand to skip the lookup; both are cleared when the create call ends.
 ''' </summary>
-Public Property ConfigKeyword() As String
-Public Property ConfigKeySet() As Boolean
 
 Public Function CreateMetadataTableSet(ByVal pFWS As IFeatureWorkspace, ByVal pTab As ITable) As Boolean
 

@@ -27,24 +27,6 @@ Imports DORDEZO.modUtils
 Partial Public Module mdlShared
 #Region " Get/Set Application Framework "
 
-    ''' <summary>
-    ''' Shared for the whole module; it must be set before any routine that reads
-    ''' Application.Document or finds extensions.
-    ''' </summary>
-    Private _Application As IApplication
-
-    'Public setter so application can be shared
-    Public Property Application() As IApplication
-        Get
-
-            Return _Application
-
-        End Get
-        Set(ByVal value As IApplication)
-            _Application = value
-        End Set
-
-    End Property
 
 #End Region
 

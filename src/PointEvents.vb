@@ -1,0 +1,2 @@
+Public Class PointEvents
+End Class

@@ -1,0 +1,3 @@
+Public Class frmEventTableManager
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmFlagBarrier
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmGetConfigKeyword
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmGetSrcFeatIDTab
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmImportToEvents
+    Inherits System.Windows.Forms.Form
+End Class

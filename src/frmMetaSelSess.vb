@@ -1,0 +1,3 @@
+Public Class frmMetaSelSess
+    Inherits System.Windows.Forms.Form
+End Class

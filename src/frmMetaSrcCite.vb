@@ -1,0 +1,3 @@
+Public Class frmMetaSrcCite
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmOptionsTab
+    Inherits System.Windows.Forms.Form
+End Class

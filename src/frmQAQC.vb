@@ -1,0 +1,3 @@
+Public Class frmQAQC
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmSyncDatabase
+    Inherits System.Windows.Forms.Form
+End Class

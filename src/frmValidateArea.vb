@@ -1,0 +1,3 @@
+Public Class frmValidateArea
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class ucEditTarget
+    Inherits System.Windows.Forms.UserControl
+End Class

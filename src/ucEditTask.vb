@@ -1,0 +1,3 @@
+Public Class ucEditTask
+    Inherits System.Windows.Forms.UserControl
+End Class
