@@ -90,6 +90,7 @@ Partial Public Class clsEditEvents
             m_pApp = Nothing
             m_pEditor = Nothing
             EditorEvents = Nothing
+            If Not EditorEvents2 Is Nothing Then RemoveHandler EditorEvents2.OnSaveEdits, AddressOf OnSaveEdits
             EditorEvents2 = Nothing
         Catch ex As Exception
         End Try
@@ -213,6 +214,25 @@ Partial Public Class clsEditEvents
 
             End Try
         Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Hooks the editor events that have no Handles clause: OnSaveEdits, reached through the
+    ''' editor's IEditEvents_Event. A handler left from an earlier Startup is removed first, so
+    ''' each save is counted once.
+    ''' </summary>
+    Private Sub SetupEvents()
+        Try
+            If Not EditorEvents2 Is Nothing Then
+                RemoveHandler EditorEvents2.OnSaveEdits, AddressOf OnSaveEdits
+            End If
+            EditorEvents2 = CType(m_pEditor, IEditEvents_Event)
+            AddHandler EditorEvents2.OnSaveEdits, AddressOf OnSaveEdits
+        Catch ex As COMException
+            showErrorMessage(True, ex, "COM Error.")
+        Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 

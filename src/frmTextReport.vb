@@ -25,6 +25,28 @@ Public Class frmTextReport
 
     End Sub
 
+    ''' <summary>
+    ''' "Save Report to File": writes the report text, with Windows line ends, to a file the user
+    ''' picks. Cancel writes nothing.
+    ''' </summary>
+    Private Sub cmdSaveText_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            Using pDlg As New SaveFileDialog
+                pDlg.Title = "Save Report to File"
+                pDlg.Filter = "Text files (*.txt)|*.txt|All files (*.*)|*.*"
+                pDlg.DefaultExt = "txt"
+                pDlg.AddExtension = True
+                pDlg.OverwritePrompt = True
+                If pDlg.ShowDialog(Me) = DialogResult.OK Then
+                    Dim sText As String = txtTextReport.Text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
+                    System.IO.File.WriteAllText(pDlg.FileName, sText)
+                End If
+            End Using
+        Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
+        End Try
+    End Sub
+
     Public Sub SetRTBTextProp(ByVal pRTB As RichTextBox, _
                 ByVal pTxt As String, ByVal pColor As Color, _
                 ByVal bBold As Boolean, ByVal bItalics As Boolean, _

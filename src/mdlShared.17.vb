@@ -397,7 +397,7 @@ Partial Public Module mdlShared
             End If
 
             'Remove the extra comma and space from the last event name
-            eventsUpgradeNeeded = Left(eventsUpgradeNeeded, eventsUpgradeNeeded.Length - 2)
+            eventsUpgradeNeeded = Microsoft.VisualBasic.Left(eventsUpgradeNeeded, eventsUpgradeNeeded.Length - 2)
 
             MsgBox("The following HEM Event Featureclasses need to be upgraded to match the NHD v2.0 data model:" & vbCrLf & _
                     eventsUpgradeNeeded & vbCrLf & vbCrLf & _

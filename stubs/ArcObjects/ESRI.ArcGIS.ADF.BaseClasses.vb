@@ -66,6 +66,10 @@ Namespace ESRI.ArcGIS.ADF.BaseClasses
                 Return m_toolTip
             End Get
         End Property
+        ''' <summary>Replaces the button's image.</summary>
+        Public Sub UpdateBitmap(ByVal bitmap As System.Drawing.Bitmap)
+            m_bitmap = bitmap
+        End Sub
         Public MustOverride Sub OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
         Public MustOverride Sub OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
     End Class

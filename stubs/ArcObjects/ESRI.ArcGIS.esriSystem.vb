@@ -2,21 +2,39 @@
 Namespace ESRI.ArcGIS.esriSystem
 
     Public Interface IArray
+        ReadOnly Property Count() As Integer
+        ReadOnly Property Element(ByVal index As Integer) As Object
+        Sub Add(ByVal unk As Object)
+        Sub RemoveAll()
     End Interface
 
     Public Interface IClone
+        Function Clone() As IClone
+        Function IsEqual(ByVal other As IClone) As Boolean
     End Interface
 
     Public Interface IPropertySet
+        Sub SetProperty(ByVal name As String, ByVal value As Object)
+        Function GetProperty(ByVal name As String) As Object
     End Interface
 
     Public Interface ISet
+        ReadOnly Property Count() As Integer
+        Sub Add(ByVal unk As Object)
+        Function [Next]() As Object
+        Sub Reset()
     End Interface
 
     Public Interface IUID
+        Property Value() As Object
+        Property SubType() As Integer
     End Interface
 
     Public Interface IStringArray
+        ReadOnly Property Count() As Integer
+        ReadOnly Property Element(ByVal index As Integer) As String
+        Sub Add(ByVal s As String)
+        Sub RemoveAll()
     End Interface
 
     Public Interface IExtension
@@ -28,31 +46,117 @@ Namespace ESRI.ArcGIS.esriSystem
     Public Interface ITrackCancel
     End Interface
 
+    ''' <summary>Reports progress of a long operation (message and steps).</summary>
+    Public Interface IProgressor
+        Property Message() As String
+        Sub [Step]()
+    End Interface
+
+    ''' <summary>An ordered list of objects.</summary>
     Public Class Array
+        Implements IArray
+        Private ReadOnly m_items As New List(Of Object)
+
+        Public ReadOnly Property Count() As Integer Implements IArray.Count
+            Get
+                Return m_items.Count
+            End Get
+        End Property
+        Public ReadOnly Property Element(ByVal index As Integer) As Object Implements IArray.Element
+            Get
+                Return m_items(index)
+            End Get
+        End Property
+        Public Sub Add(ByVal unk As Object) Implements IArray.Add
+            m_items.Add(unk)
+        End Sub
+        Public Sub RemoveAll() Implements IArray.RemoveAll
+            m_items.Clear()
+        End Sub
     End Class
 
     Public Class ArrayClass
         Inherits Array
     End Class
 
+    ''' <summary>Named values; names are compared without regard to case.</summary>
     Public Class PropertySet
+        Implements IPropertySet
+        Private ReadOnly m_values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+
+        Public Sub SetProperty(ByVal name As String, ByVal value As Object) Implements IPropertySet.SetProperty
+            m_values(name) = value
+        End Sub
+        Public Function GetProperty(ByVal name As String) As Object Implements IPropertySet.GetProperty
+            Dim value As Object = Nothing
+            If Not m_values.TryGetValue(name, value) Then
+                Throw New KeyNotFoundException("PropertySet has no property named '" & name & "'.")
+            End If
+            Return value
+        End Function
     End Class
 
+    ''' <summary>An unordered collection of distinct objects with a read cursor (Reset/Next).</summary>
     Public Class [Set]
+        Implements ISet
+        Private ReadOnly m_items As New List(Of Object)
+        Private m_cursor As Integer
+
+        Public ReadOnly Property Count() As Integer Implements ISet.Count
+            Get
+                Return m_items.Count
+            End Get
+        End Property
+        Public Sub Add(ByVal unk As Object) Implements ISet.Add
+            If Not m_items.Contains(unk) Then m_items.Add(unk)
+        End Sub
+        Public Function [Next]() As Object Implements ISet.Next
+            If m_cursor >= m_items.Count Then Return Nothing
+            m_cursor += 1
+            Return m_items(m_cursor - 1)
+        End Function
+        Public Sub Reset() Implements ISet.Reset
+            m_cursor = 0
+        End Sub
     End Class
 
     Public Class SetClass
         Inherits [Set]
     End Class
 
+    ''' <summary>Identifies a class by its GUID or ProgID (Value), and an optional subtype.</summary>
     Public Class UID
+        Implements IUID
+
+        Public Property Value() As Object Implements IUID.Value
+        Public Property SubType() As Integer Implements IUID.SubType
     End Class
 
     Public Class UIDClass
         Inherits UID
     End Class
 
+    ''' <summary>An ordered list of strings.</summary>
     Public Class StrArray
+        Implements IStringArray
+        Private ReadOnly m_items As New List(Of String)
+
+        Public ReadOnly Property Count() As Integer Implements IStringArray.Count
+            Get
+                Return m_items.Count
+            End Get
+        End Property
+        Public ReadOnly Property Element(ByVal index As Integer) As String Implements IStringArray.Element
+            Get
+                Return m_items(index)
+            End Get
+        End Property
+        Public Sub Add(ByVal s As String) Implements IStringArray.Add
+            m_items.Add(s)
+        End Sub
+        Public Sub RemoveAll() Implements IStringArray.RemoveAll
+            m_items.Clear()
+        End Sub
     End Class
 
     Public Class StrArrayClass

@@ -1,0 +1,99 @@
+' Stand-in for the ArcGIS host's ESRI.ArcGIS.ADF.CATIDs component categories (not the host's code).
+Namespace ESRI.ArcGIS.ADF.CATIDs
+
+    ''' <summary>The component categories and the class registry keys registered in each one.</summary>
+    Public NotInheritable Class ComponentCategories
+        Private Shared ReadOnly s_registered As New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
+
+        Private Sub New()
+        End Sub
+
+        ''' <summary>The registry keys registered in a category, in registration order (a copy).</summary>
+        Public Shared Function Registered(ByVal category As String) As List(Of String)
+            SyncLock s_registered
+                Dim keys As List(Of String) = Nothing
+                If s_registered.TryGetValue(category, keys) Then Return New List(Of String)(keys)
+                Return New List(Of String)
+            End SyncLock
+        End Function
+
+        Friend Shared Sub Add(ByVal category As String, ByVal regKey As String)
+            SyncLock s_registered
+                Dim keys As List(Of String) = Nothing
+                If Not s_registered.TryGetValue(category, keys) Then
+                    keys = New List(Of String)
+                    s_registered.Add(category, keys)
+                End If
+                If Not keys.Exists(Function(k) String.Equals(k, regKey, StringComparison.OrdinalIgnoreCase)) Then keys.Add(regKey)
+            End SyncLock
+        End Sub
+
+        Friend Shared Sub Remove(ByVal category As String, ByVal regKey As String)
+            SyncLock s_registered
+                Dim keys As List(Of String) = Nothing
+                If s_registered.TryGetValue(category, keys) Then keys.RemoveAll(Function(k) String.Equals(k, regKey, StringComparison.OrdinalIgnoreCase))
+            End SyncLock
+        End Sub
+    End Class
+
+    ''' <summary>ArcMap commands category.</summary>
+    Public NotInheritable Class MxCommands
+        Private Sub New()
+        End Sub
+        Public Shared Sub Register(ByVal regKey As String)
+            ComponentCategories.Add("MxCommands", regKey)
+        End Sub
+        Public Shared Sub Unregister(ByVal regKey As String)
+            ComponentCategories.Remove("MxCommands", regKey)
+        End Sub
+    End Class
+
+    ''' <summary>ArcMap command bars category.</summary>
+    Public NotInheritable Class MxCommandBars
+        Private Sub New()
+        End Sub
+        Public Shared Sub Register(ByVal regKey As String)
+            ComponentCategories.Add("MxCommandBars", regKey)
+        End Sub
+        Public Shared Sub Unregister(ByVal regKey As String)
+            ComponentCategories.Remove("MxCommandBars", regKey)
+        End Sub
+    End Class
+
+    ''' <summary>ArcCatalog commands category.</summary>
+    Public NotInheritable Class GxCommands
+        Private Sub New()
+        End Sub
+        Public Shared Sub Register(ByVal regKey As String)
+            ComponentCategories.Add("GxCommands", regKey)
+        End Sub
+        Public Shared Sub Unregister(ByVal regKey As String)
+            ComponentCategories.Remove("GxCommands", regKey)
+        End Sub
+    End Class
+
+    ''' <summary>ArcCatalog command bars category.</summary>
+    Public NotInheritable Class GxCommandBars
+        Private Sub New()
+        End Sub
+        Public Shared Sub Register(ByVal regKey As String)
+            ComponentCategories.Add("GxCommandBars", regKey)
+        End Sub
+        Public Shared Sub Unregister(ByVal regKey As String)
+            ComponentCategories.Remove("GxCommandBars", regKey)
+        End Sub
+    End Class
+
+    ''' <summary>Editor extensions category.</summary>
+    Public NotInheritable Class EditorExtensions
+        Private Sub New()
+        End Sub
+        Public Shared Sub Register(ByVal regKey As String)
+            ComponentCategories.Add("EditorExtensions", regKey)
+        End Sub
+        Public Shared Sub Unregister(ByVal regKey As String)
+            ComponentCategories.Remove("EditorExtensions", regKey)
+        End Sub
+    End Class
+
+End Namespace
