@@ -119,6 +119,7 @@ Partial Public Class clsEditEvents
                     uid = New UID()
                     uid.Value = "DORDEZO.clsToolbarHEM"
                     pCmdBars = m_pApp.Document.CommandBars
+                    pCmdBars.Find(uid, False, False)
                 End If
                 LoadEditTasks()
                 LoadEditTargets("POINT")
