@@ -29,6 +29,8 @@ Public Class clsAboutHEM
 
 #End Region
 
+    Private m_pApp As ESRI.ArcGIS.Framework.IApplication
+
     Public Sub New()
         m_category = "HEM"
         m_caption = "Help"
@@ -43,11 +45,12 @@ Public Class clsAboutHEM
             Exit Sub
         End If
 
-        ' Application is set only for an ArcMap hook. OnClick reads its hWnd, so in any other host
-        ' the About form is not shown.
+        ' The shared Application is set only for an ArcMap hook.
         If TypeOf hook Is ESRI.ArcGIS.ArcMapUI.IMxApplication Then
             Application = CType(hook, ESRI.ArcGIS.Framework.IApplication)
         End If
+        ' Kept for either host (ArcMap or ArcCatalog): OnClick owns the form to its window.
+        m_pApp = TryCast(hook, ESRI.ArcGIS.Framework.IApplication)
     End Sub
 
     Public Overrides Sub OnClick()
@@ -57,7 +60,7 @@ Public Class clsAboutHEM
             frmAbout.lblVersion.Text = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major.ToString & "." & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor.ToString & "." & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Build.ToString
             ' Show rather than ShowDialog leaves the form modeless, so the map stays usable while
             ' it is open.
-            frmAbout.Show(New clsModelessDialog(Application.hWnd))
+            frmAbout.Show(New clsModelessDialog(m_pApp.hWnd))
         Catch ex As Exception
         End Try
     End Sub

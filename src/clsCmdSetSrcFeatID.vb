@@ -105,6 +105,8 @@ Public NotInheritable Class clsCmdSetSrcFeatID
             'Disable if it is not ArcMap
             If TypeOf hook Is IMxApplication Then
                 MyBase.m_enabled = True
+                ' Enabled reads the shared Application, which ArcMap commands set.
+                Application = CType(hook, IApplication)
             Else
                 MyBase.m_enabled = False
             End If

@@ -121,6 +121,10 @@ Partial Public Class clsEditEvents
                     pCmdBars = m_pApp.Document.CommandBars
                     pCmdBars.Find(uid, False, False)
                 End If
+                ' The combos are the windows the toolbar shows for the two controls' hWnd; a host
+                ' that has not read them yet gets them made here, by the same routines.
+                If mdlShared.mUCEditTask Is Nothing Then GetEditTaskHandle()
+                If mdlShared.mUCEditTarget Is Nothing Then GetEditTargetHandle()
                 LoadEditTasks()
                 LoadEditTargets("POINT")
                 m_HEMDict = New clsHEMObjectsDict
@@ -141,10 +145,8 @@ Partial Public Class clsEditEvents
                         If ToggleSrcFtrAutoStart And Not ImportQCIsOn Then
                             uid = New UID
                             uid.Value = "DORDEZO.clsCmdSetSrcFeatID"
-                            ' SubType 1 selects the first item of the multi-item command class.
-                            ' With noCreate False, Find returns the item even when it sits on no
-                            ' toolbar.
-                            uid.SubType = 1
+                            ' The command has no subtypes, so the UID carries none. With noCreate
+                            ' False, Find returns the item even when it sits on no toolbar.
                             cmdItem = m_pApp.Document.CommandBars.Find(uid, False, False)
                             If Not cmdItem Is Nothing Then cmdItem.Execute()
                             cmdItem = Nothing

@@ -23,7 +23,17 @@ Partial Class frmEventTableManager
         Me.menuAddNew = New System.Windows.Forms.ToolStripMenuItem
         Me.menuDeleteMain = New System.Windows.Forms.ToolStripMenuItem
         Me.tvEFC = New System.Windows.Forms.TreeView
+        Me.grpNew = New System.Windows.Forms.GroupBox
+        Me.lblEvtName = New System.Windows.Forms.Label
+        Me.txtEvtName = New System.Windows.Forms.TextBox
+        Me.lblEvtType = New System.Windows.Forms.Label
+        Me.cboEvtType = New System.Windows.Forms.ComboBox
+        Me.chkMultiRoute = New System.Windows.Forms.CheckBox
+        Me.chkContinuous = New System.Windows.Forms.CheckBox
+        Me.cmdCreate = New System.Windows.Forms.Button
+        Me.cmdCancelNew = New System.Windows.Forms.Button
         Me.mnuMain.SuspendLayout()
+        Me.grpNew.SuspendLayout()
         Me.SuspendLayout()
         '
         'mnuMain
@@ -49,10 +59,95 @@ Partial Class frmEventTableManager
         'tvEFC
         '
         Me.tvEFC.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tvEFC.HideSelection = False
         Me.tvEFC.Location = New System.Drawing.Point(0, 24)
         Me.tvEFC.Name = "tvEFC"
-        Me.tvEFC.Size = New System.Drawing.Size(344, 398)
+        Me.tvEFC.Size = New System.Drawing.Size(344, 262)
         Me.tvEFC.TabIndex = 1
+        '
+        'grpNew
+        '
+        Me.grpNew.Controls.Add(Me.lblEvtName)
+        Me.grpNew.Controls.Add(Me.txtEvtName)
+        Me.grpNew.Controls.Add(Me.lblEvtType)
+        Me.grpNew.Controls.Add(Me.cboEvtType)
+        Me.grpNew.Controls.Add(Me.chkMultiRoute)
+        Me.grpNew.Controls.Add(Me.chkContinuous)
+        Me.grpNew.Controls.Add(Me.cmdCreate)
+        Me.grpNew.Controls.Add(Me.cmdCancelNew)
+        Me.grpNew.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.grpNew.Location = New System.Drawing.Point(0, 286)
+        Me.grpNew.Name = "grpNew"
+        Me.grpNew.Size = New System.Drawing.Size(344, 136)
+        Me.grpNew.TabIndex = 2
+        Me.grpNew.TabStop = False
+        Me.grpNew.Text = "New Event Feature Class"
+        Me.grpNew.Visible = False
+        '
+        'lblEvtName
+        '
+        Me.lblEvtName.Location = New System.Drawing.Point(8, 22)
+        Me.lblEvtName.Name = "lblEvtName"
+        Me.lblEvtName.Size = New System.Drawing.Size(80, 16)
+        Me.lblEvtName.Text = "Name:"
+        '
+        'txtEvtName
+        '
+        Me.txtEvtName.Location = New System.Drawing.Point(92, 19)
+        Me.txtEvtName.MaxLength = 50
+        Me.txtEvtName.Name = "txtEvtName"
+        Me.txtEvtName.Size = New System.Drawing.Size(240, 20)
+        Me.txtEvtName.TabIndex = 0
+        '
+        'lblEvtType
+        '
+        Me.lblEvtType.Location = New System.Drawing.Point(8, 49)
+        Me.lblEvtType.Name = "lblEvtType"
+        Me.lblEvtType.Size = New System.Drawing.Size(80, 16)
+        Me.lblEvtType.Text = "Event type:"
+        '
+        'cboEvtType
+        '
+        Me.cboEvtType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboEvtType.Items.AddRange(New Object() {"POINT", "LINE", "AREA", "POINTSONPOINTS"})
+        Me.cboEvtType.Location = New System.Drawing.Point(92, 46)
+        Me.cboEvtType.Name = "cboEvtType"
+        Me.cboEvtType.Size = New System.Drawing.Size(140, 22)
+        Me.cboEvtType.TabIndex = 1
+        '
+        'chkMultiRoute
+        '
+        Me.chkMultiRoute.Location = New System.Drawing.Point(92, 74)
+        Me.chkMultiRoute.Name = "chkMultiRoute"
+        Me.chkMultiRoute.Size = New System.Drawing.Size(100, 20)
+        Me.chkMultiRoute.TabIndex = 2
+        Me.chkMultiRoute.Text = "Multi-route"
+        '
+        'chkContinuous
+        '
+        Me.chkContinuous.Location = New System.Drawing.Point(200, 74)
+        Me.chkContinuous.Name = "chkContinuous"
+        Me.chkContinuous.Size = New System.Drawing.Size(100, 20)
+        Me.chkContinuous.TabIndex = 3
+        Me.chkContinuous.Text = "Continuous"
+        '
+        'cmdCreate
+        '
+        Me.cmdCreate.Location = New System.Drawing.Point(92, 100)
+        Me.cmdCreate.Name = "cmdCreate"
+        Me.cmdCreate.Size = New System.Drawing.Size(64, 28)
+        Me.cmdCreate.TabIndex = 4
+        Me.cmdCreate.Text = "Create"
+        Me.cmdCreate.UseVisualStyleBackColor = True
+        '
+        'cmdCancelNew
+        '
+        Me.cmdCancelNew.Location = New System.Drawing.Point(164, 100)
+        Me.cmdCancelNew.Name = "cmdCancelNew"
+        Me.cmdCancelNew.Size = New System.Drawing.Size(64, 28)
+        Me.cmdCancelNew.TabIndex = 5
+        Me.cmdCancelNew.Text = "Cancel"
+        Me.cmdCancelNew.UseVisualStyleBackColor = True
         '
         'frmEventTableManager
         '
@@ -60,6 +155,7 @@ Partial Class frmEventTableManager
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(344, 422)
         Me.Controls.Add(Me.tvEFC)
+        Me.Controls.Add(Me.grpNew)
         Me.Controls.Add(Me.mnuMain)
         Me.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.MainMenuStrip = Me.mnuMain
@@ -67,6 +163,8 @@ Partial Class frmEventTableManager
         Me.Text = "HEM Event Table Manager"
         Me.mnuMain.ResumeLayout(False)
         Me.mnuMain.PerformLayout()
+        Me.grpNew.ResumeLayout(False)
+        Me.grpNew.PerformLayout()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -75,4 +173,13 @@ Partial Class frmEventTableManager
     Friend WithEvents menuAddNew As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents menuDeleteMain As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tvEFC As System.Windows.Forms.TreeView
+    Friend WithEvents grpNew As System.Windows.Forms.GroupBox
+    Friend WithEvents lblEvtName As System.Windows.Forms.Label
+    Friend WithEvents txtEvtName As System.Windows.Forms.TextBox
+    Friend WithEvents lblEvtType As System.Windows.Forms.Label
+    Friend WithEvents cboEvtType As System.Windows.Forms.ComboBox
+    Friend WithEvents chkMultiRoute As System.Windows.Forms.CheckBox
+    Friend WithEvents chkContinuous As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdCreate As System.Windows.Forms.Button
+    Friend WithEvents cmdCancelNew As System.Windows.Forms.Button
 End Class

@@ -27,4 +27,29 @@ Public Class frmGetConfigKeyword
         End Set
     End Property
 
+    Private Sub frmGetConfigKeyword_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        m_bOK = False
+        m_sKeyword = ""
+        ' The first listed keyword is offered; another can be chosen or typed.
+        If cboKeyword.Items.Count > 0 And cboKeyword.SelectedIndex < 0 Then cboKeyword.SelectedIndex = 0
+    End Sub
+
+    ''' <summary>
+    ''' A blank keyword is refused; the dialog stays open.
+    ''' </summary>
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        If Trim(cboKeyword.Text) = "" Then
+            MsgBox("Choose a configuration keyword.", MsgBoxStyle.Information, "HEM: Configuration Keyword")
+            Exit Sub
+        End If
+        m_sKeyword = cboKeyword.Text
+        m_bOK = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+    End Sub
+
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
+        m_bOK = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+    End Sub
+
 End Class

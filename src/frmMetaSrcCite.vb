@@ -1,9 +1,16 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Runtime.InteropServices
+Imports System.Windows.Forms
 Imports ESRI.ArcGIS.Editor
 Imports ESRI.ArcGIS.Geodatabase
 
 ''' <summary>
 ''' Creates or edits a HEMSourceCitation record for frmMetaCreateSess. Type "EDIT" edits EditRow;
-''' otherwise a new record carries NewDuuID and MetaProcID.
+''' otherwise a new record carries NewDuuID and MetaProcID. Each text box's Tag names its field.
+''' The row is written in one edit operation; closing the form shows the calling form again with
+''' its citation list refilled (PopulateDataGridView).
 ''' </summary>
 Public Class frmMetaSrcCite
 
@@ -77,5 +84,123 @@ Public Class frmMetaSrcCite
             m_sMetaProcID = Value
         End Set
     End Property
+
+    ''' <summary>The text boxes, each naming its HEMSourceCitation field in its Tag.</summary>
+    Private Function FieldBoxes() As TextBox()
+        Return New TextBox() {txtSrcDatasetID, txtTitle, txtSrcCiteAbbr, txtOriginator, txtPubDate, _
+                              txtBegDate, txtEndDate, txtSrcContrib, txtScaleDenom, txtMediaType, _
+                              txtCalDate, txtCurrRef}
+    End Function
+
+    ''' <summary>In edit mode the boxes show EditRow's values (dates as MM/dd/yyyy).</summary>
+    Private Sub frmMetaSrcCite_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Try
+            If UCase(Type) <> "EDIT" Or EditRow Is Nothing Then Exit Sub
+            Dim lFld As Integer
+            For Each pBox As TextBox In FieldBoxes()
+                lFld = EditRow.Fields.FindField(CStr(pBox.Tag))
+                If lFld < 0 Then Continue For
+                If IsDBNull(EditRow.Value(lFld)) Then
+                    pBox.Text = ""
+                ElseIf EditRow.Fields.Field(lFld).Type = esriFieldType.esriFieldTypeDate Then
+                    pBox.Text = Format(CDate(EditRow.Value(lFld)), "MM/dd/yyyy")
+                Else
+                    pBox.Text = EditRow.Value(lFld).ToString
+                End If
+            Next
+        Catch ex As COMException
+            showErrorMessage(True, ex, "COM Error.")
+        Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The title is required; dates and the scale denominator must convert when given.
+    ''' </summary>
+    Private Function VerifyInputs() As Boolean
+        If Trim(txtTitle.Text) = "" Then
+            MsgBox("Title must be set.", MsgBoxStyle.Information, "HEM Metadata")
+            txtTitle.Focus()
+            Return False
+        End If
+        For Each pBox As TextBox In New TextBox() {txtPubDate, txtBegDate, txtEndDate, txtCalDate}
+            If Trim(pBox.Text) <> "" And Not IsDate(Trim(pBox.Text)) Then
+                MsgBox(pBox.Tag & " must be a valid date.", MsgBoxStyle.Information, "HEM Metadata")
+                pBox.Focus()
+                Return False
+            End If
+        Next
+        If Trim(txtScaleDenom.Text) <> "" And Not IsNumeric(Trim(txtScaleDenom.Text)) Then
+            MsgBox("SourceScaleDenominator must be a number.", MsgBoxStyle.Information, "HEM Metadata")
+            txtScaleDenom.Focus()
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes the record in one edit operation: a new row carries NewDuuID and MetaProcID; an
+    ''' edited row keeps its own. Then the form closes, which shows the calling form refreshed.
+    ''' </summary>
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        Dim pRow As IRow
+        Dim bOpen As Boolean = False
+        Try
+            If Not VerifyInputs() Then Exit Sub
+
+            Editor.StartOperation()
+            bOpen = True
+            If UCase(Type) = "EDIT" Then
+                pRow = EditRow
+            Else
+                pRow = SrcCiteTab.CreateRow
+                pRow.Value(pRow.Fields.FindField("DuuID")) = NewDuuID
+                pRow.Value(pRow.Fields.FindField("Meta_ProcessID")) = MetaProcID
+            End If
+            Dim lFld As Integer
+            For Each pBox As TextBox In FieldBoxes()
+                lFld = pRow.Fields.FindField(CStr(pBox.Tag))
+                If lFld > -1 Then CalcInputValueToRow(pRow, lFld, Trim(pBox.Text))
+            Next
+            pRow.Store()
+            If UCase(Type) = "EDIT" Then
+                Editor.StopOperation("Edit Source Citation")
+            Else
+                Editor.StopOperation("Create Source Citation")
+            End If
+            bOpen = False
+
+            Me.Close()
+
+        Catch ex As COMException
+            showErrorMessage(True, ex, "COM Error.")
+            If bOpen Then Editor.StopOperation("Source Citation")
+        Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
+            If bOpen Then Editor.StopOperation("Source Citation")
+        Finally
+            pRow = Nothing
+        End Try
+    End Sub
+
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' However this form closes, the hidden calling form comes back with its citation list
+    ''' refilled.
+    ''' </summary>
+    Private Sub frmMetaSrcCite_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        Try
+            If CallingForm Is Nothing OrElse CallingForm.IsDisposed Then Exit Sub
+            CallingForm.dgvSrcCite.Rows.Clear()
+            CallingForm.PopulateDataGridView()
+            If Not CallingForm.Visible Then CallingForm.Show(New clsModelessDialog(Application.hWnd))
+        Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
+        End Try
+    End Sub
 
 End Class

@@ -1,11 +1,12 @@
+Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
 ''' Shown by ValidateAreaEvent when a new area event does not lie within its waterbody; the
 ''' dialog decides whether the event is accepted.
 ''' </summary>
 Public Class frmValidateArea
-    Inherits System.Windows.Forms.Form
 
     Private m_pNewFeat As IFeature
     Private m_pWBFeat As IFeature
@@ -51,5 +52,47 @@ Public Class frmValidateArea
             m_bSuccessfulValidation = value
         End Set
     End Property
+
+    ''' <summary>
+    ''' Shows how much of the new event lies outside its waterbody, so the user can keep it
+    ''' (Accept) or have it removed (Reject, Escape or the close box).
+    ''' </summary>
+    Private Sub frmValidateArea_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Try
+            m_bSuccessfulValidation = False
+            Dim sSource As String
+            If m_bInputAuto Then
+                sSource = "The imported area event"
+            Else
+                sSource = "The new area event"
+            End If
+            Dim sMsg As String = sSource & " (" & m_pNewFeat.Class.OIDFieldName & " " & CStr(m_pNewFeat.OID) & _
+                ") is not within its waterbody (" & m_pWBFeat.Class.OIDFieldName & " " & CStr(m_pWBFeat.OID) & ")."
+            Dim pEvtArea As IArea = m_pNewFeat.ShapeCopy
+            Dim pTopo As ITopologicalOperator = m_pNewFeat.ShapeCopy
+            Dim pInside As IArea = pTopo.Intersect(m_pWBFeat.ShapeCopy, esriGeometryDimension.esriGeometry2Dimension)
+            If pEvtArea.Area > 0 Then
+                Dim dOutside As Double = pEvtArea.Area - pInside.Area
+                sMsg = sMsg & vbCrLf & vbCrLf & "Event area: " & Format(pEvtArea.Area, "0.###") & vbCrLf & _
+                    "Outside the waterbody: " & Format(dOutside, "0.###") & " (" & _
+                    Format(100 * dOutside / pEvtArea.Area, "0.#") & "%)"
+            End If
+            lblValidate.Text = sMsg & vbCrLf & vbCrLf & "Keep the event?"
+        Catch ex As COMException
+            showErrorMessage(True, ex, "COM Error.")
+        Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
+        End Try
+    End Sub
+
+    Private Sub cmdAccept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAccept.Click
+        m_bSuccessfulValidation = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+    End Sub
+
+    Private Sub cmdReject_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReject.Click
+        m_bSuccessfulValidation = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+    End Sub
 
 End Class

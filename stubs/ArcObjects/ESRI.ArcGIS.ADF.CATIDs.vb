@@ -17,6 +17,20 @@ Namespace ESRI.ArcGIS.ADF.CATIDs
             End SyncLock
         End Function
 
+        ''' <summary>The classes registered in a category, in registration order: each registry key
+        ''' ends in the class's "{CLSID}", found among the classes the host can create. A key naming no
+        ''' loaded class is left out.</summary>
+        Public Shared Function RegisteredTypes(ByVal category As String) As List(Of Type)
+            Dim lTypes As New List(Of Type)
+            For Each sKey As String In Registered(category)
+                Dim i As Integer = sKey.LastIndexOf("{"c)
+                If i < 0 Then Continue For
+                Dim t As Type = ESRI.ArcGIS.Framework.HostClasses.Resolve(sKey.Substring(i))
+                If t IsNot Nothing AndAlso Not lTypes.Contains(t) Then lTypes.Add(t)
+            Next
+            Return lTypes
+        End Function
+
         Friend Shared Sub Add(ByVal category As String, ByVal regKey As String)
             SyncLock s_registered
                 Dim keys As List(Of String) = Nothing

@@ -29,6 +29,9 @@ Namespace ESRI.ArcGIS.Carto
         ReadOnly Property Valid() As Boolean
     End Interface
 
+    ''' <summary>src/ enumerates the map's layers with this id and uses each one as an IFeatureLayer
+    ''' (SetSelectableLayers); Map.Layers filters by the interface carrying the id.</summary>
+    <System.Runtime.InteropServices.Guid("40A9E885-5533-11d0-98BE-00805F7CED21")>
     Public Interface IFeatureLayer
         Inherits ILayer
         Property FeatureClass() As IFeatureClass
@@ -41,6 +44,9 @@ Namespace ESRI.ArcGIS.Carto
         Inherits IFeatureLayer
     End Interface
 
+    ''' <summary>src/ enumerates the map's feature layers with this id (GetFCFromTOC: "this id must
+    ''' select feature layers only"); Map.Layers filters by the interface carrying the id.</summary>
+    <System.Runtime.InteropServices.Guid("E156D7E5-22AF-11D3-9F99-00C04F6BC78E")>
     Public Interface IGeoFeatureLayer
         Inherits IFeatureLayer
     End Interface
@@ -120,12 +126,27 @@ Namespace ESRI.ArcGIS.Carto
         Sub Reset()
     End Interface
 
-    ''' <summary>A layer over a feature class. Name, feature class and settings are stored; search,
-    ''' field lookup and selection need the host and are not done yet.</summary>
+    ''' <summary>A layer over a feature class: search, field lookup and the dataset are the class's;
+    ''' the selection is the list of selected object ids, kept in the order they were selected.</summary>
     Public Class FeatureLayer
-        Implements ILayer, IFeatureLayer, IFeatureLayer2, IGeoFeatureLayer, ILayerFields, IFeatureSelection, ITableSelection
+        Implements ILayer, IFeatureLayer, IFeatureLayer2, IGeoFeatureLayer, ILayerFields, IFeatureSelection, ITableSelection, IDataset, IGeoDataset
 
+        Private ReadOnly m_selected As New List(Of Integer)
+        Private m_name As String
+
+        ''' <summary>Raised by SelectionChanged (the host redraws the selection then).</summary>
+        Public Event SelectionHasChanged As EventHandler
+
+        ''' <summary>The layer's name; the feature class's name until one is given.</summary>
         Public Property Name() As String Implements ILayer.Name
+            Get
+                If m_name Is Nothing AndAlso FeatureClass IsNot Nothing Then Return CType(FeatureClass, IDataset).Name
+                Return m_name
+            End Get
+            Set(ByVal value As String)
+                m_name = value
+            End Set
+        End Property
         Public Property FeatureClass() As IFeatureClass Implements IFeatureLayer.FeatureClass
         Public Property Selectable() As Boolean = True Implements IFeatureLayer.Selectable
         Public Property DisplayField() As String Implements IFeatureLayer.DisplayField
@@ -137,45 +158,588 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
+        Private ReadOnly Property ClassOrFail() As IFeatureClass
+            Get
+                If FeatureClass Is Nothing Then Throw New InvalidOperationException("The layer '" & m_name & "' has no feature class.")
+                Return FeatureClass
+            End Get
+        End Property
+
         Public Function Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As IFeatureCursor Implements IFeatureLayer.Search
-            Throw New NotImplementedException("FeatureLayer.Search")
+            Return ClassOrFail.Search(queryFilter, recycling)
         End Function
 
         Public Function FindField(ByVal FieldName As String) As Integer Implements ILayerFields.FindField
-            Throw New NotImplementedException("FeatureLayer.FindField")
+            Return ClassOrFail.FindField(FieldName)
         End Function
 
+#Region "Selection"
+        ''' <summary>The selected object ids (a copy).</summary>
+        Friend Function SelectedIDs() As List(Of Integer)
+            Return New List(Of Integer)(m_selected)
+        End Function
+
+        ''' <summary>The layer's selection, live: it follows later changes of the selection.
+        ''' Setting it selects the rows of the given set.</summary>
         Public Property SelectionSet() As ISelectionSet Implements IFeatureSelection.SelectionSet, ITableSelection.SelectionSet
             Get
-                Throw New NotImplementedException("FeatureLayer.SelectionSet")
+                Return New LayerSelectionSet(Me)
             End Get
             Set(ByVal value As ISelectionSet)
-                Throw New NotImplementedException("FeatureLayer.SelectionSet")
+                Dim lIDs As New List(Of Integer)
+                If value IsNot Nothing Then
+                    Dim pCursor As ICursor = Nothing
+                    value.Search(Nothing, False, pCursor)
+                    If pCursor IsNot Nothing Then
+                        Dim pRow As IRow = pCursor.NextRow()
+                        Do Until pRow Is Nothing
+                            If Not lIDs.Contains(pRow.OID) Then lIDs.Add(pRow.OID)
+                            pRow = pCursor.NextRow()
+                        Loop
+                    End If
+                End If
+                m_selected.Clear()
+                m_selected.AddRange(lIDs)
             End Set
         End Property
 
         Public Sub Add(ByVal Feature As IFeature) Implements IFeatureSelection.Add
-            Throw New NotImplementedException("FeatureLayer.Add")
+            AddRow(Feature)
         End Sub
 
         Public Sub AddRow(ByVal Row As IRow) Implements ITableSelection.AddRow
-            Throw New NotImplementedException("FeatureLayer.AddRow")
+            If Row Is Nothing Then Throw New ArgumentNullException("Row")
+            If Not m_selected.Contains(Row.OID) Then m_selected.Add(Row.OID)
         End Sub
 
         Public Sub Clear() Implements IFeatureSelection.Clear, ITableSelection.Clear
-            Throw New NotImplementedException("FeatureLayer.Clear")
+            m_selected.Clear()
         End Sub
 
+        ''' <summary>Selects the features the filter finds (only the first with justOne), combined with
+        ''' the current selection by the method: New replaces it, Add adds to it, And keeps the common ones.</summary>
         Public Sub SelectFeatures(ByVal Filter As IQueryFilter, ByVal Method As esriSelectionResultEnum, ByVal justOne As Boolean) Implements IFeatureSelection.SelectFeatures
-            Throw New NotImplementedException("FeatureLayer.SelectFeatures")
+            Dim lFound As New List(Of Integer)
+            Dim pCursor As IFeatureCursor = ClassOrFail.Search(Filter, False)
+            Dim pFeature As IFeature = pCursor.NextFeature()
+            Do Until pFeature Is Nothing
+                If Not lFound.Contains(pFeature.OID) Then lFound.Add(pFeature.OID)
+                If justOne Then Exit Do
+                pFeature = pCursor.NextFeature()
+            Loop
+            Select Case Method
+                Case esriSelectionResultEnum.esriSelectionResultNew
+                    m_selected.Clear()
+                    m_selected.AddRange(lFound)
+                Case esriSelectionResultEnum.esriSelectionResultAdd
+                    For Each lID As Integer In lFound
+                        If Not m_selected.Contains(lID) Then m_selected.Add(lID)
+                    Next
+                Case esriSelectionResultEnum.esriSelectionResultAnd
+                    m_selected.RemoveAll(Function(lID) Not lFound.Contains(lID))
+                Case Else
+                    Throw New ArgumentOutOfRangeException("Method")
+            End Select
         End Sub
 
         Public Sub SelectionChanged() Implements IFeatureSelection.SelectionChanged, ITableSelection.SelectionChanged
-            Throw New NotImplementedException("FeatureLayer.SelectionChanged")
+            RaiseEvent SelectionHasChanged(Me, EventArgs.Empty)
+        End Sub
+#End Region
+
+#Region "IDataset, IGeoDataset of the feature class"
+        Private ReadOnly Property ClassDataset() As IDataset
+            Get
+                Return CType(ClassOrFail, IDataset)
+            End Get
+        End Property
+        Private ReadOnly Property DatasetName() As String Implements IDataset.Name
+            Get
+                Return ClassDataset.Name
+            End Get
+        End Property
+        Private Property BrowseName() As String Implements IDataset.BrowseName
+            Get
+                Return ClassDataset.BrowseName
+            End Get
+            Set(ByVal value As String)
+                ClassDataset.BrowseName = value
+            End Set
+        End Property
+        Private ReadOnly Property FullName() As IName Implements IDataset.FullName
+            Get
+                Return ClassDataset.FullName
+            End Get
+        End Property
+        Private ReadOnly Property Workspace() As IWorkspace Implements IDataset.Workspace
+            Get
+                Return ClassDataset.Workspace
+            End Get
+        End Property
+        Private Sub Delete() Implements IDataset.Delete
+            ClassDataset.Delete()
+        End Sub
+        Private Sub Rename(ByVal Name As String) Implements IDataset.Rename
+            ClassDataset.Rename(Name)
+        End Sub
+        Private ReadOnly Property SpatialReference() As ISpatialReference Implements IGeoDataset.SpatialReference
+            Get
+                Return CType(ClassOrFail, IGeoDataset).SpatialReference
+            End Get
+        End Property
+#End Region
+    End Class
+
+    ''' <summary>A feature layer's selection seen as a selection set (live: reads the layer's ids).</summary>
+    Friend Class LayerSelectionSet
+        Implements ISelectionSet
+
+        Private ReadOnly m_layer As FeatureLayer
+
+        Friend Sub New(ByVal layer As FeatureLayer)
+            m_layer = layer
+        End Sub
+
+        Public ReadOnly Property Count() As Integer Implements ISelectionSet.Count
+            Get
+                Return m_layer.SelectedIDs().Count
+            End Get
+        End Property
+
+        ''' <summary>The selected rows the filter finds, in the order the table gives them.</summary>
+        Public Sub Search(ByVal QueryFilter As IQueryFilter, ByVal Recycling As Boolean, ByRef Cursor As ICursor) Implements ISelectionSet.Search
+            Dim lIDs As List(Of Integer) = m_layer.SelectedIDs()
+            Dim lRows As New List(Of IRow)
+            Dim pTable As ITable = CType(m_layer.FeatureClass, ITable)
+            If lIDs.Count > 0 Then
+                Dim pSource As ICursor = pTable.Search(QueryFilter, False)
+                Dim pRow As IRow = pSource.NextRow()
+                Do Until pRow Is Nothing
+                    If lIDs.Contains(pRow.OID) Then lRows.Add(pRow)
+                    pRow = pSource.NextRow()
+                Loop
+            End If
+            Cursor = New RowListSearchCursor(pTable.Fields, lRows)
         End Sub
     End Class
 
-    ''' <summary>Holds a list of child elements.</summary>
+    ''' <summary>A search cursor over a list of rows (both ICursor and IFeatureCursor).</summary>
+    Friend Class RowListSearchCursor
+        Implements ICursor, IFeatureCursor
+
+        Private ReadOnly m_fields As IFields
+        Private ReadOnly m_rows As List(Of IRow)
+        Private m_next As Integer
+
+        Friend Sub New(ByVal pFields As IFields, ByVal lRows As List(Of IRow))
+            m_fields = pFields
+            m_rows = lRows
+        End Sub
+
+        Public ReadOnly Property Fields() As IFields Implements ICursor.Fields, IFeatureCursor.Fields
+            Get
+                Return m_fields
+            End Get
+        End Property
+        Public Function FindField(ByVal Name As String) As Integer Implements ICursor.FindField, IFeatureCursor.FindField
+            Return m_fields.FindField(Name)
+        End Function
+        Public Function NextRow() As IRow Implements ICursor.NextRow
+            If m_next >= m_rows.Count Then Return Nothing
+            m_next += 1
+            Return m_rows(m_next - 1)
+        End Function
+        Public Function NextFeature() As IFeature Implements IFeatureCursor.NextFeature
+            Return CType(NextRow(), IFeature)
+        End Function
+        Public Function InsertRow(ByVal buffer As IRowBuffer) As Object Implements ICursor.InsertRow
+            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot insert.")
+        End Function
+        Public Function InsertFeature(ByVal buffer As IFeatureBuffer) As Object Implements IFeatureCursor.InsertFeature
+            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot insert.")
+        End Function
+        Public Sub UpdateRow(ByVal Row As IRow) Implements ICursor.UpdateRow
+            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot update.")
+        End Sub
+        Public Sub UpdateFeature(ByVal Feature As IFeature) Implements IFeatureCursor.UpdateFeature
+            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot update.")
+        End Sub
+        Public Sub DeleteRow() Implements ICursor.DeleteRow
+            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot delete.")
+        End Sub
+        Public Sub DeleteFeature() Implements IFeatureCursor.DeleteFeature
+            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot delete.")
+        End Sub
+        Public Sub Flush() Implements ICursor.Flush, IFeatureCursor.Flush
+        End Sub
+    End Class
+
+    ''' <summary>A layer holding other layers, in table-of-contents order.</summary>
+    Public Class GroupLayer
+        Implements ILayer, IGroupLayer
+
+        Private ReadOnly m_layers As New List(Of ILayer)
+
+        Public Property Name() As String Implements ILayer.Name
+
+        ''' <summary>A group layer is valid whatever its members are.</summary>
+        Public ReadOnly Property Valid() As Boolean Implements ILayer.Valid
+            Get
+                Return True
+            End Get
+        End Property
+
+        ''' <summary>Adds a layer at the bottom of the group.</summary>
+        Public Sub Add(ByVal Layer As ILayer)
+            If Layer Is Nothing Then Throw New ArgumentNullException("Layer")
+            m_layers.Add(Layer)
+        End Sub
+
+        Friend ReadOnly Property Layers() As List(Of ILayer)
+            Get
+                Return m_layers
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A table shown in the map's table list.</summary>
+    Public Class StandaloneTable
+        Implements IStandaloneTable
+        Public Property Name() As String Implements IStandaloneTable.Name
+        Public Property Table() As ITable Implements IStandaloneTable.Table
+    End Class
+
+    ''' <summary>Enumerates a fixed list of layers.</summary>
+    Friend Class EnumLayer
+        Implements IEnumLayer
+        Private ReadOnly m_layers As List(Of ILayer)
+        Private m_next As Integer
+
+        Friend Sub New(ByVal layers As List(Of ILayer))
+            m_layers = layers
+        End Sub
+        Public Function [Next]() As ILayer Implements IEnumLayer.Next
+            If m_next >= m_layers.Count Then Return Nothing
+            m_next += 1
+            Return m_layers(m_next - 1)
+        End Function
+        Public Sub Reset() Implements IEnumLayer.Reset
+            m_next = 0
+        End Sub
+    End Class
+
+    ''' <summary>Enumerates a fixed list of features.</summary>
+    Friend Class EnumFeature
+        Implements IEnumFeature, IEnumFeatureSetup
+        Private ReadOnly m_features As List(Of IFeature)
+        Private m_next As Integer
+
+        Friend Sub New(ByVal features As List(Of IFeature))
+            m_features = features
+        End Sub
+        ''' <summary>The features always carry all their fields here.</summary>
+        Public Property AllFields() As Boolean = True Implements IEnumFeatureSetup.AllFields
+        Public Function [Next]() As IFeature Implements IEnumFeature.Next
+            If m_next >= m_features.Count Then Return Nothing
+            m_next += 1
+            Return m_features(m_next - 1)
+        End Function
+        Public Sub Reset() Implements IEnumFeature.Reset
+            m_next = 0
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The map (data view): layers in table-of-contents order, standalone tables, the graphics
+    ''' container, the view's extent and its screen display (1:1 with map units, draws nothing).
+    ''' </summary>
+    Public Class Map
+        Implements IMap, IActiveView, IGraphicsContainer, IStandaloneTableCollection
+
+        Private ReadOnly m_layers As New List(Of ILayer)
+        Private ReadOnly m_tables As New List(Of IStandaloneTable)
+        Private ReadOnly m_elements As New List(Of IElement)
+        Private m_nextElement As Integer
+        Private m_extent As IEnvelope
+        Private m_spatialReference As ISpatialReference
+        Private m_mapUnits As esriUnits = esriUnits.esriUnknownUnits
+        Private ReadOnly m_screenDisplay As ESRI.ArcGIS.Display.ScreenDisplay
+
+        ''' <summary>Raised by Refresh, PartialRefresh and ContentsChanged (the start program redraws).</summary>
+        Public Event ViewRefreshed As EventHandler
+        ''' <summary>Raised when SelectByShape or ClearSelection changed the selection.</summary>
+        Public Event SelectionHasChanged As EventHandler
+
+        Public Sub New()
+            m_screenDisplay = New ESRI.ArcGIS.Display.ScreenDisplay(Function() Me.Extent)
+        End Sub
+
+        Public Property Name() As String = "Layers"
+
+#Region "Layers"
+        ''' <summary>Adds a layer at the top of the table of contents, as the host does. The first layer
+        ''' with a spatial reference gives the map its spatial reference.</summary>
+        Public Sub AddLayer(ByVal Layer As ILayer) Implements IMap.AddLayer
+            If Layer Is Nothing Then Throw New ArgumentNullException("Layer")
+            m_layers.Insert(0, Layer)
+            If m_spatialReference Is Nothing Then
+                Dim pFLayer As IFeatureLayer = TryCast(Layer, IFeatureLayer)
+                Dim pGeo As IGeoDataset = If(pFLayer Is Nothing, Nothing, TryCast(pFLayer.FeatureClass, IGeoDataset))
+                If pGeo IsNot Nothing Then SpatialReference = pGeo.SpatialReference
+            End If
+        End Sub
+
+        ''' <summary>Removes a layer (at any depth).</summary>
+        Public Sub DeleteLayer(ByVal Layer As ILayer)
+            If Not RemoveFrom(m_layers, Layer) Then Throw New ArgumentException("The layer is not in the map.")
+        End Sub
+
+        Private Shared Function RemoveFrom(ByVal layers As List(Of ILayer), ByVal Layer As ILayer) As Boolean
+            If layers.Remove(Layer) Then Return True
+            For Each pLayer As ILayer In layers
+                Dim pGroup As GroupLayer = TryCast(pLayer, GroupLayer)
+                If pGroup IsNot Nothing AndAlso RemoveFrom(pGroup.Layers, Layer) Then Return True
+            Next
+            Return False
+        End Function
+
+        ''' <summary>The top-level layer at index i (0 is the top of the table of contents).</summary>
+        Public ReadOnly Property Layer(ByVal Index As Integer) As ILayer
+            Get
+                Return m_layers(Index)
+            End Get
+        End Property
+
+        Public ReadOnly Property LayerCount() As Integer Implements IMap.LayerCount
+            Get
+                Return m_layers.Count
+            End Get
+        End Property
+
+        ''' <summary>The layers in table-of-contents order (a group before its members; members only when
+        ''' recursive). A uid keeps the layers implementing the interface whose Guid is the uid's value.</summary>
+        Public ReadOnly Property Layers(Optional ByVal uid As ESRI.ArcGIS.esriSystem.IUID = Nothing, Optional ByVal recursive As Boolean = False) As IEnumLayer Implements IMap.Layers
+            Get
+                Dim tFilter As Type = Nothing
+                If uid IsNot Nothing AndAlso uid.Value IsNot Nothing AndAlso CStr(uid.Value) <> "" Then tFilter = LayerInterface(CStr(uid.Value))
+                Dim lResult As New List(Of ILayer)
+                Collect(m_layers, tFilter, recursive, lResult)
+                Return New EnumLayer(lResult)
+            End Get
+        End Property
+
+        Private Shared Sub Collect(ByVal layers As List(Of ILayer), ByVal tFilter As Type, ByVal recursive As Boolean, ByVal lResult As List(Of ILayer))
+            For Each pLayer As ILayer In layers
+                If tFilter Is Nothing OrElse tFilter.IsInstanceOfType(pLayer) Then lResult.Add(pLayer)
+                Dim pGroup As GroupLayer = TryCast(pLayer, GroupLayer)
+                If recursive AndAlso pGroup IsNot Nothing Then Collect(pGroup.Layers, tFilter, recursive, lResult)
+            Next
+        End Sub
+
+        ''' <summary>The Carto layer interface carrying the given id as its Guid.</summary>
+        Private Shared Function LayerInterface(ByVal sID As String) As Type
+            Dim gID As Guid
+            Try
+                gID = New Guid(sID.Trim())
+            Catch ex As FormatException
+                Throw New ArgumentException("'" & sID & "' is not a layer interface id.", "uid", ex)
+            End Try
+            For Each t As Type In GetType(ILayer).Assembly.GetTypes()
+                If t.IsInterface AndAlso t.Namespace = GetType(ILayer).Namespace AndAlso t.IsDefined(GetType(System.Runtime.InteropServices.GuidAttribute), False) AndAlso t.GUID = gID Then Return t
+            Next
+            Throw New ArgumentException("No layer interface has the id " & sID & ".", "uid")
+        End Function
+
+        Private Function FeatureLayers() As List(Of FeatureLayer)
+            Dim lAll As New List(Of ILayer)
+            Collect(m_layers, GetType(FeatureLayer), True, lAll)
+            Return lAll.ConvertAll(Function(l) CType(l, FeatureLayer))
+        End Function
+#End Region
+
+#Region "Selection"
+        ''' <summary>Selects in every selectable valid feature layer the features the shape intersects
+        ''' (a new selection; with justOne, only the first feature found over all layers).</summary>
+        Public Sub SelectByShape(ByVal Shape As IGeometry, ByVal env As Object, ByVal justOne As Boolean) Implements IMap.SelectByShape
+            If Shape Is Nothing Then Throw New ArgumentNullException("Shape")
+            Dim bFound As Boolean
+            For Each pLayer As FeatureLayer In FeatureLayers()
+                If Not pLayer.Valid OrElse Not pLayer.Selectable Then Continue For
+                If justOne AndAlso bFound Then
+                    pLayer.Clear()
+                    Continue For
+                End If
+                Dim pFilter As New SpatialFilter
+                pFilter.Geometry = Shape
+                pFilter.GeometryField = pLayer.FeatureClass.ShapeFieldName
+                pFilter.SpatialRel = esriSpatialRelEnum.esriSpatialRelIntersects
+                pLayer.SelectFeatures(pFilter, esriSelectionResultEnum.esriSelectionResultNew, justOne)
+                If CType(pLayer, IFeatureSelection).SelectionSet.Count > 0 Then bFound = True
+            Next
+            RaiseEvent SelectionHasChanged(Me, EventArgs.Empty)
+        End Sub
+
+        ''' <summary>The selected features of every feature layer, layer by layer in table-of-contents order.</summary>
+        Public ReadOnly Property FeatureSelection() As IEnumFeature Implements IMap.FeatureSelection
+            Get
+                Dim lFeatures As New List(Of IFeature)
+                For Each pLayer As FeatureLayer In FeatureLayers()
+                    If Not pLayer.Valid Then Continue For
+                    For Each lID As Integer In pLayer.SelectedIDs()
+                        lFeatures.Add(pLayer.FeatureClass.GetFeature(lID))
+                    Next
+                Next
+                Return New EnumFeature(lFeatures)
+            End Get
+        End Property
+
+        Public Sub ClearSelection() Implements IMap.ClearSelection
+            For Each pLayer As FeatureLayer In FeatureLayers()
+                pLayer.Clear()
+            Next
+            RaiseEvent SelectionHasChanged(Me, EventArgs.Empty)
+        End Sub
+#End Region
+
+        ''' <summary>The map's spatial reference; a geographic one makes the map units decimal degrees.</summary>
+        Public Property SpatialReference() As ISpatialReference Implements IMap.SpatialReference
+            Get
+                Return m_spatialReference
+            End Get
+            Set(ByVal value As ISpatialReference)
+                m_spatialReference = value
+                If TypeOf value Is IGeographicCoordinateSystem Then m_mapUnits = esriUnits.esriDecimalDegrees
+            End Set
+        End Property
+
+        Public Property MapUnits() As esriUnits Implements IMap.MapUnits
+            Get
+                Return m_mapUnits
+            End Get
+            Set(ByVal value As esriUnits)
+                m_mapUnits = value
+            End Set
+        End Property
+
+#Region "Standalone tables"
+        ''' <summary>Adds a table to the map's table list.</summary>
+        Public Sub AddStandaloneTable(ByVal Table As IStandaloneTable)
+            If Table Is Nothing Then Throw New ArgumentNullException("Table")
+            m_tables.Add(Table)
+        End Sub
+        Public ReadOnly Property StandaloneTable(ByVal Index As Integer) As IStandaloneTable Implements IStandaloneTableCollection.StandaloneTable
+            Get
+                Return m_tables(Index)
+            End Get
+        End Property
+        Public ReadOnly Property StandaloneTableCount() As Integer Implements IStandaloneTableCollection.StandaloneTableCount
+            Get
+                Return m_tables.Count
+            End Get
+        End Property
+#End Region
+
+#Region "IActiveView"
+        ''' <summary>The visible extent: the one set last, else the envelope of every feature of the
+        ''' valid feature layers (an empty envelope when there are none).</summary>
+        Public Property Extent() As IEnvelope Implements IActiveView.Extent
+            Get
+                If m_extent IsNot Nothing Then Return m_extent
+                Return FullExtent()
+            End Get
+            Set(ByVal value As IEnvelope)
+                m_extent = value
+            End Set
+        End Property
+
+        Private Function FullExtent() As IEnvelope
+            Dim pExtent As IEnvelope = Nothing
+            For Each pLayer As FeatureLayer In FeatureLayers()
+                If Not pLayer.Valid Then Continue For
+                Dim pCursor As IFeatureCursor = pLayer.FeatureClass.Search(Nothing, False)
+                Dim pFeature As IFeature = pCursor.NextFeature()
+                Do Until pFeature Is Nothing
+                    Dim pShape As IGeometry = pFeature.Shape
+                    If pShape IsNot Nothing AndAlso Not pShape.IsEmpty Then
+                        If pExtent Is Nothing Then
+                            Dim pEnv As IEnvelope = pShape.Envelope
+                            pExtent = New Envelope
+                            pExtent.PutCoords(pEnv.XMin, pEnv.YMin, pEnv.XMax, pEnv.YMax)
+                        Else
+                            pExtent.Union(pShape.Envelope)
+                        End If
+                    End If
+                    pFeature = pCursor.NextFeature()
+                Loop
+            Next
+            If pExtent Is Nothing Then pExtent = New Envelope
+            Return pExtent
+        End Function
+
+        Public ReadOnly Property ScreenDisplay() As ESRI.ArcGIS.Display.IScreenDisplay Implements IActiveView.ScreenDisplay
+            Get
+                Return m_screenDisplay
+            End Get
+        End Property
+
+        Public Sub PartialRefresh(ByVal phase As esriViewDrawPhase, ByVal data As Object, ByVal envelope As IEnvelope) Implements IActiveView.PartialRefresh
+            RaiseEvent ViewRefreshed(Me, EventArgs.Empty)
+        End Sub
+        Public Sub Refresh() Implements IActiveView.Refresh
+            RaiseEvent ViewRefreshed(Me, EventArgs.Empty)
+        End Sub
+        Public Sub ContentsChanged() Implements IActiveView.ContentsChanged
+            RaiseEvent ViewRefreshed(Me, EventArgs.Empty)
+        End Sub
+#End Region
+
+#Region "IGraphicsContainer"
+        ''' <summary>Adds an element on top of the others (zorder is not used by the host either for
+        ''' a new element).</summary>
+        Public Sub AddElement(ByVal Element As IElement, ByVal zorder As Integer) Implements IGraphicsContainer.AddElement
+            If Element Is Nothing Then Throw New ArgumentNullException("Element")
+            If Not m_elements.Contains(Element) Then m_elements.Add(Element)
+        End Sub
+
+        ''' <summary>Removes an element; an enumeration under way (Reset/Next) goes on with the next one.</summary>
+        Public Sub DeleteElement(ByVal Element As IElement) Implements IGraphicsContainer.DeleteElement
+            Dim i As Integer = m_elements.IndexOf(Element)
+            If i < 0 Then Throw New ArgumentException("The element is not in the graphics container.", "Element")
+            m_elements.RemoveAt(i)
+            If i < m_nextElement Then m_nextElement -= 1
+        End Sub
+
+        Public Sub DeleteAllElements()
+            m_elements.Clear()
+            m_nextElement = 0
+        End Sub
+
+        ''' <summary>The element changed; it must be in the container. Drawing is the host's.</summary>
+        Public Sub UpdateElement(ByVal Element As IElement) Implements IGraphicsContainer.UpdateElement
+            If Not m_elements.Contains(Element) Then Throw New ArgumentException("The element is not in the graphics container.", "Element")
+            RaiseEvent ViewRefreshed(Me, EventArgs.Empty)
+        End Sub
+
+        Public Function [Next]() As IElement Implements IGraphicsContainer.Next
+            If m_nextElement >= m_elements.Count Then Return Nothing
+            m_nextElement += 1
+            Return m_elements(m_nextElement - 1)
+        End Function
+
+        Public Sub Reset() Implements IGraphicsContainer.Reset
+            m_nextElement = 0
+        End Sub
+
+        ''' <summary>The elements, bottom first (a copy).</summary>
+        Public ReadOnly Property Elements() As List(Of IElement)
+            Get
+                Return New List(Of IElement)(m_elements)
+            End Get
+        End Property
+#End Region
+    End Class
+
+    ''' <summary>Holds a list of child elements; its shape is the envelope of theirs.</summary>
     Public Class GroupElement
         Implements IElement, IElementProperties, IGroupElement
 
@@ -184,19 +748,39 @@ Namespace ESRI.ArcGIS.Carto
         Public Property Name() As String Implements IElementProperties.Name
         Public Property CustomProperty() As Object Implements IElementProperties.CustomProperty
 
-        ''' <summary>The group's shape comes from its children; not done yet.</summary>
+        ''' <summary>The envelope of the children's shapes (Nothing when no child has one). The group's
+        ''' shape follows its children: it cannot be set.</summary>
         Public Property Geometry() As IGeometry Implements IElement.Geometry
             Get
-                Throw New NotImplementedException("GroupElement.Geometry")
+                Dim pExtent As IEnvelope = Nothing
+                For Each pElement As IElement In m_Elements
+                    Dim pShape As IGeometry = pElement.Geometry
+                    If pShape Is Nothing OrElse pShape.IsEmpty Then Continue For
+                    If pExtent Is Nothing Then
+                        Dim pEnv As IEnvelope = pShape.Envelope
+                        pExtent = New Envelope
+                        pExtent.PutCoords(pEnv.XMin, pEnv.YMin, pEnv.XMax, pEnv.YMax)
+                    Else
+                        pExtent.Union(pShape.Envelope)
+                    End If
+                Next
+                Return pExtent
             End Get
             Set(ByVal value As IGeometry)
-                Throw New NotImplementedException("GroupElement.Geometry")
+                Throw New NotSupportedException("A group element's shape is made by its elements.")
             End Set
         End Property
 
         Public Sub AddElement(ByVal Element As IElement) Implements IGroupElement.AddElement
             m_Elements.Add(Element)
         End Sub
+
+        ''' <summary>The child elements (a copy).</summary>
+        Public ReadOnly Property Elements() As List(Of IElement)
+            Get
+                Return New List(Of IElement)(m_Elements)
+            End Get
+        End Property
     End Class
 
     Public Class LineElement

@@ -151,23 +151,131 @@ Namespace ESRI.ArcGIS.Display
         End Property
     End Class
 
+    ''' <summary>The envelope dragged from the start point to the last point moved to; draws nothing.</summary>
     Public Class NewEnvelopeFeedback
         Implements INewEnvelopeFeedback
+        Private m_start As IPoint
+        Private m_current As IPoint
+
         Public Property Display() As IScreenDisplay Implements INewEnvelopeFeedback.Display
 
         Public Sub Start(ByVal Point As IPoint) Implements INewEnvelopeFeedback.Start
-            Throw New NotImplementedException("NewEnvelopeFeedback.Start")
+            If Point Is Nothing Then Throw New ArgumentNullException("Point")
+            m_start = Point
+            m_current = Point
         End Sub
 
         Public Sub MoveTo(ByVal Point As IPoint) Implements INewEnvelopeFeedback.MoveTo
-            Throw New NotImplementedException("NewEnvelopeFeedback.MoveTo")
+            If m_start Is Nothing Then Throw New InvalidOperationException("NewEnvelopeFeedback.MoveTo before Start.")
+            If Point Is Nothing Then Throw New ArgumentNullException("Point")
+            m_current = Point
         End Sub
 
+        ''' <summary>The envelope with the start point and the last point as opposite corners; the
+        ''' feedback is over (Start begins a new one).</summary>
         Public Function [Stop]() As IEnvelope Implements INewEnvelopeFeedback.Stop
-            Throw New NotImplementedException("NewEnvelopeFeedback.Stop")
+            If m_start Is Nothing Then Throw New InvalidOperationException("NewEnvelopeFeedback.Stop before Start.")
+            Dim pEnv As IEnvelope = New Envelope
+            pEnv.PutCoords(Math.Min(m_start.X, m_current.X), Math.Min(m_start.Y, m_current.Y), Math.Max(m_start.X, m_current.X), Math.Max(m_start.Y, m_current.Y))
+            pEnv.SpatialReference = m_start.SpatialReference
+            m_start = Nothing
+            m_current = Nothing
+            Return pEnv
         End Function
     End Class
 
+    ''' <summary>The view's screen display: drawing calls draw nothing (the start program draws the
+    ''' map itself); its transformation maps device units to map units 1:1.</summary>
+    Public Class ScreenDisplay
+        Implements IScreenDisplay
+
+        Private ReadOnly m_transformation As DisplayTransformation
+        Private m_symbol As ISymbol
+
+        ''' <summary>extent gives the view's visible extent when asked.</summary>
+        Public Sub New(ByVal extent As Func(Of IEnvelope))
+            m_transformation = New DisplayTransformation(extent)
+        End Sub
+
+        ''' <summary>No device context: the stand-in draws on none.</summary>
+        Public ReadOnly Property hDC() As Integer Implements IDisplay.hDC
+            Get
+                Return 0
+            End Get
+        End Property
+        Public ReadOnly Property DisplayTransformation() As IDisplayTransformation Implements IDisplay.DisplayTransformation
+            Get
+                Return m_transformation
+            End Get
+        End Property
+        ''' <summary>The symbol set last (held, not drawn with).</summary>
+        Public ReadOnly Property Symbol() As ISymbol
+            Get
+                Return m_symbol
+            End Get
+        End Property
+
+        Public Sub StartDrawing(ByVal hDC As Integer, ByVal cacheID As Short) Implements IDisplay.StartDrawing
+        End Sub
+        Public Sub FinishDrawing() Implements IDisplay.FinishDrawing
+        End Sub
+        Public Sub SetSymbol(ByVal sym As ISymbol) Implements IDisplay.SetSymbol
+            m_symbol = sym
+        End Sub
+        Public Sub DrawPoint(ByVal Point As IGeometry) Implements IDisplay.DrawPoint
+        End Sub
+        Public Sub DrawPolyline(ByVal Polyline As IGeometry) Implements IDisplay.DrawPolyline
+        End Sub
+        Public Sub DrawPolygon(ByVal Polygon As IGeometry) Implements IDisplay.DrawPolygon
+        End Sub
+        Public Sub DrawText(ByVal Shape As IGeometry, ByVal Text As String) Implements IDisplay.DrawText
+        End Sub
+
+    End Class
+
+    ''' <summary>Maps device units to map units 1:1: a device point (x, y) is the map point (x, y), a
+    ''' printer's point is one map unit, the visible bounds are the view's extent and the device frame
+    ''' is that extent in whole device units.</summary>
+    Public Class DisplayTransformation
+        Implements IDisplayTransformation
+
+        Private ReadOnly m_extent As Func(Of IEnvelope)
+
+        Public Sub New(ByVal extent As Func(Of IEnvelope))
+            m_extent = extent
+        End Sub
+
+        Public ReadOnly Property DeviceFrame() As ESRI.ArcGIS.esriSystem.tagRECT Implements IDisplayTransformation.DeviceFrame
+            Get
+                Dim pEnv As IEnvelope = VisibleBounds
+                Dim r As New ESRI.ArcGIS.esriSystem.tagRECT
+                If pEnv Is Nothing OrElse pEnv.IsEmpty Then Return r
+                r.left = CInt(Math.Floor(pEnv.XMin))
+                r.top = CInt(Math.Floor(pEnv.YMin))
+                r.right = CInt(Math.Ceiling(pEnv.XMax))
+                r.bottom = CInt(Math.Ceiling(pEnv.YMax))
+                Return r
+            End Get
+        End Property
+
+        Public ReadOnly Property VisibleBounds() As IEnvelope Implements IDisplayTransformation.VisibleBounds
+            Get
+                Return m_extent()
+            End Get
+        End Property
+
+        Public Function FromPoints(ByVal Points As Double) As Double Implements IDisplayTransformation.FromPoints
+            Return Points
+        End Function
+
+        Public Function ToMapPoint(ByVal x As Integer, ByVal y As Integer) As IPoint Implements IDisplayTransformation.ToMapPoint
+            Dim pPoint As IPoint = New Point
+            pPoint.PutCoords(x, y)
+            Return pPoint
+        End Function
+    End Class
+
+    ''' <summary>Tracks a cancel request of a long operation (nothing asks for one: progress shows nothing).</summary>
     Public Class CancelTracker
         Implements ESRI.ArcGIS.esriSystem.ITrackCancel
     End Class

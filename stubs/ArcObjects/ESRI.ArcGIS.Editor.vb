@@ -1,17 +1,26 @@
 ' Stand-in for the ArcGIS host's ESRI.ArcGIS.Editor library (not the host's code).
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.SystemUI
+
 Namespace ESRI.ArcGIS.Editor
 
     Public Interface IEditor
         ReadOnly Property EditState() As esriEditState
-        ReadOnly Property EditWorkspace() As ESRI.ArcGIS.Geodatabase.IWorkspace
-        ReadOnly Property EditSelection() As ESRI.ArcGIS.Geodatabase.IEnumFeature
-        ReadOnly Property Map() As ESRI.ArcGIS.Carto.IMap
-        ReadOnly Property Parent() As ESRI.ArcGIS.Framework.IApplication
-        Function FindExtension(ByVal extensionID As ESRI.ArcGIS.esriSystem.UID) As ESRI.ArcGIS.esriSystem.IExtension
-        Sub StartEditing(ByVal workspace As ESRI.ArcGIS.Geodatabase.IWorkspace)
+        ReadOnly Property EditWorkspace() As IWorkspace
+        ReadOnly Property EditSelection() As IEnumFeature
+        ReadOnly Property SelectionCount() As Integer
+        ReadOnly Property Map() As IMap
+        ReadOnly Property Parent() As IApplication
+        Function FindExtension(ByVal extensionID As UID) As IExtension
+        Sub StartEditing(ByVal workspace As IWorkspace)
         Sub StopEditing(ByVal saveChanges As Boolean)
         Sub StartOperation()
         Sub StopOperation(ByVal menuText As String)
+        Sub AbortOperation()
     End Interface
 
     Public Interface IEditor2
@@ -24,15 +33,18 @@ Namespace ESRI.ArcGIS.Editor
     End Interface
 
     Public Interface IEditLayers
-        ReadOnly Property CurrentLayer() As ESRI.ArcGIS.Carto.IFeatureLayer
-        Function IsEditable(ByVal layer As ESRI.ArcGIS.Carto.IFeatureLayer) As Boolean
+        ReadOnly Property CurrentLayer() As IFeatureLayer
+        Function IsEditable(ByVal layer As IFeatureLayer) As Boolean
+        Sub SetCurrentLayer(ByVal layer As IFeatureLayer, ByVal subtype As Integer)
     End Interface
 
     Public Interface IEditSketch3
-        Property Geometry() As ESRI.ArcGIS.Geometry.IGeometry
+        Property Geometry() As IGeometry
+        Property GeometryType() As esriGeometryType
         ReadOnly Property ShapeConstructor() As IShapeConstructor
         Sub FinishSketch()
         Sub FinishSketchPart()
+        Sub RefreshSketch()
     End Interface
 
     Public Interface IEditEvents_Event
@@ -40,6 +52,8 @@ Namespace ESRI.ArcGIS.Editor
         Event OnStopEditing As IEditEvents_OnStopEditingEventHandler
         Event OnSketchFinished As IEditEvents_OnSketchFinishedEventHandler
         Event OnCreateFeature As IEditEvents_OnCreateFeatureEventHandler
+        Event OnChangeFeature As IEditEvents_OnChangeFeatureEventHandler
+        Event OnDeleteFeature As IEditEvents_OnDeleteFeatureEventHandler
         Event OnSaveEdits As IEditEvents_OnSaveEditsEventHandler
         Event OnSketchModified As IEditEvents_OnSketchModifiedEventHandler
     End Interface
@@ -49,13 +63,13 @@ Namespace ESRI.ArcGIS.Editor
     End Interface
 
     Public Interface ISketchTool
-        ReadOnly Property Anchor() As ESRI.ArcGIS.Geometry.IPoint
-        ReadOnly Property Location() As ESRI.ArcGIS.Geometry.IPoint
+        ReadOnly Property Anchor() As IPoint
+        ReadOnly Property Location() As IPoint
         Property AngleConstraint() As Double
         Property Constraint() As esriSketchConstraint
         Property DistanceConstraint() As Double
         Property IsStreaming() As Boolean
-        Sub AddPoint(ByVal point As ESRI.ArcGIS.Geometry.IPoint, ByVal Clone As Boolean, ByVal allowUndo As Boolean)
+        Sub AddPoint(ByVal point As IPoint, ByVal Clone As Boolean, ByVal allowUndo As Boolean)
     End Interface
 
     Public Interface IShapeConstructor
@@ -66,6 +80,7 @@ Namespace ESRI.ArcGIS.Editor
         Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Sub OnMouseMove(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Sub OnMouseUp(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
+        Sub OnDblClick()
         Function OnContextMenu(ByVal X As Integer, ByVal Y As Integer) As Boolean
         Sub OnKeyDown(ByVal keyCode As Integer, ByVal Shift As Integer)
         Sub OnKeyUp(ByVal keyCode As Integer, ByVal Shift As Integer)
@@ -78,7 +93,7 @@ Namespace ESRI.ArcGIS.Editor
     Public Interface ISketchOperation
         Property MenuString() As String
         Sub Start(ByVal editor As IEditor)
-        Sub Finish(ByVal invalEnv As ESRI.ArcGIS.Geometry.IEnvelope)
+        Sub Finish(ByVal invalEnv As IEnvelope)
     End Interface
 
     Public Interface ISnapAgent
@@ -87,7 +102,7 @@ Namespace ESRI.ArcGIS.Editor
 
     Public Interface IFeatureSnapAgent
         Inherits ISnapAgent
-        Property HitType() As ESRI.ArcGIS.Geometry.esriGeometryHitPartType
+        Property HitType() As esriGeometryHitPartType
     End Interface
 
     Public Interface ISnapEnvironment
@@ -108,130 +123,573 @@ Namespace ESRI.ArcGIS.Editor
     Public Delegate Sub IEditEvents_OnStartEditingEventHandler()
     Public Delegate Sub IEditEvents_OnStopEditingEventHandler(ByVal save As Boolean)
     Public Delegate Sub IEditEvents_OnSketchFinishedEventHandler()
-    Public Delegate Sub IEditEvents_OnCreateFeatureEventHandler(ByVal obj As ESRI.ArcGIS.Geodatabase.IObject)
+    Public Delegate Sub IEditEvents_OnCreateFeatureEventHandler(ByVal obj As IObject)
+    Public Delegate Sub IEditEvents_OnChangeFeatureEventHandler(ByVal obj As IObject)
+    Public Delegate Sub IEditEvents_OnDeleteFeatureEventHandler(ByVal obj As IObject)
     Public Delegate Sub IEditEvents_OnSaveEditsEventHandler()
     Public Delegate Sub IEditEvents_OnSketchModifiedEventHandler()
     Public Delegate Sub IEditEvents5_OnShapeConstructorChangedEventHandler()
 
-    ''' <summary>The host's Editor: one object for the session, its sketch and its events.</summary>
+    ''' <summary>
+    ''' The host's Editor: one object for the edit session, its operations, its sketch, its snap
+    ''' environment and its events. Creating it registers it with the application under the
+    ''' editor's ProgID and CLSID and starts every class registered in the EditorExtensions
+    ''' category. Row edits go through the edit workspace's own edit plumbing, so an operation's
+    ''' changes are undone by the workspace.
+    ''' </summary>
     Public Class Editor
-        Implements IEditor, IEditor2, IEditor3, IEditLayers, IEditSketch3, ISnapEnvironment, IEditEvents_Event, IEditEvents5_Event
+        Implements IEditor, IEditor2, IEditor3, IEditLayers, IEditSketch3, ISnapEnvironment, IEditEvents_Event, IEditEvents5_Event, IExtension
 
+        Friend Const ProgID As String = "esriEditor.Editor"
+        Friend Const ClassID As String = "{F8842F20-BB23-11D0-802B-0000F8037368}"
+        Friend Const SnappingWindowProgID As String = "esriEditor.SnappingWindow"
+
+        Private ReadOnly m_app As IApplication
+        Private m_state As esriEditState = esriEditState.esriStateNotEditing
+        Private m_workspace As IWorkspace
+        ' The edit workspace's own edit plumbing: the session, operations, undo and row events.
+        Private WithEvents m_editWS As Global.ESRI.ArcGIS.Geodatabase.Workspace
+        Private m_inOperation As Boolean
+        ' Operations stopped in this session, newest last: Nothing for a row operation kept by the
+        ' workspace, or the sketch operation that recorded the sketch before it.
+        Private ReadOnly m_undo As New List(Of SketchOperation)
+        Private m_currentLayer As IFeatureLayer
+        Private ReadOnly m_extensions As New List(Of KeyValuePair(Of String(), IExtension))
+        Private ReadOnly m_snapAgents As New List(Of FeatureSnapAgent)
+        Private ReadOnly m_snappingWindow As SnappingWindow
         Private m_snapTolerance As Double
         Private m_snapToleranceUnits As esriSnapToleranceUnits = esriSnapToleranceUnits.esriSnapTolerancePixels
+
+        ' The sketch: its geometry type, its parts (each a list of vertices), and the geometry last
+        ' set or built from them.
+        Private m_sketchType As esriGeometryType = esriGeometryType.esriGeometryNull
+        Private m_parts As New List(Of List(Of IPoint))
+        Private m_sketchGeometry As IGeometry
+        Private m_shapeConstructor As ShapeConstructor
 
         Public Event OnStartEditing As IEditEvents_OnStartEditingEventHandler Implements IEditEvents_Event.OnStartEditing
         Public Event OnStopEditing As IEditEvents_OnStopEditingEventHandler Implements IEditEvents_Event.OnStopEditing
         Public Event OnSketchFinished As IEditEvents_OnSketchFinishedEventHandler Implements IEditEvents_Event.OnSketchFinished
         Public Event OnCreateFeature As IEditEvents_OnCreateFeatureEventHandler Implements IEditEvents_Event.OnCreateFeature
+        Public Event OnChangeFeature As IEditEvents_OnChangeFeatureEventHandler Implements IEditEvents_Event.OnChangeFeature
+        Public Event OnDeleteFeature As IEditEvents_OnDeleteFeatureEventHandler Implements IEditEvents_Event.OnDeleteFeature
         Public Event OnSaveEdits As IEditEvents_OnSaveEditsEventHandler Implements IEditEvents_Event.OnSaveEdits
         Public Event OnSketchModified As IEditEvents_OnSketchModifiedEventHandler Implements IEditEvents_Event.OnSketchModified
         Public Event OnShapeConstructorChanged As IEditEvents5_OnShapeConstructorChangedEventHandler Implements IEditEvents5_Event.OnShapeConstructorChanged
+
+        ''' <summary>
+        ''' Registers the editor with the application (late bound AddExtension, as the ArcMap
+        ''' application offers it) and creates and starts the registered editor extensions.
+        ''' </summary>
+        Public Sub New(ByVal app As IApplication)
+            If app Is Nothing Then Throw New ArgumentNullException("app")
+            m_app = app
+            m_snappingWindow = New SnappingWindow(Me)
+            m_shapeConstructor = New ShapeConstructor(Me)
+            Dim pApp As Object = app
+            pApp.AddExtension(Me, ProgID, ClassID)
+            StartExtensions()
+        End Sub
+
+        ''' <summary>Creates each class registered in EditorExtensions and calls Startup(Me) on it,
+        ''' in registration order. A class that cannot be created or started is left out, as the host
+        ''' leaves out an extension that fails; the reason is written to the trace.</summary>
+        Private Sub StartExtensions()
+            For Each t As Type In ESRI.ArcGIS.ADF.CATIDs.ComponentCategories.RegisteredTypes("EditorExtensions")
+                Try
+                    Dim pExt As IExtension = TryCast(Activator.CreateInstance(t), IExtension)
+                    If pExt Is Nothing Then Continue For
+                    Dim oData As Object = Me
+                    pExt.Startup(oData)
+                    m_extensions.Add(New KeyValuePair(Of String(), IExtension)(New String() {"{" & t.GUID.ToString() & "}", ESRI.ArcGIS.Framework.HostClasses.ProgID(t)}, pExt))
+                Catch ex As Exception
+                    System.Diagnostics.Trace.WriteLine("Editor: extension " & t.FullName & " not started: " & ex.Message)
+                End Try
+            Next
+        End Sub
+
+        ' --- IExtension (the editor as the application's extension) ---
+
+        Public ReadOnly Property Name() As String Implements IExtension.Name
+            Get
+                Return "Editor"
+            End Get
+        End Property
+
+        Public Sub Startup(ByRef initializationData As Object) Implements IExtension.Startup
+        End Sub
+
+        ''' <summary>Closing the application: a running session is stopped without saving, then the
+        ''' editor extensions are shut down, last started first.</summary>
+        Public Sub Shutdown() Implements IExtension.Shutdown
+            If m_state = esriEditState.esriStateEditing Then StopEditing(False)
+            For i As Integer = m_extensions.Count - 1 To 0 Step -1
+                m_extensions(i).Value.Shutdown()
+            Next
+            m_extensions.Clear()
+        End Sub
 
         ' --- IEditor / IEditor2 / IEditor3 ---
 
         Public ReadOnly Property EditState() As esriEditState Implements IEditor.EditState
             Get
-                Throw New NotImplementedException("Editor.EditState")
+                Return m_state
             End Get
         End Property
 
-        Public ReadOnly Property EditWorkspace() As ESRI.ArcGIS.Geodatabase.IWorkspace Implements IEditor.EditWorkspace
+        Public ReadOnly Property EditWorkspace() As IWorkspace Implements IEditor.EditWorkspace
             Get
-                Throw New NotImplementedException("Editor.EditWorkspace")
+                Return m_workspace
             End Get
         End Property
 
-        Public ReadOnly Property EditSelection() As ESRI.ArcGIS.Geodatabase.IEnumFeature Implements IEditor.EditSelection
+        ''' <summary>The selected features of the map that belong to the edit workspace.</summary>
+        Public ReadOnly Property EditSelection() As IEnumFeature Implements IEditor.EditSelection
             Get
-                Throw New NotImplementedException("Editor.EditSelection")
+                Dim lFeatures As New List(Of IFeature)
+                If m_state = esriEditState.esriStateEditing Then
+                    Dim pSel As IEnumFeature = Map.FeatureSelection
+                    If pSel IsNot Nothing Then
+                        pSel.Reset()
+                        Dim pFeat As IFeature = pSel.Next()
+                        Do Until pFeat Is Nothing
+                            If InEditWorkspace(pFeat.Class) Then lFeatures.Add(pFeat)
+                            pFeat = pSel.Next()
+                        Loop
+                    End If
+                End If
+                Return New FeatureList(lFeatures)
             End Get
         End Property
 
-        Public ReadOnly Property Map() As ESRI.ArcGIS.Carto.IMap Implements IEditor.Map
+        Public ReadOnly Property SelectionCount() As Integer Implements IEditor.SelectionCount
             Get
-                Throw New NotImplementedException("Editor.Map")
+                Return CType(EditSelection, FeatureList).Count
             End Get
         End Property
 
-        Public ReadOnly Property Parent() As ESRI.ArcGIS.Framework.IApplication Implements IEditor.Parent
+        ''' <summary>The focus map of the application's document.</summary>
+        Public ReadOnly Property Map() As IMap Implements IEditor.Map
             Get
-                Throw New NotImplementedException("Editor.Parent")
+                Return CType(m_app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
             End Get
         End Property
 
-        Public Function FindExtension(ByVal extensionID As ESRI.ArcGIS.esriSystem.UID) As ESRI.ArcGIS.esriSystem.IExtension Implements IEditor.FindExtension
-            Throw New NotImplementedException("Editor.FindExtension")
+        Public ReadOnly Property Parent() As IApplication Implements IEditor.Parent
+            Get
+                Return m_app
+            End Get
+        End Property
+
+        ''' <summary>An editor extension or the snapping window, by ProgID / class name or CLSID
+        ''' (ignoring case); Nothing when none matches.</summary>
+        Public Function FindExtension(ByVal extensionID As UID) As IExtension Implements IEditor.FindExtension
+            If extensionID Is Nothing OrElse extensionID.Value Is Nothing Then Return Nothing
+            Dim sId As String = CStr(extensionID.Value).Trim()
+            If String.Equals(sId, SnappingWindowProgID, StringComparison.OrdinalIgnoreCase) Then Return m_snappingWindow
+            For Each kv As KeyValuePair(Of String(), IExtension) In m_extensions
+                For Each s As String In kv.Key
+                    If String.Equals(s, sId, StringComparison.OrdinalIgnoreCase) Then Return kv.Value
+                Next
+            Next
+            Return Nothing
         End Function
 
-        Public Sub StartEditing(ByVal workspace As ESRI.ArcGIS.Geodatabase.IWorkspace) Implements IEditor.StartEditing
-            Throw New NotImplementedException("Editor.StartEditing")
+        ''' <summary>
+        ''' Starts an edit session on the workspace (with undo) and raises OnStartEditing. The
+        ''' current layer becomes the first editable feature layer of the map, and the sketch takes
+        ''' its geometry type.
+        ''' </summary>
+        Public Sub StartEditing(ByVal workspace As IWorkspace) Implements IEditor.StartEditing
+            If workspace Is Nothing Then Throw New ArgumentNullException("workspace")
+            If m_state = esriEditState.esriStateEditing Then Throw New InvalidOperationException("Editor.StartEditing: an edit session is already running.")
+            Dim pWS As Global.ESRI.ArcGIS.Geodatabase.Workspace = TryCast(workspace, Global.ESRI.ArcGIS.Geodatabase.Workspace)
+            If pWS Is Nothing Then Throw New ArgumentException("Editor.StartEditing: the workspace cannot be edited.", "workspace")
+            pWS.StartEditing(True)
+            m_editWS = pWS
+            m_workspace = workspace
+            m_state = esriEditState.esriStateEditing
+            m_inOperation = False
+            m_undo.Clear()
+            m_currentLayer = Nothing
+            For Each pLayer As IFeatureLayer In FeatureLayers()
+                If IsEditable(pLayer) Then
+                    m_currentLayer = pLayer
+                    Exit For
+                End If
+            Next
+            ResetSketch(CurrentLayerShapeType())
+            RaiseEvent OnStartEditing()
         End Sub
 
+        ''' <summary>
+        ''' Ends the session. An open operation is aborted first. With saveChanges the workspace
+        ''' writes its file; without, the workspace puts back its state at StartEditing. Then
+        ''' OnStopEditing(saveChanges) is raised.
+        ''' </summary>
         Public Sub StopEditing(ByVal saveChanges As Boolean) Implements IEditor.StopEditing
-            Throw New NotImplementedException("Editor.StopEditing")
+            If m_state <> esriEditState.esriStateEditing Then Throw New InvalidOperationException("Editor.StopEditing: no edit session is running.")
+            If m_inOperation Then AbortOperation()
+            Dim pWS As Global.ESRI.ArcGIS.Geodatabase.Workspace = m_editWS
+            m_editWS = Nothing
+            pWS.StopEditing(saveChanges)
+            m_workspace = Nothing
+            m_state = esriEditState.esriStateNotEditing
+            m_undo.Clear()
+            m_currentLayer = Nothing
+            ResetSketch(esriGeometryType.esriGeometryNull)
+            RaiseEvent OnStopEditing(saveChanges)
+        End Sub
+
+        ''' <summary>
+        ''' Save Edits: writes the session's edits to the workspace file and goes on editing (the
+        ''' undo history starts again), then raises OnSaveEdits.
+        ''' </summary>
+        Public Sub SaveEdits()
+            If m_state <> esriEditState.esriStateEditing Then Throw New InvalidOperationException("Editor.SaveEdits: no edit session is running.")
+            If m_inOperation Then Throw New InvalidOperationException("Editor.SaveEdits: an edit operation is open.")
+            m_editWS.StopEditing(True)
+            m_editWS.StartEditing(True)
+            m_undo.Clear()
+            RaiseEvent OnSaveEdits()
         End Sub
 
         Public Sub StartOperation() Implements IEditor.StartOperation
-            Throw New NotImplementedException("Editor.StartOperation")
+            If m_state <> esriEditState.esriStateEditing Then Throw New InvalidOperationException("Editor.StartOperation: no edit session is running.")
+            If m_inOperation Then Throw New InvalidOperationException("Editor.StartOperation: an edit operation is already open.")
+            m_editWS.StartEditOperation()
+            m_inOperation = True
         End Sub
 
+        ''' <summary>Closes the open operation; its row changes become one undoable step.</summary>
         Public Sub StopOperation(ByVal menuText As String) Implements IEditor.StopOperation
-            Throw New NotImplementedException("Editor.StopOperation")
+            If Not m_inOperation Then Throw New InvalidOperationException("Editor.StopOperation: no edit operation is open.")
+            m_editWS.StopEditOperation()
+            m_inOperation = False
+            m_undo.Add(Nothing)
         End Sub
 
+        ''' <summary>Closes the open operation and puts back the rows as they were at its start.</summary>
+        Public Sub AbortOperation() Implements IEditor.AbortOperation
+            If Not m_inOperation Then Throw New InvalidOperationException("Editor.AbortOperation: no edit operation is open.")
+            m_inOperation = False
+            m_editWS.AbortEditOperation()
+        End Sub
+
+        ''' <summary>
+        ''' Undoes the last stopped operation: a sketch operation puts back the sketch it recorded;
+        ''' any other operation is undone by the workspace, which puts back its rows.
+        ''' </summary>
         Public Sub UndoOperation() Implements IEditor2.UndoOperation
-            Throw New NotImplementedException("Editor.UndoOperation")
+            If m_state <> esriEditState.esriStateEditing Then Throw New InvalidOperationException("Editor.UndoOperation: no edit session is running.")
+            If m_inOperation Then Throw New InvalidOperationException("Editor.UndoOperation: an edit operation is open.")
+            Dim pSketchOp As SketchOperation = Nothing
+            If m_undo.Count > 0 Then
+                pSketchOp = m_undo(m_undo.Count - 1)
+                m_undo.RemoveAt(m_undo.Count - 1)
+            End If
+            If pSketchOp Is Nothing Then
+                m_editWS.UndoEditOperation()
+            Else
+                m_parts = CopyParts(pSketchOp.SavedParts)
+                m_sketchGeometry = Nothing
+                RaiseEvent OnSketchModified()
+            End If
+        End Sub
+
+        Private Sub WorkspaceRowCreated(ByVal row As IRow) Handles m_editWS.RowCreated
+            If TypeOf row Is IObject Then RaiseEvent OnCreateFeature(CType(row, IObject))
+        End Sub
+
+        Private Sub WorkspaceRowChanged(ByVal row As IRow) Handles m_editWS.RowChanged
+            If TypeOf row Is IObject Then RaiseEvent OnChangeFeature(CType(row, IObject))
+        End Sub
+
+        Private Sub WorkspaceRowDeleted(ByVal row As IRow) Handles m_editWS.RowDeleted
+            If TypeOf row Is IObject Then RaiseEvent OnDeleteFeature(CType(row, IObject))
         End Sub
 
         ' --- IEditLayers ---
 
-        Public ReadOnly Property CurrentLayer() As ESRI.ArcGIS.Carto.IFeatureLayer Implements IEditLayers.CurrentLayer
+        Public ReadOnly Property CurrentLayer() As IFeatureLayer Implements IEditLayers.CurrentLayer
             Get
-                Throw New NotImplementedException("Editor.CurrentLayer")
+                Return m_currentLayer
             End Get
         End Property
 
-        Public Function IsEditable(ByVal layer As ESRI.ArcGIS.Carto.IFeatureLayer) As Boolean Implements IEditLayers.IsEditable
-            Throw New NotImplementedException("Editor.IsEditable")
+        ''' <summary>True while editing, for a feature layer whose feature class lies in the edit
+        ''' workspace.</summary>
+        Public Function IsEditable(ByVal layer As IFeatureLayer) As Boolean Implements IEditLayers.IsEditable
+            If m_state <> esriEditState.esriStateEditing OrElse layer Is Nothing Then Return False
+            Return InEditWorkspace(layer.FeatureClass)
+        End Function
+
+        ''' <summary>Makes an editable layer the target of new features; the sketch starts again
+        ''' with the layer's geometry type.</summary>
+        Public Sub SetCurrentLayer(ByVal layer As IFeatureLayer, ByVal subtype As Integer) Implements IEditLayers.SetCurrentLayer
+            If Not IsEditable(layer) Then Throw New ArgumentException("Editor.SetCurrentLayer: the layer is not editable.", "layer")
+            m_currentLayer = layer
+            ResetSketch(CurrentLayerShapeType())
+        End Sub
+
+        Private Function InEditWorkspace(ByVal pClass As Object) As Boolean
+            Dim pDS As IDataset = TryCast(pClass, IDataset)
+            If pDS Is Nothing OrElse m_workspace Is Nothing Then Return False
+            Return pDS.Workspace Is m_workspace
+        End Function
+
+        Private Function CurrentLayerShapeType() As esriGeometryType
+            If m_currentLayer Is Nothing OrElse m_currentLayer.FeatureClass Is Nothing Then Return esriGeometryType.esriGeometryNull
+            Return m_currentLayer.FeatureClass.ShapeType
+        End Function
+
+        ''' <summary>The feature layers of the map, group layers included.</summary>
+        Friend Function FeatureLayers() As List(Of IFeatureLayer)
+            Dim lLayers As New List(Of IFeatureLayer)
+            Dim pMap As IMap = Map
+            If pMap Is Nothing Then Return lLayers
+            Dim pEnum As IEnumLayer = pMap.Layers(Nothing, True)
+            If pEnum Is Nothing Then Return lLayers
+            pEnum.Reset()
+            Dim pLayer As ILayer = pEnum.Next()
+            Do Until pLayer Is Nothing
+                If TypeOf pLayer Is IFeatureLayer Then lLayers.Add(CType(pLayer, IFeatureLayer))
+                pLayer = pEnum.Next()
+            Loop
+            Return lLayers
         End Function
 
         ' --- IEditSketch3 ---
 
-        Public Property Geometry() As ESRI.ArcGIS.Geometry.IGeometry Implements IEditSketch3.Geometry
+        ''' <summary>The sketch geometry, built from the sketch's vertices (an empty geometry of the
+        ''' sketch's type while it has too few). Setting it replaces the sketch.</summary>
+        Public Property Geometry() As IGeometry Implements IEditSketch3.Geometry
             Get
-                Throw New NotImplementedException("Editor.Geometry")
+                If m_sketchGeometry Is Nothing Then m_sketchGeometry = BuildSketchGeometry(m_sketchType, m_parts)
+                Return m_sketchGeometry
             End Get
-            Set(ByVal value As ESRI.ArcGIS.Geometry.IGeometry)
-                Throw New NotImplementedException("Editor.Geometry")
+            Set(ByVal value As IGeometry)
+                m_parts = New List(Of List(Of IPoint))
+                If value Is Nothing Then
+                    m_sketchGeometry = Nothing
+                Else
+                    m_sketchType = value.GeometryType
+                    Dim lPart As New List(Of IPoint)
+                    If TypeOf value Is IPoint Then
+                        If Not value.IsEmpty Then lPart.Add(CType(value, IPoint))
+                    ElseIf TypeOf value Is IPointCollection Then
+                        Dim pPoints As IPointCollection = CType(value, IPointCollection)
+                        For i As Integer = 0 To pPoints.PointCount - 1
+                            lPart.Add(pPoints.Point(i))
+                        Next
+                        ' A polygon's ring repeats its first vertex at its end; the sketch keeps it once.
+                        If m_sketchType = esriGeometryType.esriGeometryPolygon AndAlso lPart.Count > 1 AndAlso SamePlace(lPart(0), lPart(lPart.Count - 1)) Then lPart.RemoveAt(lPart.Count - 1)
+                    End If
+                    m_parts.Add(lPart)
+                    m_sketchGeometry = value
+                End If
+                RaiseEvent OnSketchModified()
+            End Set
+        End Property
+
+        ''' <summary>The sketch's geometry type (by default the current layer's shape type).
+        ''' Setting it starts an empty sketch of that type.</summary>
+        Public Property GeometryType() As esriGeometryType Implements IEditSketch3.GeometryType
+            Get
+                Return m_sketchType
+            End Get
+            Set(ByVal value As esriGeometryType)
+                ResetSketch(value)
             End Set
         End Property
 
         Public ReadOnly Property ShapeConstructor() As IShapeConstructor Implements IEditSketch3.ShapeConstructor
             Get
-                Throw New NotImplementedException("Editor.ShapeConstructor")
+                Return m_shapeConstructor
             End Get
         End Property
 
+        ''' <summary>Finishes the sketch: raises OnSketchFinished (the tool that drew the sketch reads
+        ''' Geometry there), then starts an empty sketch. A sketch too short for its type is not
+        ''' finished.</summary>
         Public Sub FinishSketch() Implements IEditSketch3.FinishSketch
-            Throw New NotImplementedException("Editor.FinishSketch")
+            FinishSketchCore(False)
         End Sub
 
+        ''' <summary>Ends the current part; the next vertex starts a new part.</summary>
         Public Sub FinishSketchPart() Implements IEditSketch3.FinishSketchPart
-            Throw New NotImplementedException("Editor.FinishSketchPart")
+            If m_parts.Count = 0 OrElse m_parts(m_parts.Count - 1).Count = 0 Then Return
+            m_parts.Add(New List(Of IPoint))
+            m_sketchGeometry = Nothing
+            RaiseEvent OnSketchModified()
         End Sub
+
+        ''' <summary>The stand-in draws no sketch, so there is nothing to redraw.</summary>
+        Public Sub RefreshSketch() Implements IEditSketch3.RefreshSketch
+        End Sub
+
+        ''' <summary>
+        ''' Finishes the sketch. With createFeature (the built-in Sketch tool), a feature with the
+        ''' simplified sketch as its shape is first created in the current layer in its own operation, so
+        ''' OnCreateFeature comes before OnSketchFinished.
+        ''' </summary>
+        Friend Sub FinishSketchCore(ByVal createFeature As Boolean)
+            If m_state <> esriEditState.esriStateEditing Then Throw New InvalidOperationException("Editor.FinishSketch: no edit session is running.")
+            Dim pGeom As IGeometry = Geometry
+            If pGeom Is Nothing OrElse pGeom.IsEmpty Then Return
+            ' The vertex steps of a finished sketch leave the undo history.
+            DropSketchOperations()
+            If createFeature Then
+                If m_currentLayer Is Nothing Then Throw New InvalidOperationException("Editor.FinishSketch: there is no current layer to create the feature in.")
+                StartOperation()
+                Try
+                    Dim pFeat As IFeature = m_currentLayer.FeatureClass.CreateFeature()
+                    ' The shape is stored simplified (a polygon's rings oriented, as stored shapes are).
+                    If TypeOf pGeom Is ITopologicalOperator AndAlso Not TypeOf pGeom Is IPoint Then CType(pGeom, ITopologicalOperator).Simplify()
+                    pFeat.Shape = pGeom
+                    pFeat.Store()
+                Catch
+                    AbortOperation()
+                    Throw
+                End Try
+                StopOperation("Create")
+            End If
+            RaiseEvent OnSketchFinished()
+            m_parts = New List(Of List(Of IPoint))
+            m_sketchGeometry = Nothing
+        End Sub
+
+        ''' <summary>Adds a vertex to the current part of the sketch (a point sketch holds one).</summary>
+        Friend Sub AddSketchPoint(ByVal point As IPoint)
+            If m_sketchType = esriGeometryType.esriGeometryPoint Then m_parts.Clear()
+            If m_parts.Count = 0 Then m_parts.Add(New List(Of IPoint))
+            m_parts(m_parts.Count - 1).Add(point)
+            m_sketchGeometry = Nothing
+            RaiseEvent OnSketchModified()
+        End Sub
+
+        ''' <summary>The last vertex of the sketch; Nothing when the sketch is empty.</summary>
+        Friend Function LastSketchPoint() As IPoint
+            For i As Integer = m_parts.Count - 1 To 0 Step -1
+                If m_parts(i).Count > 0 Then Return m_parts(i)(m_parts(i).Count - 1)
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>Deletes the sketch's vertices.</summary>
+        Friend Sub ClearSketch()
+            m_parts = New List(Of List(Of IPoint))
+            m_sketchGeometry = Nothing
+            RaiseEvent OnSketchModified()
+        End Sub
+
+        Friend Function SketchSnapshot() As List(Of List(Of IPoint))
+            Return CopyParts(m_parts)
+        End Function
+
+        ''' <summary>A finished sketch operation becomes the newest undoable step.</summary>
+        Friend Sub AddSketchOperation(ByVal pOp As SketchOperation)
+            If m_state <> esriEditState.esriStateEditing Then Throw New InvalidOperationException("SketchOperation: no edit session is running.")
+            m_undo.Add(pOp)
+        End Sub
+
+        Private Sub DropSketchOperations()
+            m_undo.RemoveAll(Function(o) o IsNot Nothing)
+        End Sub
+
+        Private Sub ResetSketch(ByVal eType As esriGeometryType)
+            DropSketchOperations()
+            Dim bChanged As Boolean = eType <> m_sketchType
+            m_sketchType = eType
+            m_parts = New List(Of List(Of IPoint))
+            m_sketchGeometry = Nothing
+            If bChanged Then RaiseEvent OnShapeConstructorChanged()
+        End Sub
+
+        Private Shared Function CopyParts(ByVal lParts As List(Of List(Of IPoint))) As List(Of List(Of IPoint))
+            Dim lCopy As New List(Of List(Of IPoint))
+            For Each lPart As List(Of IPoint) In lParts
+                lCopy.Add(New List(Of IPoint)(lPart))
+            Next
+            Return lCopy
+        End Function
+
+        Private Shared Function SamePlace(ByVal a As IPoint, ByVal b As IPoint) As Boolean
+            Return a.X = b.X AndAlso a.Y = b.Y
+        End Function
+
+        ''' <summary>
+        ''' The geometry of the sketch's parts, read from WKT by the geometry part's GeometryWkt: a
+        ''' point (the last vertex), a multipoint, a polyline of the parts with two vertices or more,
+        ''' or a polygon of the parts with three or more (each ring closed). Shorter parts are left
+        ''' out; with none left the geometry is empty.
+        ''' </summary>
+        Friend Shared Function BuildSketchGeometry(ByVal eType As esriGeometryType, ByVal lParts As List(Of List(Of IPoint))) As IGeometry
+            Dim sTag As String
+            Dim iMin As Integer
+            Select Case eType
+                Case esriGeometryType.esriGeometryPoint
+                    sTag = "POINT" : iMin = 1
+                Case esriGeometryType.esriGeometryMultipoint
+                    sTag = "MULTIPOINT" : iMin = 1
+                Case esriGeometryType.esriGeometryPolyline
+                    sTag = "MULTILINESTRING" : iMin = 2
+                Case esriGeometryType.esriGeometryPolygon
+                    sTag = "POLYGON" : iMin = 3
+                Case Else
+                    Return Nothing
+            End Select
+            Dim sb As New System.Text.StringBuilder
+            If eType = esriGeometryType.esriGeometryPoint Then
+                Dim pLast As IPoint = Nothing
+                For Each lPart As List(Of IPoint) In lParts
+                    If lPart.Count > 0 Then pLast = lPart(lPart.Count - 1)
+                Next
+                If pLast IsNot Nothing Then sb.Append(Coords(pLast))
+            Else
+                For Each lPart As List(Of IPoint) In lParts
+                    If lPart.Count < iMin Then Continue For
+                    If sb.Length > 0 Then sb.Append(", ")
+                    sb.Append("(").Append(CoordList(lPart, eType = esriGeometryType.esriGeometryPolygon)).Append(")")
+                Next
+            End If
+            If sb.Length = 0 Then Return GeometryWkt.FromWkt(sTag & " EMPTY")
+            Return GeometryWkt.FromWkt(sTag & " (" & sb.ToString() & ")")
+        End Function
+
+        Private Shared Function Coords(ByVal p As IPoint) As String
+            Return p.X.ToString("R", System.Globalization.CultureInfo.InvariantCulture) & " " & p.Y.ToString("R", System.Globalization.CultureInfo.InvariantCulture)
+        End Function
+
+        Private Shared Function CoordList(ByVal lPart As List(Of IPoint), ByVal bClose As Boolean) As String
+            Dim sb As New System.Text.StringBuilder
+            For Each p As IPoint In lPart
+                If sb.Length > 0 Then sb.Append(", ")
+                sb.Append(Coords(p))
+            Next
+            If bClose AndAlso Not SamePlace(lPart(0), lPart(lPart.Count - 1)) Then sb.Append(", ").Append(Coords(lPart(0)))
+            Return sb.ToString()
+        End Function
+
+        ''' <summary>The map point under a screen position of the focus map's display.</summary>
+        Friend Function ToMapPoint(ByVal X As Integer, ByVal Y As Integer) As IPoint
+            Dim pAV As IActiveView = CType(Map, IActiveView)
+            Return pAV.ScreenDisplay.DisplayTransformation.ToMapPoint(X, Y)
+        End Function
 
         ' --- ISnapEnvironment ---
 
         Public ReadOnly Property SnapAgentCount() As Integer Implements ISnapEnvironment.SnapAgentCount
             Get
-                Throw New NotImplementedException("Editor.SnapAgentCount")
+                SyncSnapAgents()
+                Return m_snapAgents.Count
             End Get
         End Property
 
         Public ReadOnly Property SnapAgent(ByVal index As Integer) As ISnapAgent Implements ISnapEnvironment.SnapAgent
             Get
-                Throw New NotImplementedException("Editor.SnapAgent")
+                SyncSnapAgents()
+                Return m_snapAgents(index)
             End Get
         End Property
 
@@ -252,13 +710,471 @@ Namespace ESRI.ArcGIS.Editor
                 m_snapToleranceUnits = value
             End Set
         End Property
+
+        ''' <summary>One feature snap agent per feature class shown in the map, in layer order; an
+        ''' agent keeps its hit type for as long as its feature class stays in the map.</summary>
+        Private Sub SyncSnapAgents()
+            Dim lAgents As New List(Of FeatureSnapAgent)
+            For Each pLayer As IFeatureLayer In FeatureLayers()
+                Dim pFC As IFeatureClass = pLayer.FeatureClass
+                If pFC Is Nothing OrElse lAgents.Exists(Function(a) a.FeatureClass Is pFC) Then Continue For
+                Dim pAgent As FeatureSnapAgent = m_snapAgents.Find(Function(a) a.FeatureClass Is pFC)
+                If pAgent Is Nothing Then pAgent = New FeatureSnapAgent(pFC)
+                lAgents.Add(pAgent)
+            Next
+            m_snapAgents.Clear()
+            m_snapAgents.AddRange(lAgents)
+        End Sub
     End Class
 
-    ''' <summary>An undoable sketch operation; its menu text is a plain setting.</summary>
+    ''' <summary>A feature snap agent: snaps to the features of one feature class; its name is the
+    ''' feature class's name.</summary>
+    Friend Class FeatureSnapAgent
+        Implements IFeatureSnapAgent
+
+        Friend ReadOnly FeatureClass As IFeatureClass
+        Private m_hitType As esriGeometryHitPartType = esriGeometryHitPartType.esriGeometryPartNone
+
+        Friend Sub New(ByVal pFC As IFeatureClass)
+            FeatureClass = pFC
+        End Sub
+
+        Public ReadOnly Property Name() As String Implements ISnapAgent.Name
+            Get
+                Return CType(FeatureClass, IDataset).Name
+            End Get
+        End Property
+
+        Public Property HitType() As esriGeometryHitPartType Implements IFeatureSnapAgent.HitType
+            Get
+                Return m_hitType
+            End Get
+            Set(ByVal value As esriGeometryHitPartType)
+                m_hitType = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>The snapping window, as plain state: RefreshContents copies the snap agents' names
+    ''' and hit types into Contents (what the window lists); Show makes it Visible.</summary>
+    Friend Class SnappingWindow
+        Implements ISnappingWindow, IExtension
+
+        Private ReadOnly m_editor As Editor
+        Friend ReadOnly Contents As New List(Of KeyValuePair(Of String, esriGeometryHitPartType))
+        Friend Visible As Boolean
+
+        Friend Sub New(ByVal pEditor As Editor)
+            m_editor = pEditor
+        End Sub
+
+        Public ReadOnly Property Name() As String Implements IExtension.Name
+            Get
+                Return "Snapping Window"
+            End Get
+        End Property
+
+        Public Sub Startup(ByRef initializationData As Object) Implements IExtension.Startup
+        End Sub
+
+        Public Sub Shutdown() Implements IExtension.Shutdown
+            Visible = False
+        End Sub
+
+        Public Sub RefreshContents() Implements ISnappingWindow.RefreshContents
+            Contents.Clear()
+            Dim pEnv As ISnapEnvironment = m_editor
+            For i As Integer = 0 To pEnv.SnapAgentCount - 1
+                Dim pAgent As IFeatureSnapAgent = CType(pEnv.SnapAgent(i), IFeatureSnapAgent)
+                Contents.Add(New KeyValuePair(Of String, esriGeometryHitPartType)(pAgent.Name, pAgent.HitType))
+            Next
+        End Sub
+
+        Public Sub Show() Implements ISnappingWindow.Show
+            Visible = True
+        End Sub
+    End Class
+
+    ''' <summary>An IEnumFeature over a fixed list of features.</summary>
+    Friend Class FeatureList
+        Implements IEnumFeature
+
+        Private ReadOnly m_features As List(Of IFeature)
+        Private m_next As Integer
+
+        Friend Sub New(ByVal lFeatures As List(Of IFeature))
+            m_features = lFeatures
+        End Sub
+
+        Friend ReadOnly Property Count() As Integer
+            Get
+                Return m_features.Count
+            End Get
+        End Property
+
+        Public Function [Next]() As IFeature Implements IEnumFeature.Next
+            If m_next >= m_features.Count Then Return Nothing
+            m_next += 1
+            Return m_features(m_next - 1)
+        End Function
+
+        Public Sub Reset() Implements IEnumFeature.Reset
+            m_next = 0
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The editor's straight-segment shape constructor. A left click sets Location to the map point
+    ''' under the mouse (no snapping) and adds it to the sketch; a double click (or F2) finishes the
+    ''' sketch; Escape deletes it.
+    ''' </summary>
+    Friend Class ShapeConstructor
+        Implements IShapeConstructor
+
+        Private ReadOnly m_editor As Editor
+        Private m_location As IPoint
+        Private m_active As Boolean
+        Private m_angleConstraint As Double
+        Private m_constraint As esriSketchConstraint = esriSketchConstraint.esriConstraintNone
+        Private m_distanceConstraint As Double
+        Private m_streaming As Boolean
+
+        Friend Sub New(ByVal pEditor As Editor)
+            m_editor = pEditor
+        End Sub
+
+        Friend ReadOnly Property Active() As Boolean
+            Get
+                Return m_active
+            End Get
+        End Property
+
+        Public Sub Activate() Implements IShapeConstructor.Activate
+            m_active = True
+        End Sub
+
+        Public Sub Deactivate() Implements IShapeConstructor.Deactivate
+            m_active = False
+        End Sub
+
+        ''' <summary>The constructor keeps no state derived from the sketch, so there is nothing to
+        ''' update.</summary>
+        Public Sub SketchModified() Implements IShapeConstructor.SketchModified
+        End Sub
+
+        Public Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements IShapeConstructor.OnMouseDown
+            If Button <> 1 Then Return
+            m_location = m_editor.ToMapPoint(X, Y)
+            AddPoint(m_location, True, True)
+        End Sub
+
+        Public Sub OnMouseMove(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements IShapeConstructor.OnMouseMove
+        End Sub
+
+        Public Sub OnMouseUp(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements IShapeConstructor.OnMouseUp
+        End Sub
+
+        Public Sub OnDblClick() Implements IShapeConstructor.OnDblClick
+            m_editor.FinishSketch()
+        End Sub
+
+        ''' <summary>The constructor shows no menu of its own.</summary>
+        Public Function OnContextMenu(ByVal X As Integer, ByVal Y As Integer) As Boolean Implements IShapeConstructor.OnContextMenu
+            Return False
+        End Function
+
+        Public Sub OnKeyDown(ByVal keyCode As Integer, ByVal Shift As Integer) Implements IShapeConstructor.OnKeyDown
+            If keyCode = System.Windows.Forms.Keys.Escape Then
+                m_editor.ClearSketch()
+            ElseIf keyCode = System.Windows.Forms.Keys.F2 Then
+                m_editor.FinishSketch()
+            End If
+        End Sub
+
+        Public Sub OnKeyUp(ByVal keyCode As Integer, ByVal Shift As Integer) Implements IShapeConstructor.OnKeyUp
+        End Sub
+
+        ''' <summary>The stand-in draws no sketch feedback.</summary>
+        Public Sub Refresh(ByVal hDC As Integer) Implements IShapeConstructor.Refresh
+        End Sub
+
+        ''' <summary>Adds the point to the sketch, as a copy when Clone is set.</summary>
+        Public Sub AddPoint(ByVal point As IPoint, ByVal Clone As Boolean, ByVal allowUndo As Boolean) Implements ISketchTool.AddPoint
+            If point Is Nothing Then Throw New ArgumentNullException("point")
+            Dim pAdd As IPoint = point
+            If Clone Then
+                If TypeOf point Is IClone Then
+                    pAdd = CType(CType(point, IClone).Clone(), IPoint)
+                Else
+                    pAdd = New ESRI.ArcGIS.Geometry.Point
+                    pAdd.X = point.X
+                    pAdd.Y = point.Y
+                End If
+            End If
+            Dim pOp As SketchOperation = Nothing
+            If allowUndo Then
+                pOp = New SketchOperation
+                pOp.MenuString = "Add Vertex"
+                pOp.Start(m_editor)
+            End If
+            m_editor.AddSketchPoint(pAdd)
+            If pOp IsNot Nothing Then pOp.Finish(Nothing)
+        End Sub
+
+        ''' <summary>The last vertex of the sketch.</summary>
+        Public ReadOnly Property Anchor() As IPoint Implements ISketchTool.Anchor
+            Get
+                Return m_editor.LastSketchPoint()
+            End Get
+        End Property
+
+        ''' <summary>The map point of the last click.</summary>
+        Public ReadOnly Property Location() As IPoint Implements ISketchTool.Location
+            Get
+                Return m_location
+            End Get
+        End Property
+
+        Public Property AngleConstraint() As Double Implements ISketchTool.AngleConstraint
+            Get
+                Return m_angleConstraint
+            End Get
+            Set(ByVal value As Double)
+                m_angleConstraint = value
+            End Set
+        End Property
+
+        Public Property Constraint() As esriSketchConstraint Implements ISketchTool.Constraint
+            Get
+                Return m_constraint
+            End Get
+            Set(ByVal value As esriSketchConstraint)
+                m_constraint = value
+            End Set
+        End Property
+
+        Public Property DistanceConstraint() As Double Implements ISketchTool.DistanceConstraint
+            Get
+                Return m_distanceConstraint
+            End Get
+            Set(ByVal value As Double)
+                m_distanceConstraint = value
+            End Set
+        End Property
+
+        Public Property IsStreaming() As Boolean Implements ISketchTool.IsStreaming
+            Get
+                Return m_streaming
+            End Get
+            Set(ByVal value As Boolean)
+                m_streaming = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' The editor's built-in Sketch tool (the CLSID src looks it up by). It works the editor's
+    ''' shape constructor: clicks add vertices (a click on a point layer places the point and
+    ''' finishes), a double click finishes the sketch, creating the feature in the current layer.
+    ''' </summary>
+    <System.Runtime.InteropServices.Guid("B479F48A-199D-11D1-9646-0000F8037368")> _
+    Public Class SketchTool
+        Implements ICommand, ITool, ISketchTool
+
+        Private m_editor As Editor
+
+        Private ReadOnly Property Constructor() As ShapeConstructor
+            Get
+                If m_editor Is Nothing Then Throw New InvalidOperationException("SketchTool: OnCreate has not found the editor.")
+                Return CType(m_editor.ShapeConstructor, ShapeConstructor)
+            End Get
+        End Property
+
+        ''' <summary>Finds the editor among the hook application's extensions.</summary>
+        Public Sub OnCreate(ByVal hook As Object) Implements ICommand.OnCreate
+            Dim pApp As IApplication = TryCast(hook, IApplication)
+            If pApp Is Nothing Then Return
+            Dim pUID As New UID
+            pUID.Value = Editor.ClassID
+            m_editor = TryCast(pApp.FindExtensionByCLSID(pUID), Editor)
+        End Sub
+
+        Public ReadOnly Property Bitmap() As Integer Implements ICommand.Bitmap
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public ReadOnly Property Caption() As String Implements ICommand.Caption
+            Get
+                Return "Sketch Tool"
+            End Get
+        End Property
+
+        Public ReadOnly Property Category() As String Implements ICommand.Category
+            Get
+                Return "Editor"
+            End Get
+        End Property
+
+        Public ReadOnly Property Checked() As Boolean Implements ICommand.Checked
+            Get
+                Return False
+            End Get
+        End Property
+
+        ''' <summary>Enabled while the editor is editing.</summary>
+        Public ReadOnly Property Enabled() As Boolean Implements ICommand.Enabled
+            Get
+                Return m_editor IsNot Nothing AndAlso m_editor.EditState = esriEditState.esriStateEditing
+            End Get
+        End Property
+
+        Public ReadOnly Property HelpContextID() As Integer Implements ICommand.HelpContextID
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public ReadOnly Property HelpFile() As String Implements ICommand.HelpFile
+            Get
+                Return ""
+            End Get
+        End Property
+
+        Public ReadOnly Property Message() As String Implements ICommand.Message
+            Get
+                Return "Sketch a new shape"
+            End Get
+        End Property
+
+        Public ReadOnly Property Name() As String Implements ICommand.Name
+            Get
+                Return "Editor_SketchTool"
+            End Get
+        End Property
+
+        Public ReadOnly Property Tooltip() As String Implements ICommand.Tooltip
+            Get
+                Return "Sketch Tool"
+            End Get
+        End Property
+
+        Public Sub OnClick() Implements ICommand.OnClick
+            Constructor.Activate()
+        End Sub
+
+        Public ReadOnly Property Cursor() As Integer Implements ITool.Cursor
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Public Function Deactivate() As Boolean Implements ITool.Deactivate
+            Constructor.Deactivate()
+            Return True
+        End Function
+
+        Public Function OnContextMenu(ByVal x As Integer, ByVal y As Integer) As Boolean Implements ITool.OnContextMenu
+            Return Constructor.OnContextMenu(x, y)
+        End Function
+
+        Public Sub OnDblClick() Implements ITool.OnDblClick
+            m_editor.FinishSketchCore(True)
+        End Sub
+
+        Public Sub OnKeyDown(ByVal keyCode As Integer, ByVal shift As Integer) Implements ITool.OnKeyDown
+            If keyCode = System.Windows.Forms.Keys.F2 Then
+                m_editor.FinishSketchCore(True)
+            Else
+                Constructor.OnKeyDown(keyCode, shift)
+            End If
+        End Sub
+
+        Public Sub OnKeyUp(ByVal keyCode As Integer, ByVal shift As Integer) Implements ITool.OnKeyUp
+            Constructor.OnKeyUp(keyCode, shift)
+        End Sub
+
+        Public Sub OnMouseDown(ByVal button As Integer, ByVal shift As Integer, ByVal x As Integer, ByVal y As Integer) Implements ITool.OnMouseDown
+            Constructor.OnMouseDown(button, shift, x, y)
+            If button = 1 AndAlso m_editor.GeometryType = esriGeometryType.esriGeometryPoint Then m_editor.FinishSketchCore(True)
+        End Sub
+
+        Public Sub OnMouseMove(ByVal button As Integer, ByVal shift As Integer, ByVal x As Integer, ByVal y As Integer) Implements ITool.OnMouseMove
+            Constructor.OnMouseMove(button, shift, x, y)
+        End Sub
+
+        Public Sub OnMouseUp(ByVal button As Integer, ByVal shift As Integer, ByVal x As Integer, ByVal y As Integer) Implements ITool.OnMouseUp
+            Constructor.OnMouseUp(button, shift, x, y)
+        End Sub
+
+        Public Sub Refresh(ByVal hdc As Integer) Implements ITool.Refresh
+            Constructor.Refresh(hdc)
+        End Sub
+
+        Public Sub AddPoint(ByVal point As IPoint, ByVal Clone As Boolean, ByVal allowUndo As Boolean) Implements ISketchTool.AddPoint
+            Constructor.AddPoint(point, Clone, allowUndo)
+        End Sub
+
+        Public ReadOnly Property Anchor() As IPoint Implements ISketchTool.Anchor
+            Get
+                Return Constructor.Anchor
+            End Get
+        End Property
+
+        Public ReadOnly Property Location() As IPoint Implements ISketchTool.Location
+            Get
+                Return Constructor.Location
+            End Get
+        End Property
+
+        Public Property AngleConstraint() As Double Implements ISketchTool.AngleConstraint
+            Get
+                Return Constructor.AngleConstraint
+            End Get
+            Set(ByVal value As Double)
+                Constructor.AngleConstraint = value
+            End Set
+        End Property
+
+        Public Property Constraint() As esriSketchConstraint Implements ISketchTool.Constraint
+            Get
+                Return Constructor.Constraint
+            End Get
+            Set(ByVal value As esriSketchConstraint)
+                Constructor.Constraint = value
+            End Set
+        End Property
+
+        Public Property DistanceConstraint() As Double Implements ISketchTool.DistanceConstraint
+            Get
+                Return Constructor.DistanceConstraint
+            End Get
+            Set(ByVal value As Double)
+                Constructor.DistanceConstraint = value
+            End Set
+        End Property
+
+        Public Property IsStreaming() As Boolean Implements ISketchTool.IsStreaming
+            Get
+                Return Constructor.IsStreaming
+            End Get
+            Set(ByVal value As Boolean)
+                Constructor.IsStreaming = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' An undoable change of the sketch: Start records the editor's sketch, Finish makes that
+    ''' record the newest step of the editor's undo, so UndoOperation puts the sketch back.
+    ''' </summary>
     Public Class SketchOperation
         Implements ISketchOperation
 
         Private m_menuString As String = ""
+        Private m_editor As Editor
+        Friend SavedParts As List(Of List(Of IPoint))
 
         Public Property MenuString() As String Implements ISketchOperation.MenuString
             Get
@@ -270,11 +1186,15 @@ Namespace ESRI.ArcGIS.Editor
         End Property
 
         Public Sub Start(ByVal editor As IEditor) Implements ISketchOperation.Start
-            Throw New NotImplementedException("SketchOperation.Start")
+            m_editor = TryCast(editor, Editor)
+            If m_editor Is Nothing Then Throw New ArgumentException("SketchOperation.Start: not the host's editor.", "editor")
+            SavedParts = m_editor.SketchSnapshot()
         End Sub
 
-        Public Sub Finish(ByVal invalEnv As ESRI.ArcGIS.Geometry.IEnvelope) Implements ISketchOperation.Finish
-            Throw New NotImplementedException("SketchOperation.Finish")
+        Public Sub Finish(ByVal invalEnv As IEnvelope) Implements ISketchOperation.Finish
+            If m_editor Is Nothing Then Throw New InvalidOperationException("SketchOperation.Finish: Start was not called.")
+            m_editor.AddSketchOperation(Me)
+            m_editor = Nothing
         End Sub
     End Class
 

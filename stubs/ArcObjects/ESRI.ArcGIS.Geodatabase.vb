@@ -533,7 +533,20 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ''' <summary>One field's description; every property can be set until the field is used.</summary>
     Public Class Field
-        Implements IField, IField2, IFieldEdit
+        Implements IField, IField2, IFieldEdit, IClone
+
+        ''' <summary>A new field with the same description.</summary>
+        Public Function Clone() As IClone Implements IClone.Clone
+            Return CopyOf(Me)
+        End Function
+
+        ''' <summary>True when other describes the same field (name ignoring case, type, length, nulls, default).</summary>
+        Public Function IsEqual(ByVal other As IClone) As Boolean Implements IClone.IsEqual
+            Dim p As IField = TryCast(other, IField)
+            If p Is Nothing Then Return False
+            Return String.Equals(p.Name, Name, StringComparison.OrdinalIgnoreCase) AndAlso p.Type = Type AndAlso p.Length = Length AndAlso
+                p.IsNullable = IsNullable AndAlso Object.Equals(p.DefaultValue, DefaultValue)
+        End Function
 
         Private m_sName As String = ""
         Private m_sAliasName As String
@@ -1221,7 +1234,40 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Sub
 
         Public Function GetObjectsRelatedToObjectSet(ByVal anObjectSet As ISet) As ISet Implements IRelationshipClass.GetObjectsRelatedToObjectSet
-            Throw New NotImplementedException("MemoryRelationshipClass.GetObjectsRelatedToObjectSet")
+            If anObjectSet Is Nothing Then Throw New ArgumentNullException("anObjectSet")
+            Dim pOut As New ESRI.ArcGIS.esriSystem.Set
+            Dim pKeys As New List(Of Object)
+            Dim bFromOrigin As Boolean = True
+            anObjectSet.Reset()
+            Dim o As Object = anObjectSet.Next()
+            Do Until o Is Nothing
+                Dim pRow As IRow = TryCast(o, IRow)
+                If pRow IsNot Nothing Then
+                    bFromOrigin = Not (pRow.Table Is DestinationClass AndAlso pRow.Table IsNot OriginClass)
+                    Dim i As Integer = pRow.Fields.FindField(If(bFromOrigin, OriginForeignKey, DestinationForeignKey))
+                    If i < 0 Then Throw New ArgumentException("MemoryRelationshipClass: the object has no key field.")
+                    If Not ValueOrder.IsNull(pRow.Value(i)) Then pKeys.Add(pRow.Value(i))
+                End If
+                o = anObjectSet.Next()
+            Loop
+            anObjectSet.Reset()
+            Dim pOther As ITable = TryCast(If(bFromOrigin, DestinationClass, OriginClass), ITable)
+            If pOther Is Nothing OrElse pKeys.Count = 0 Then Return pOut
+            Dim iKey As Integer = pOther.FindField(If(bFromOrigin, DestinationForeignKey, OriginForeignKey))
+            If iKey < 0 Then Throw New ArgumentException("MemoryRelationshipClass: the related class has no key field.")
+            Dim pCursor As ICursor = pOther.Search(Nothing, False)
+            Dim pRelated As IRow = pCursor.NextRow()
+            Do Until pRelated Is Nothing
+                For Each k As Object In pKeys
+                    If ValueOrder.Compare(k, pRelated.Value(iKey), False) = 0 Then
+                        pOut.Add(pRelated)
+                        Exit For
+                    End If
+                Next
+                pRelated = pCursor.NextRow()
+            Loop
+            pOut.Reset()
+            Return pOut
         End Function
     End Class
 
@@ -1282,6 +1328,9 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Enum esriSpatialRelEnum
         esriSpatialRelIntersects = 0
+        esriSpatialRelEnvelopeIntersects = 1
+        esriSpatialRelContains = 2
+        esriSpatialRelWithin = 3
     End Enum
 
     Public Enum esriSplitPolicyType

@@ -121,8 +121,14 @@ Namespace ESRI.ArcGIS.NetworkAnalysis
             End Set
         End Property
 
+        ''' <summary>Draws the flag's point with the symbol given (its own when none is given) on the
+        ''' display; a flag without a point, or no display, draws nothing.</summary>
         Public Sub Draw(ByVal drawPhase As ESRI.ArcGIS.esriSystem.esriDrawPhase, ByVal Display As ESRI.ArcGIS.Display.IDisplay, ByVal symbol As ESRI.ArcGIS.Display.ISymbol, ByVal symbolInstalled As Boolean, ByVal Geometry As ESRI.ArcGIS.Geometry.IGeometry, ByVal drawStyle As ESRI.ArcGIS.Geodatabase.esriDrawStyle) Implements ESRI.ArcGIS.Geodatabase.IFeatureDraw.Draw
-            Throw New NotImplementedException("EdgeFlagDisplay.Draw")
+            Dim pGeometry As ESRI.ArcGIS.Geometry.IGeometry = If(Geometry, m_geometry)
+            Dim pSymbol As ESRI.ArcGIS.Display.ISymbol = If(symbol, m_symbol)
+            If Display Is Nothing OrElse pGeometry Is Nothing Then Return
+            If pSymbol IsNot Nothing AndAlso Not symbolInstalled Then Display.SetSymbol(pSymbol)
+            Display.DrawPoint(pGeometry)
         End Sub
     End Class
 
@@ -165,8 +171,25 @@ Namespace ESRI.ArcGIS.NetworkAnalysis
             End Set
         End Property
 
+        ''' <summary>
+        ''' The edge of the network nearest the location within the snap tolerance (map units): its
+        ''' EID, the nearest point on it (with its M) and the fraction of the edge's length before that
+        ''' point (0 to 1). With no edge that near, the EID is 0 and the point Nothing.
+        ''' </summary>
         Public Sub GetNearestEdge(ByVal location As ESRI.ArcGIS.Geometry.IPoint, ByRef nearestEdge As Integer, ByRef edgeLocation As ESRI.ArcGIS.Geometry.IPoint, ByRef percentAlong As Double) Implements IPointToEID.GetNearestEdge
-            Throw New NotImplementedException("PointToEID.GetNearestEdge")
+            If location Is Nothing Then Throw New ArgumentNullException("location")
+            Dim pNet As ESRI.ArcGIS.Geodatabase.GeometricNetwork = TryCast(m_geometricNetwork, ESRI.ArcGIS.Geodatabase.GeometricNetwork)
+            If pNet Is Nothing Then Throw New InvalidOperationException("PointToEID.GeometricNetwork is not set to a geometric network.")
+            Dim pNearest As ESRI.ArcGIS.Geodatabase.NetVertex
+            Dim dRatio As Double
+            nearestEdge = pNet.NearestEdge(location.X, location.Y, m_snapTolerance, pNearest, dRatio)
+            If nearestEdge = 0 Then
+                edgeLocation = Nothing
+                percentAlong = 0
+            Else
+                edgeLocation = ESRI.ArcGIS.Geodatabase.NetworkGeometry.MakePoint(pNearest, location.SpatialReference)
+                percentAlong = dRatio
+            End If
         End Sub
     End Class
 

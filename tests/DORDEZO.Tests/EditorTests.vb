@@ -1,0 +1,150 @@
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Editor
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>
+''' The editor session as the add-in meets it: a workspace with event classes made by
+''' CreateEventObjects (HEMPointEvents, HEMAreaEvents, NHDWaterbody, NHDFlowline,
+''' HYDRO_NET_Junctions), an ArcMap showing them, the add-in's editor extension clsEditEvents
+''' registered in EditorExtensions, and the Editor that creates and starts it.
+''' </summary>
+Public Class EditorTests
+    Implements IDisposable
+
+    Private ReadOnly m_sRegKey As String = "HKEY_CLASSES_ROOT\CLSID\{" & GetType(clsEditEvents).GUID.ToString() & "}"
+    Private ReadOnly m_pWS As IWorkspace
+    Private ReadOnly m_pApp As ESRI.ArcGIS.ArcMap.Application
+    Private ReadOnly m_pEditor As Editor
+
+    Public Sub New()
+        ToggleSrcFtrAutoStart = False
+        MetadataAutoStart = False
+        ImportQCIsOn = False
+        PreviousTarget = ""
+        mUCEditTask = New ucEditTask
+        mUCEditTarget = New ucEditTarget
+        m_pWS = NewWorkspace()
+        Dim pSetupApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap()
+        For Each sClass As String In New String() {"HEMPointEvents:POINT", "HEMAreaEvents:AREA", "NHDWaterbody:AREA", "NHDFlowline:LINE", "HYDRO_NET_Junctions:POINT"}
+            Dim s() As String = sClass.Split(":"c)
+            Assert.NotNull(CreateEventObjects(pSetupApp, m_pWS, s(0), s(1), False, False, New ProjectedCoordinateSystem))
+        Next
+        m_pApp = NewArcMap(m_pWS)
+        clsEditEvents.Reg(m_sRegKey)
+        m_pEditor = New Editor(m_pApp)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If m_pEditor.EditState = esriEditState.esriStateEditing Then m_pEditor.StopEditing(False)
+        m_pEditor.Shutdown()
+        clsEditEvents.Unreg(m_sRegKey)
+        mUCEditTask.Dispose()
+        mUCEditTarget.Dispose()
+        mUCEditTask = Nothing
+        mUCEditTarget = Nothing
+    End Sub
+
+    Private Function Layer(ByVal sName As String) As IFeatureLayer
+        Dim pEnum As IEnumLayer = CType(m_pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.Layers(Nothing, True)
+        pEnum.Reset()
+        Dim pLayer As ILayer = pEnum.Next()
+        Do Until pLayer Is Nothing OrElse pLayer.Name = sName
+            pLayer = pEnum.Next()
+        Loop
+        Return CType(pLayer, IFeatureLayer)
+    End Function
+
+    ' The combos are Friend controls of the user controls; the tests reach them by name.
+    Private Shared Function TaskCombo() As System.Windows.Forms.ComboBox
+        Return CType(mUCEditTask.Controls("cboEditTask"), System.Windows.Forms.ComboBox)
+    End Function
+
+    Private Shared Function TargetCombo() As System.Windows.Forms.ComboBox
+        Return CType(mUCEditTarget.Controls("cboEditTarget"), System.Windows.Forms.ComboBox)
+    End Function
+
+    Private Shared Function Items(ByVal cbo As System.Windows.Forms.ComboBox) As String()
+        Dim l As New List(Of String)
+        For Each o As Object In cbo.Items
+            l.Add(CStr(o))
+        Next
+        Return l.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub StartEditing_EditorExtensionFillsTheTaskAndTargetCombos()
+        m_pEditor.StartEditing(m_pWS)
+
+        Assert.Equal(15, TaskCombo().Items.Count)
+        Assert.Equal("Create Point Event", TaskCombo().SelectedItem)
+        ' Point classes with Permanent_Identifier that are not NHD layers, in map order (the layer
+        ' added last is on top); the first is selected.
+        Assert.Equal(New String() {"HYDRO_NET_Junctions", "HEMPointEvents"}, Items(TargetCombo()))
+        Assert.Equal("HYDRO_NET_Junctions", TargetCombo().SelectedItem)
+        Assert.Same(m_pWS, EditWorkspace)
+        Assert.Same(m_pApp, GetHEMApp)
+    End Sub
+
+    <Fact>
+    Public Sub ProcessNewAreaEvent_ItsEditOperationIsUndoneByUndoOperation()
+        m_pEditor.StartEditing(m_pWS)
+        TaskCombo().SelectedItem = "Create Area Event - Partial Waterbody"
+        AllowNullBlankReach = False
+        ValidateAreaEvents = False
+        CalcSrcFeatID = False
+        MetadataSessionON = False
+        m_Candidate = New clsCandidate
+        m_Candidate.Route = "01020003000123"
+        Dim pAreas As IFeatureClass = Layer("HEMAreaEvents").FeatureClass
+
+        ' The built-in Sketch tool draws the area in the target layer; clsEditEvents keeps the new
+        ' feature from OnCreateFeature.
+        CType(m_pEditor, IEditLayers).SetCurrentLayer(Layer("HEMAreaEvents"), 0)
+        Dim pSketch As New SketchTool
+        pSketch.OnCreate(m_pApp)
+        pSketch.OnClick()
+        pSketch.OnMouseDown(1, 0, 0, 0)
+        pSketch.OnMouseDown(1, 0, 10, 0)
+        pSketch.OnMouseDown(1, 0, 10, 10)
+        Assert.Equal(10.0, pSketch.Location.X)
+        Assert.Equal(10.0, pSketch.Location.Y)
+        pSketch.OnDblClick()
+        Dim pFeat As IFeature = CType(NewHEMFeat, IFeature)
+        Assert.Equal(50.0, CType(pFeat.Shape, IArea).Area)
+
+        ' The workspace has no NHDReachCode_ComID table; the routine's messages are answered.
+        Using d As New DialogAnswerer
+            ProcessNewAreaEvent(pFeat, m_pEditor)
+        End Using
+        Dim iReach As Integer = pAreas.FindField("ReachCode")
+        Assert.Equal("01020003000123", pAreas.GetFeature(pFeat.OID).Value(iReach))
+
+        m_pEditor.UndoOperation()
+        Assert.True(IsDBNull(pAreas.GetFeature(pFeat.OID).Value(iReach)))
+        m_pEditor.UndoOperation()
+        Assert.Equal(0, pAreas.FeatureCount(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub SnapEnvironment_SetsFlowlineAndJunctionHitTypesAndA25PixelTolerance()
+        Dim pCmd As New clsToolSnapEnvironment
+        pCmd.OnCreate(m_pApp)
+        Assert.False(pCmd.Enabled)
+        m_pEditor.StartEditing(m_pWS)
+        Assert.True(pCmd.Enabled)
+
+        pCmd.OnClick()
+
+        Dim pEnv As ISnapEnvironment = m_pEditor
+        Dim dHits As New Dictionary(Of String, esriGeometryHitPartType)
+        For i As Integer = 0 To pEnv.SnapAgentCount - 1
+            dHits.Add(pEnv.SnapAgent(i).Name, CType(pEnv.SnapAgent(i), IFeatureSnapAgent).HitType)
+        Next
+        Assert.Equal(esriGeometryHitPartType.esriGeometryPartBoundary, dHits("NHDFlowline"))
+        Assert.Equal(esriGeometryHitPartType.esriGeometryPartVertex, dHits("HYDRO_NET_Junctions"))
+        Assert.Equal(esriGeometryHitPartType.esriGeometryPartNone, dHits("HEMPointEvents"))
+        Assert.Equal(25.0, pEnv.SnapTolerance)
+    End Sub
+
+End Class
