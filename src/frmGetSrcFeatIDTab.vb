@@ -63,12 +63,12 @@ Public Class frmGetSrcFeatIDTab
     End Sub
 
     ''' <summary>
-    ''' An existing dBASE table fills the field list with its field names.
+    ''' A dBASE table that opens fills the field list with its field names.
     ''' </summary>
     Private Sub txtDBFFile_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDBFFile.TextChanged
         cboDBFField.Items.Clear()
         Dim sPath As String = Trim(txtDBFFile.Text)
-        If sPath = "" OrElse Not File.Exists(sPath) Then Exit Sub
+        If Not UCase(sPath).EndsWith(".DBF") Then Exit Sub
         Try
             Dim pTable As ITable = OpenDBF(sPath)
             If pTable Is Nothing Then Exit Sub
@@ -87,6 +87,7 @@ Public Class frmGetSrcFeatIDTab
     ''' </summary>
     Private Function OpenDBF(ByVal sPath As String) As ITable
         Try
+            If Not Directory.Exists(Path.GetDirectoryName(sPath)) Then Return Nothing
             Dim pFact As IWorkspaceFactory = New ShapefileWorkspaceFactory
             Dim pProps As IPropertySet = New PropertySet
             pProps.SetProperty("DATABASE", Path.GetDirectoryName(sPath))
@@ -119,7 +120,7 @@ Public Class frmGetSrcFeatIDTab
                 SetSource("TEXT", Path.GetDirectoryName(sPath), Path.GetFileName(sPath), "")
             ElseIf tabSource.SelectedTab Is tabDBF Then
                 sPath = Trim(txtDBFFile.Text)
-                If sPath = "" OrElse Not File.Exists(sPath) Then
+                If sPath = "" OrElse OpenDBF(sPath) Is Nothing Then
                     MsgBox("Choose the dBASE table that holds the Source_FeatureIDs.", MsgBoxStyle.Information, "HEM: Source_FeatureID")
                     Exit Sub
                 End If

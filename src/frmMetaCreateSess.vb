@@ -34,6 +34,8 @@ Public Class frmMetaCreateSess
     Private m_sType As String = ""
     Private m_lOID As Long = 0
     Private m_sMetaProcID As String = ""
+    ' Set once the record is stored, so that closing the form later keeps its citations.
+    Private m_bSaved As Boolean = False
 
     Public Property NewMetaProcID() As String
         Get
@@ -182,7 +184,9 @@ Public Class frmMetaCreateSess
     End Sub
     'deal with reshow of form fix to dialog issue
     Private Sub frmMetaCreateSess_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        ' CallingForm must be set before this form closes, or this line throws.
+        ' CallingForm must be set before this form closes. It is shown again only while it is
+        ' hidden (after a save it is already back on screen).
+        If CallingForm.IsDisposed OrElse CallingForm.Visible Then Exit Sub
         CallingForm.Show(New clsModelessDialog(Application.hWnd))
     End Sub
     'cancel form
@@ -291,6 +295,7 @@ Public Class frmMetaCreateSess
                 pMetaRow.Store()
                 'close edit operation
                 Editor.StopOperation("Create Metadata")
+                m_bSaved = True
                 'get sMetaProcID for source citation
                 sSrcCiteID = aMeta(2)
                 'update source citation with new DuuID value
@@ -333,7 +338,7 @@ Public Class frmMetaCreateSess
     'remove the unsaved source citations when closing
     Private Sub frmMetaCreateSess_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         'remove the source citation set
-        If Type = ("CREATE") Then RemoveSrcCite(NewDuuID)
+        If Type = ("CREATE") And Not m_bSaved Then RemoveSrcCite(NewDuuID)
 
     End Sub
     'load form and tooltips

@@ -65,17 +65,7 @@ Public Class frmMetaSelSess
                 Return False
             End If
 
-            MetadataTab = GetTableByName2(c_sMetadata, m_pEditWorkspace, "", False)
-            Feat2MetaTab = GetTableByName2(c_sFeat2Meta, m_pEditWorkspace, "", False)
-            SrcCiteTab = GetTableByName2(c_sSrcCite, m_pEditWorkspace, "", False)
-            If MetadataTab Is Nothing Or Feat2MetaTab Is Nothing Or SrcCiteTab Is Nothing Then
-                MsgBox("Could not find the HEM metadata tables (HEMMetadata, HEMFeatureToMetadata, " & _
-                       "HEMSourceCitation) in the edit workspace.", MsgBoxStyle.Information, "HEM: Metadata")
-                Return False
-            End If
-            ' The counter table is loaded here so that GetNextID has its counter when records are
-            ' created and metadata is assigned.
-            If GetMetadataIDTable(m_pEditWorkspace) Is Nothing Then Return False
+            If Not LoadSessionTables() Then Return False
 
             pCursor = MetadataTab.Search(Nothing, False)
             pRow = pCursor.NextRow
@@ -96,6 +86,23 @@ Public Class frmMetaSelSess
             pCursor = Nothing
             pRow = Nothing
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Sets the module tables MetadataTab, Feat2MetaTab and SrcCiteTab to those of the edit
+    ''' workspace and loads the ID table, so that GetNextID has its counter when records are created
+    ''' and metadata is assigned. False (with a message) when one is missing.
+    ''' </summary>
+    Private Function LoadSessionTables() As Boolean
+        MetadataTab = GetTableByName2(c_sMetadata, m_pEditWorkspace, "", False)
+        Feat2MetaTab = GetTableByName2(c_sFeat2Meta, m_pEditWorkspace, "", False)
+        SrcCiteTab = GetTableByName2(c_sSrcCite, m_pEditWorkspace, "", False)
+        If MetadataTab Is Nothing Or Feat2MetaTab Is Nothing Or SrcCiteTab Is Nothing Then
+            MsgBox("Could not find the HEM metadata tables (HEMMetadata, HEMFeatureToMetadata, " & _
+                   "HEMSourceCitation) in the edit workspace.", MsgBoxStyle.Information, "HEM: Metadata")
+            Return False
+        End If
+        Return Not GetMetadataIDTable(m_pEditWorkspace) Is Nothing
     End Function
 
     ''' <summary>
@@ -130,16 +137,17 @@ Public Class frmMetaSelSess
     End Function
 
     ''' <summary>
-    ''' Uses the selected records for the session: both ID lists are refilled together, in grid
-    ''' order, and MetadataSessRow is the first selected record.
+    ''' Uses the selected records for the session: the module tables are those of the edit
+    ''' workspace again (a metadata report may have swapped them), both ID lists are refilled
+    ''' together, in grid order, and MetadataSessRow is the first selected record.
     ''' </summary>
     Private Sub cmdSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSelect.Click
         Try
-            If MetadataTab Is Nothing Then Exit Sub
             If dgMetaSess.SelectedRows.Count = 0 Then
                 MsgBox("Must select at least one metadata record for the session.", MsgBoxStyle.Information, "HEM: Metadata")
                 Exit Sub
             End If
+            If Not LoadSessionTables() Then Exit Sub
 
             Dim pRows As New List(Of DataGridViewRow)
             For Each pGridRow As DataGridViewRow In dgMetaSess.SelectedRows

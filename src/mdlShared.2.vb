@@ -49,7 +49,7 @@ Partial Module mdlShared
 			'----------------------------------------------------
 
 			'Check certain fields to determine whether to get a new ComID
-			If pRow.Fields.FindField("COMID") > -1 Then _
+			If pRow.Fields.FindField("COMID") > -1 AndAlso Not IsDBNull(pRow.Value(pRow.Fields.FindField("COMID"))) Then _
 					lComID = CLng(pRow.Value(pRow.Fields.FindField("COMID")))
 			If lComID = 0 Or bForceID Then
 				'This is a new feature -- grab a new ComID and stamp the feature with it

@@ -47,6 +47,8 @@ Public Class ucEditTarget
             CurrTargetShapeType = pFLayer.FeatureClass.ShapeType
             Dim pEditLayers As IEditLayers = pEditor
             pEditLayers.SetCurrentLayer(pFLayer, 0)
+            ' The choice is made: the host takes the focus back.
+            If Not m_pCompletionNotify Is Nothing Then m_pCompletionNotify.SetComplete()
         Catch ex As COMException
             showErrorMessage(True, ex, "COM Error.")
         Catch ex As Exception

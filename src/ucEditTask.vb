@@ -44,20 +44,22 @@ Public Class ucEditTask
     End Function
 
     ''' <summary>
-    ''' A new task starts without a chosen event: the tools that need one (Enabled of the sketch
-    ''' tool, the area and split routines) wait for the selection tool to set SelEventComplete and
-    ''' m_CandidateEvtSelect again. The target list is reloaded with the layers the task writes to.
+    ''' A new task starts with its event not yet chosen: the sketch tool's Enabled waits until a
+    ''' selection for this task sets SelEventComplete again. m_CandidateEvtSelect is left alone,
+    ''' since the sync form sets it before it switches the task. The target list is reloaded with
+    ''' the layers the task writes to.
     ''' </summary>
     Private Sub cboEditTask_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboEditTask.SelectedIndexChanged
         Try
             If cboEditTask.SelectedIndex < 0 Then Exit Sub
             SelEventComplete = False
-            m_CandidateEvtSelect = Nothing
 
             ' The target combo exists once the toolbar has built its control.
             If Not mUCEditTarget Is Nothing Then
                 LoadEditTargets(TargetTypeOfTask(CStr(cboEditTask.SelectedItem)))
             End If
+            ' The choice is made: the host takes the focus back.
+            If Not m_pCompletionNotify Is Nothing Then m_pCompletionNotify.SetComplete()
         Catch ex As COMException
             showErrorMessage(True, ex, "COM Error.")
         Catch ex As Exception

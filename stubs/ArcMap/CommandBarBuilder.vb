@@ -55,6 +55,11 @@ End Class
 ''' <summary>Handed to an IToolControl when its control gets the focus.</summary>
 Friend Class CompletionNotify
     Implements ICompletionNotify
+
+    ''' <summary>The control's input is complete: the focus goes back to the map.</summary>
+    Public Sub SetComplete() Implements ICompletionNotify.SetComplete
+        If Form.ActiveForm IsNot Nothing Then Form.ActiveForm.ActiveControl = Nothing
+    End Sub
 End Class
 
 ''' <summary>

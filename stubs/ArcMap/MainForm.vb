@@ -46,9 +46,15 @@ Public Class MainForm
         Me.Controls.Add(split)
         AddHandler Me.Load, Sub(s, e) split.SplitterDistance = 220
 
-        Dim toolbars As New ToolStripPanel
-        toolbars.Dock = DockStyle.Top
-        Me.Controls.Add(toolbars)
+        ' Toolbars registered as command bars, each on its own rows (items wrap to the width).
+        m_bars = m_builder.BuildToolbars(If(catalog, "GxCommandBars", "MxCommandBars"))
+        For i As Integer = m_bars.Count - 1 To 0 Step -1
+            Dim strip As ToolStrip = CType(m_bars(i).View, ToolStrip)
+            strip.Dock = DockStyle.Top
+            strip.LayoutStyle = ToolStripLayoutStyle.Flow
+            strip.GripStyle = ToolStripGripStyle.Hidden
+            Me.Controls.Add(strip)
+        Next
 
         Dim menu As New MenuStrip
         menu.Dock = DockStyle.Top
@@ -69,14 +75,8 @@ Public Class MainForm
         menu.Items.Add(CType(cmds.View, ToolStripItem))
         If m_editor IsNot Nothing Then menu.Items.Add(EditorMenu())
 
-        ' Toolbars registered as command bars, each on its own row.
-        m_bars = m_builder.BuildToolbars(If(catalog, "GxCommandBars", "MxCommandBars"))
-        For i As Integer = m_bars.Count - 1 To 0 Step -1
-            toolbars.Join(CType(m_bars(i).View, ToolStrip), 0, 0)
-        Next
-
         If catalog Then
-            ' The catalog tree: the opened workspace, selected.
+            ' The catalog tree: the opened workspace, selected; its contents beside it.
             Dim tree As New ListBox
             tree.Dock = DockStyle.Fill
             tree.Items.Add(workspace.PathName)
@@ -84,7 +84,19 @@ Public Class MainForm
             split.Panel1.Controls.Add(tree)
             Dim contents As New ListBox
             contents.Dock = DockStyle.Fill
-            For Each dt As esriDatasetType In New esriDatasetType() {esriDatasetType.esriDTFeatureDataset, esriDatasetType.esriDTFeatureClass, esriDatasetType.esriDTTable}
+            Dim pNames As IEnumDatasetName = workspace.DatasetNames(esriDatasetType.esriDTFeatureDataset)
+            Dim pName As IDatasetName = pNames.Next()
+            Do While pName IsNot Nothing
+                contents.Items.Add(pName.Name)
+                Dim pSubsets As IEnumDatasetName = pName.SubsetNames
+                Dim pSubset As IDatasetName = pSubsets.Next()
+                Do While pSubset IsNot Nothing
+                    contents.Items.Add("    " & pSubset.Name)
+                    pSubset = pSubsets.Next()
+                Loop
+                pName = pNames.Next()
+            Loop
+            For Each dt As esriDatasetType In New esriDatasetType() {esriDatasetType.esriDTFeatureClass, esriDatasetType.esriDTTable}
                 Dim pEnum As IEnumDataset = workspace.Datasets(dt)
                 Dim pDataset As IDataset = pEnum.Next()
                 Do While pDataset IsNot Nothing

@@ -131,11 +131,15 @@ Namespace ESRI.ArcGIS.Carto
     Public Class FeatureLayer
         Implements ILayer, IFeatureLayer, IFeatureLayer2, IGeoFeatureLayer, ILayerFields, IFeatureSelection, ITableSelection, IDataset, IGeoDataset
 
-        Private ReadOnly m_selected As New List(Of Integer)
+        Private ReadOnly m_selection As OidSelection
         Private m_name As String
 
         ''' <summary>Raised by SelectionChanged (the host redraws the selection then).</summary>
         Public Event SelectionHasChanged As EventHandler
+
+        Public Sub New()
+            m_selection = New OidSelection(Function() CType(ClassOrFail, ITable))
+        End Sub
 
         ''' <summary>The layer's name; the feature class's name until one is given.</summary>
         Public Property Name() As String Implements ILayer.Name
@@ -176,44 +180,30 @@ Namespace ESRI.ArcGIS.Carto
 #Region "Selection"
         ''' <summary>The selected object ids (a copy).</summary>
         Friend Function SelectedIDs() As List(Of Integer)
-            Return New List(Of Integer)(m_selected)
+            Return New List(Of Integer)(m_selection.IDs)
         End Function
 
         ''' <summary>The layer's selection, live: it follows later changes of the selection.
         ''' Setting it selects the rows of the given set.</summary>
         Public Property SelectionSet() As ISelectionSet Implements IFeatureSelection.SelectionSet, ITableSelection.SelectionSet
             Get
-                Return New LayerSelectionSet(Me)
+                Return New SelectionSetView(m_selection)
             End Get
             Set(ByVal value As ISelectionSet)
-                Dim lIDs As New List(Of Integer)
-                If value IsNot Nothing Then
-                    Dim pCursor As ICursor = Nothing
-                    value.Search(Nothing, False, pCursor)
-                    If pCursor IsNot Nothing Then
-                        Dim pRow As IRow = pCursor.NextRow()
-                        Do Until pRow Is Nothing
-                            If Not lIDs.Contains(pRow.OID) Then lIDs.Add(pRow.OID)
-                            pRow = pCursor.NextRow()
-                        Loop
-                    End If
-                End If
-                m_selected.Clear()
-                m_selected.AddRange(lIDs)
+                m_selection.SetFrom(value)
             End Set
         End Property
 
         Public Sub Add(ByVal Feature As IFeature) Implements IFeatureSelection.Add
-            AddRow(Feature)
+            m_selection.Add(Feature)
         End Sub
 
         Public Sub AddRow(ByVal Row As IRow) Implements ITableSelection.AddRow
-            If Row Is Nothing Then Throw New ArgumentNullException("Row")
-            If Not m_selected.Contains(Row.OID) Then m_selected.Add(Row.OID)
+            m_selection.Add(Row)
         End Sub
 
         Public Sub Clear() Implements IFeatureSelection.Clear, ITableSelection.Clear
-            m_selected.Clear()
+            m_selection.IDs.Clear()
         End Sub
 
         ''' <summary>Selects the features the filter finds (only the first with justOne), combined with
@@ -227,19 +217,7 @@ Namespace ESRI.ArcGIS.Carto
                 If justOne Then Exit Do
                 pFeature = pCursor.NextFeature()
             Loop
-            Select Case Method
-                Case esriSelectionResultEnum.esriSelectionResultNew
-                    m_selected.Clear()
-                    m_selected.AddRange(lFound)
-                Case esriSelectionResultEnum.esriSelectionResultAdd
-                    For Each lID As Integer In lFound
-                        If Not m_selected.Contains(lID) Then m_selected.Add(lID)
-                    Next
-                Case esriSelectionResultEnum.esriSelectionResultAnd
-                    m_selected.RemoveAll(Function(lID) Not lFound.Contains(lID))
-                Case Else
-                    Throw New ArgumentOutOfRangeException("Method")
-            End Select
+            m_selection.Combine(lFound, Method)
         End Sub
 
         Public Sub SelectionChanged() Implements IFeatureSelection.SelectionChanged, ITableSelection.SelectionChanged
@@ -290,27 +268,84 @@ Namespace ESRI.ArcGIS.Carto
 #End Region
     End Class
 
-    ''' <summary>A feature layer's selection seen as a selection set (live: reads the layer's ids).</summary>
-    Friend Class LayerSelectionSet
+    ''' <summary>The selection of a layer or standalone table: selected object ids in the order they
+    ''' were selected, over the table that the getter gives.</summary>
+    Friend Class OidSelection
+        Friend ReadOnly IDs As New List(Of Integer)
+        Private ReadOnly m_table As Func(Of ITable)
+
+        Friend Sub New(ByVal table As Func(Of ITable))
+            m_table = table
+        End Sub
+
+        Friend ReadOnly Property Table() As ITable
+            Get
+                Return m_table()
+            End Get
+        End Property
+
+        Friend Sub Add(ByVal Row As IRow)
+            If Row Is Nothing Then Throw New ArgumentNullException("Row")
+            If Not IDs.Contains(Row.OID) Then IDs.Add(Row.OID)
+        End Sub
+
+        ''' <summary>Selects the rows of the given set (none for Nothing).</summary>
+        Friend Sub SetFrom(ByVal value As ISelectionSet)
+            Dim lIDs As New List(Of Integer)
+            If value IsNot Nothing Then
+                Dim pCursor As ICursor = Nothing
+                value.Search(Nothing, False, pCursor)
+                If pCursor IsNot Nothing Then
+                    Dim pRow As IRow = pCursor.NextRow()
+                    Do Until pRow Is Nothing
+                        If Not lIDs.Contains(pRow.OID) Then lIDs.Add(pRow.OID)
+                        pRow = pCursor.NextRow()
+                    Loop
+                End If
+            End If
+            IDs.Clear()
+            IDs.AddRange(lIDs)
+        End Sub
+
+        ''' <summary>New replaces the selection with the ids found, Add adds them, And keeps the common ones.</summary>
+        Friend Sub Combine(ByVal lFound As List(Of Integer), ByVal Method As esriSelectionResultEnum)
+            Select Case Method
+                Case esriSelectionResultEnum.esriSelectionResultNew
+                    IDs.Clear()
+                    IDs.AddRange(lFound)
+                Case esriSelectionResultEnum.esriSelectionResultAdd
+                    For Each lID As Integer In lFound
+                        If Not IDs.Contains(lID) Then IDs.Add(lID)
+                    Next
+                Case esriSelectionResultEnum.esriSelectionResultAnd
+                    IDs.RemoveAll(Function(lID) Not lFound.Contains(lID))
+                Case Else
+                    Throw New ArgumentOutOfRangeException("Method")
+            End Select
+        End Sub
+    End Class
+
+    ''' <summary>A layer's or table's selection seen as a selection set (live: reads the current ids).</summary>
+    Friend Class SelectionSetView
         Implements ISelectionSet
 
-        Private ReadOnly m_layer As FeatureLayer
+        Private ReadOnly m_selection As OidSelection
 
-        Friend Sub New(ByVal layer As FeatureLayer)
-            m_layer = layer
+        Friend Sub New(ByVal selection As OidSelection)
+            m_selection = selection
         End Sub
 
         Public ReadOnly Property Count() As Integer Implements ISelectionSet.Count
             Get
-                Return m_layer.SelectedIDs().Count
+                Return m_selection.IDs.Count
             End Get
         End Property
 
         ''' <summary>The selected rows the filter finds, in the order the table gives them.</summary>
         Public Sub Search(ByVal QueryFilter As IQueryFilter, ByVal Recycling As Boolean, ByRef Cursor As ICursor) Implements ISelectionSet.Search
-            Dim lIDs As List(Of Integer) = m_layer.SelectedIDs()
+            Dim lIDs As New List(Of Integer)(m_selection.IDs)
             Dim lRows As New List(Of IRow)
-            Dim pTable As ITable = CType(m_layer.FeatureClass, ITable)
+            Dim pTable As ITable = m_selection.Table
             If lIDs.Count > 0 Then
                 Dim pSource As ICursor = pTable.Search(QueryFilter, False)
                 Dim pRow As IRow = pSource.NextRow()
@@ -402,11 +437,40 @@ Namespace ESRI.ArcGIS.Carto
         End Property
     End Class
 
-    ''' <summary>A table shown in the map's table list.</summary>
+    ''' <summary>A table shown in the map's table list, with its selection.</summary>
     Public Class StandaloneTable
-        Implements IStandaloneTable
+        Implements IStandaloneTable, ITableSelection
+
+        Private ReadOnly m_selection As OidSelection
+
+        ''' <summary>Raised by SelectionChanged.</summary>
+        Public Event SelectionHasChanged As EventHandler
+
+        Public Sub New()
+            m_selection = New OidSelection(Function() Me.Table)
+        End Sub
+
         Public Property Name() As String Implements IStandaloneTable.Name
         Public Property Table() As ITable Implements IStandaloneTable.Table
+
+        ''' <summary>The table's selection, live. Setting it selects the rows of the given set.</summary>
+        Public Property SelectionSet() As ISelectionSet Implements ITableSelection.SelectionSet
+            Get
+                Return New SelectionSetView(m_selection)
+            End Get
+            Set(ByVal value As ISelectionSet)
+                m_selection.SetFrom(value)
+            End Set
+        End Property
+        Public Sub AddRow(ByVal Row As IRow) Implements ITableSelection.AddRow
+            m_selection.Add(Row)
+        End Sub
+        Public Sub Clear() Implements ITableSelection.Clear
+            m_selection.IDs.Clear()
+        End Sub
+        Public Sub SelectionChanged() Implements ITableSelection.SelectionChanged
+            RaiseEvent SelectionHasChanged(Me, EventArgs.Empty)
+        End Sub
     End Class
 
     ''' <summary>Enumerates a fixed list of layers.</summary>

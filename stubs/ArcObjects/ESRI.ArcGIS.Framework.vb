@@ -67,9 +67,25 @@ Namespace ESRI.ArcGIS.Framework
         Private ReadOnly m_extensions As New List(Of KeyValuePair(Of String(), Object))
         Private m_currentTool As ICommandItem
 
-        ''' <summary>The handle of the window that plays the application's main window; 0 when there is none
-        ''' (the start program sets it to its main form's handle).</summary>
+        ''' <summary>The handle of the window that plays the application's main window (the start
+        ''' program sets it to its main form's handle). Until one is set, the application makes its
+        ''' own main window, never shown, so that forms can be owned by it.</summary>
         Public Property MainWindowHandle() As Integer
+            Get
+                If m_mainWindowHandle = 0 Then
+                    m_mainWindow = New Form
+                    m_mainWindow.ShowInTaskbar = False
+                    m_mainWindow.Text = Me.GetType().Namespace
+                    m_mainWindowHandle = m_mainWindow.Handle.ToInt32()
+                End If
+                Return m_mainWindowHandle
+            End Get
+            Set(ByVal value As Integer)
+                m_mainWindowHandle = value
+            End Set
+        End Property
+        Private m_mainWindowHandle As Integer
+        Private m_mainWindow As Form
 
         Public MustOverride ReadOnly Property Document() As IDocument Implements IApplication.Document
 

@@ -61,6 +61,7 @@ Namespace ESRI.ArcGIS.SystemUI
     End Interface
 
     Public Interface ICompletionNotify
+        Sub SetComplete()
     End Interface
 
     Public Enum esriCmdBarType

@@ -170,6 +170,20 @@ Public Class ApplicationTests
     End Sub
 
     <Fact>
+    Public Sub AboutCommand_ShowsItsFormOwnedByTheCatalogWindow()
+        Dim app As New ESRI.ArcGIS.ArcCatalog.Application
+        Dim pUID As New ESRI.ArcGIS.esriSystem.UID With {.Value = "DORDEZO.clsAboutHEM"}
+        app.Document.CommandBars.Find(pUID).Execute()
+        Dim frm As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) TypeOf f Is DORDEZO.frmAboutHEM)
+        Try
+            Assert.NotNull(frm)
+            Assert.Equal(app.hWnd, frm.Owner.Handle.ToInt32())
+        Finally
+            If frm IsNot Nothing Then frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ToolbarAndMenuItems_AreCommandsTheHostCreates()
         Dim app = NewArcMap()
         Dim pBars As ESRI.ArcGIS.Framework.ICommandBars = app.Document.CommandBars

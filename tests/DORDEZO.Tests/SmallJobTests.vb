@@ -5,7 +5,8 @@ Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
 ''' The small jobs and dialogs of issue 12, started where the host starts them: Source Feature ID
-''' (job 17), Options (job 19), About (job 20), Convert Points to Flags (job 27).
+''' (job 17), Options (job 19), About (job 20), Convert Points to Flags (job 27), and the
+''' area validation dialog.
 ''' </summary>
 Public Class SmallJobTests
 
@@ -91,6 +92,68 @@ Public Class SmallJobTests
         End Using
         Assert.False(CalcSrcFeatID)
         Assert.False(SrcFeatIdIsSet)
+    End Sub
+
+    <Fact>
+    Public Sub SourceFeatureID_DBFFieldIsTheSourceOfTheIDsOffered()
+        ' A folder of dBASE tables holding stations.dbf with the field SITE_ID.
+        Dim sParent As String = IO.Path.GetDirectoryName(TempFile("x", ""))
+        Dim pFact As IWorkspaceFactory = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
+        pFact.Create(sParent, "ids", Nothing, 0)
+        Dim sFolder As String = IO.Path.Combine(sParent, "ids")
+        Dim pFields As IFieldsEdit = New Fields
+        For Each s As String In New String() {"OBJECTID", "SITE_ID"}
+            Dim pField As IFieldEdit = New Field
+            pField.Name = s
+            pField.Type = If(s = "OBJECTID", esriFieldType.esriFieldTypeOID, esriFieldType.esriFieldTypeString)
+            pFields.AddField(pField)
+        Next
+        Dim pTable As ITable = CType(pFact.OpenFromFile(sFolder, 0), IFeatureWorkspace).CreateTable("stations", pFields, Nothing, Nothing, "")
+        For Each s As String In New String() {"S-7", "S-9"}
+            Dim pRow As IRow = pTable.CreateRow()
+            pRow.Value(pTable.FindField("SITE_ID")) = s
+            pRow.Store()
+        Next
+
+        Dim pCmd As New clsCmdSetSrcFeatID
+        pCmd.OnCreate(NewArcMap())
+        SrcFeatIdIsSet = False
+        Dim sFieldsShown As String = ""
+        Using d As New DialogAnswerer()
+            d.Answer(Later(Sub(f)
+                               Dim tab As TabControl = Ctl(Of TabControl)(f, "tabSource")
+                               tab.SelectedIndex = 1
+                               Ctl(Of TextBox)(f, "txtDBFFile").Text = IO.Path.Combine(sFolder, "stations.dbf")
+                               Dim cbo As ComboBox = Ctl(Of ComboBox)(f, "cboDBFField")
+                               For Each o As Object In cbo.Items
+                                   sFieldsShown &= CStr(o) & ";"
+                               Next
+                               cbo.SelectedItem = "SITE_ID"
+                               Ctl(Of Button)(f, "cmdOK").PerformClick()
+                           End Sub))
+            pCmd.OnClick()
+        End Using
+        Assert.Equal("OBJECTID;SITE_ID;", sFieldsShown)
+        Assert.True(CalcSrcFeatID)
+        Assert.Equal("DBF", SrcFeatIDInputType)
+        Assert.Equal("stations", SrcFeatIDInputName)
+        Assert.Equal("SITE_ID", SrcFeatIDFieldName)
+
+        Dim sOffered As String = ""
+        Using d As New DialogAnswerer()
+            d.Answer(Function(f)
+                         For Each o As Object In Ctl(Of ComboBox)(f, "cboSrcID").Items
+                             sOffered &= CStr(o) & ";"
+                         Next
+                         Return DialogResult.Cancel
+                     End Function)
+            Using frm As New frmSrcFeatID
+                frm.ShowDialog()
+            End Using
+        End Using
+        Assert.Equal("S-7;S-9;", sOffered)
+        CalcSrcFeatID = False
+        SrcFeatIdIsSet = False
     End Sub
 
     <Fact>
