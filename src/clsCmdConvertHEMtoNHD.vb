@@ -168,6 +168,9 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     If bConvertHEMSuccess = False Then
                         System.Windows.Forms.Cursor.Current = Cursors.Default
                         MsgBox("ConvertHEMtoNHD main function failed!")
+                        ' The failed conversion's edit session is closed without saving its edits.
+                        CType(pWorkspace, IWorkspaceEdit).StopEditOperation()
+                        CType(pWorkspace, IWorkspaceEdit).StopEditing(False)
                         'reset all text values in HEMtoNHDDate field.
                         ResetHEMtoNHDDateField()
                         Exit Sub

@@ -380,7 +380,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
             ' Grab the workspace edit interface.
             pWorkspaceEdit = pFeatWorkspace
             ' Every step from A to G runs inside this one edit session and one edit operation.
-            ' Either the whole undo is saved at the end, or the Catch blocks discard it with
+            ' Either the whole undo is saved at the end, or a failed step discards it with
             ' StopEditing(False).
             pWorkspaceEdit.StartEditing(True)
             pWorkspaceEdit.StartEditOperation()
@@ -396,7 +396,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                 'first delete all changed items from the NHDPointEventFC
                 pQueryFilterDelete3 = New QueryFilterClass
                 ' Only features with a Permanent_Identifier are deleted. Features where it is null
-                ' stay in place, and the backup copies are then inserted alongside them.
+                ' stay in place, and their backup copies are not inserted again.
                 pQueryFilterDelete3.WhereClause = "Permanent_Identifier is not null"
                 pUpdateFeatureCursor = pPointEventFC.Update(pQueryFilterDelete3, False)
 
@@ -410,9 +410,9 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
 
                 'then copy all the original items (with GNIS_ID) from the _Backup into the original NHD dataset
                 pQueryFilter3 = New QueryFilterClass
-                pQueryFilterDelete3.WhereClause = "Permanent_Identifier is not null"
-                ' pQueryFilter3 has no where clause, so this search returns every feature in the
-                ' backup class, not only those with a Permanent_Identifier.
+                pQueryFilter3.WhereClause = "Permanent_Identifier is not null"
+                ' Only backup features with a Permanent_Identifier are copied back; the ones without
+                ' one stayed in place above.
                 pFeatureCursor = pPointEventFCBackup.Search(pQueryFilter3, False)
                 ' A buffered insert cursor (True) may hold features until Flush, and insert errors
                 ' can surface only there. So Flush must run before the cursor is dropped.
@@ -426,6 +426,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                     ' classes and tables are touched.
                     bRTN = CopyFeature(pFeature, pFeatureBuffer, False)
                     If bRTN = False Then
+                        pWorkspaceEdit.StopEditOperation()
+                        pWorkspaceEdit.StopEditing(False)
                         UndoConvertHEMToNHD = False
                         Exit Function
                     End If
@@ -464,7 +466,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
 
                 'then copy all the original items (with GNIS_ID) from the _Backup into the original NHD dataset
                 pQueryFilter2 = New QueryFilterClass
-                pQueryFilterDelete2.WhereClause = "Permanent_Identifier is not null"
+                pQueryFilter2.WhereClause = "Permanent_Identifier is not null"
                 pFeatureCursor = pLineEventFCBackup.Search(pQueryFilter2, False)
                 pInsertLineEventFCCursor = pLineEventFC.Insert(True)
                 pFeature = pFeatureCursor.NextFeature
@@ -472,6 +474,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                     pFeatureBuffer = pLineEventFC.CreateFeatureBuffer
                     bRTN = CopyFeature(pFeature, pFeatureBuffer, False)
                     If bRTN = False Then
+                        pWorkspaceEdit.StopEditOperation()
+                        pWorkspaceEdit.StopEditing(False)
                         UndoConvertHEMToNHD = False
                         Exit Function
                     End If
@@ -509,7 +513,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
 
                 'then copy all the original items (with GNIS_ID) from the _Backup into the original NHD dataset
                 pQueryFilter = New QueryFilterClass
-                pQueryFilterDelete.WhereClause = "Permanent_Identifier is not null"
+                pQueryFilter.WhereClause = "Permanent_Identifier is not null"
                 pFeatureCursor = pAreaEventFCBackup.Search(pQueryFilter, False)
                 pInsertAreaEventFCCursor = pAreaEventFC.Insert(True)
                 pFeature = pFeatureCursor.NextFeature
@@ -517,6 +521,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
                     pFeatureBuffer = pAreaEventFC.CreateFeatureBuffer
                     bRTN = CopyFeature(pFeature, pFeatureBuffer, False)
                     If bRTN = False Then
+                        pWorkspaceEdit.StopEditOperation()
+                        pWorkspaceEdit.StopEditing(False)
                         UndoConvertHEMToNHD = False
                         Exit Function
                     End If
@@ -539,6 +545,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
             bRTN = RemoveHEMMetadataToNHD(pWorkspace)
             If bRTN = False Then
                 MsgBox("Delete Metadata function failed!")
+                pWorkspaceEdit.StopEditOperation()
+                pWorkspaceEdit.StopEditing(False)
                 UndoConvertHEMToNHD = False
                 Exit Function
             End If
@@ -552,6 +560,8 @@ Public NotInheritable Class clsCmdConvertHEMtoNHDUndo
             bRTN = UpdateNHDProcessingParameters(pWorkspace)
             If bRTN = False Then
                 MsgBox("UpdateNHDProcessingParameters function failed!")
+                pWorkspaceEdit.StopEditOperation()
+                pWorkspaceEdit.StopEditing(False)
                 UndoConvertHEMToNHD = False
                 Exit Function
             End If

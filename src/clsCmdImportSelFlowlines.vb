@@ -705,6 +705,9 @@ Public NotInheritable Class clsCmdImportSelFlowlines
 
             pTrgRoute.Shape = pPolyline
 
+            'Get the ReachCode SystemMaintainedDate
+            tStartDate = mdlShared.GetReachSMDate(RouteWorkspace, m_sReach)
+
             If m_bIsMulti = True Then
 
                 If pTrgRoute.Fields.FindField("FReachCode") > -1 Then

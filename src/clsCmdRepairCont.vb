@@ -146,7 +146,7 @@ Public NotInheritable Class clsCmdRepairCont
                 Dim pEditor As IEditor
                 ' The CLSID lookup must return an extension that implements IEditor, or the
                 ' assignment throws.
-                pEditor = Application.FindExtensionByCLSID(m_pEditor)
+                pEditor = m_pApp.FindExtensionByCLSID(m_pEditor)
 
                 ' Enabled only while an edit session is open. If the lookup or cast throws, the
                 ' empty Catch leaves the Get without a Return, so the property yields False and

@@ -67,7 +67,7 @@ Public Class clsEventQCContinuous
     ''' </summary>
     Public Overrides Sub OnCreate(ByVal hook As Object)
         If hook Is Nothing Then Exit Sub
-        If TypeOf hook Is ESRI.ArcGIS.ArcCatalog.Application Then
+        If TypeOf hook Is IApplication Then
             m_pApp = CType(hook, IApplication)
             If TypeOf m_pApp Is IMxApplication Then
                 m_pAppType = "ArcMap"

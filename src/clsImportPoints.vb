@@ -21,6 +21,16 @@ Public Class clsImportPoints
     Public Const EventsId As String = "E16AEB60-A4CE-4dfc-A5FD-DDEA6A884AC4"
 #End Region
 
+    <ComRegisterFunction(), ComVisible(False)> _
+    Public Shared Sub RegisterFunction(ByVal registerType As Type)
+        ESRI.ArcGIS.ADF.CATIDs.MxCommands.Register(String.Format("HKEY_CLASSES_ROOT\CLSID\{{{0}}}", registerType.GUID))
+    End Sub
+
+    <ComUnregisterFunction(), ComVisible(False)> _
+    Public Shared Sub UnregisterFunction(ByVal registerType As Type)
+        ESRI.ArcGIS.ADF.CATIDs.MxCommands.Unregister(String.Format("HKEY_CLASSES_ROOT\CLSID\{{{0}}}", registerType.GUID))
+    End Sub
+
 #Region "Class Constructor"
     Public Sub New()
         MyBase.New()
@@ -230,7 +240,7 @@ Public Class clsImportPoints
     ''' loop goes on with the next one.
     ''' </summary>
     Private Function ImportfromHEMDataset(pFLayer As IFeatureLayer, pTargetEvtFC As IFeatureClass, pMxDoc As IMxDocument, _
-                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, pImpStatus As String)
+                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, ByRef pImpStatus As String)
         Dim pFeat As IFeature
         Dim pFields As IFields
         Dim pNewPtFeat As IFeature
@@ -388,7 +398,7 @@ Public Class clsImportPoints
     ''' event. Failures are listed by source OID.
     ''' </summary>
     Private Function ImportfromGenericDataset(pFLayer As IFeatureLayer, pTargetEvtFC As IFeatureClass, pMxDoc As IMxDocument, _
-                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, pImpStatus As String)
+                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, ByRef pImpStatus As String)
         Dim pLinkForm As New frmLinkFields
         pLinkForm.FromLinkFC = pFLayer.FeatureClass
         pLinkForm.ToLinkFC = pTargetEvtFC

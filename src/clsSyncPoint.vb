@@ -384,7 +384,7 @@ Public Class clsSyncPoint
 
                     ' Looks the point up again on the target's feature class by reach code, at the
                     ' rounded measure.
-                    Dim syncPoint As IPoint = GetRouteGeom(m_pClosestRoute.Class, m_sRch, "ReachCode", mMeas, 0)
+                    Dim syncPoint As IPoint = GetRouteGeom(m_pClosestRoute.Class, m_sRch, "ReachCode", mMeas, -9999)
                     m_dMeas = mMeas
 
                     m_pClosestPoint = syncPoint

@@ -374,12 +374,12 @@ Public Class clsSyncPolyline
 
                 End If
 
-                pQFilter.WhereClause = "From_Permanent_Identifier = '" & lLocalPerm & "'"
+                pQFilter.WhereClause = "From_Permanent_Identifier = '" & lNextPerm & "'"
                 lRowCount = FlowTab.RowCount(pQFilter)
                 pReachCur = FlowTab.Search(pQFilter, False)
 
-                ' No downstream rows means the trace has nowhere to go. lToID is set to 0 so the
-                ' loop ends.
+                ' No downstream rows means the trace has nowhere to go. lNextPerm is left empty so
+                ' the loop ends.
                 If lRowCount = 0 Then
                     lToID = 0
                     lNextPerm = ""
@@ -389,7 +389,6 @@ Public Class clsSyncPolyline
                         lNextPerm = pRow.Value(pRow.Fields.FindField("To_Permanent_Identifier"))
                     Else
                         If (lRowCount > 1) Then
-                            lToID = PickDownstreamID(pReachCur, sGNIS, sLocalReach)
                             lNextPerm = PickDownstreamID(pReachCur, sGNIS, sLocalReach)
                             m_pUsedPermIDColl.Add(lNextPerm)
                         End If
@@ -451,8 +450,8 @@ Public Class clsSyncPolyline
                     NewSyncPolylineColl.Add(pSyncPLine)
                     bFound = True
                 Else
-                    ' A zero downstream ID ends the trace without success.
-                    If lToID = 0 Then
+                    ' An empty downstream ID ends the trace without success.
+                    If lNextPerm = "" Then
                         bNoNext = True
                     Else
                         sNextReach = GetReachForPermID(lNextPerm)
@@ -461,18 +460,14 @@ Public Class clsSyncPolyline
                         If Not (sNextReach = sNewReach) Then
                             NewSyncPolylineColl.Add(pSyncPLine)
                             pSyncPLine = New clsSyncPolyline
+                            ' A flowline passed through is taken whole, on its own reach.
                             With pSyncPLine
                                 .NewPolyline = pPLine
-                                If bReverse = False Then
-                                    .NewReach = ToSyncPoint.NewReach
-                                    .FromM = ToSyncPoint.NewMeasure
-                                    .ToM = FromSyncPoint.NewMeasure
-                                Else
-                                    .NewReach = FromSyncPoint.NewReach
-                                    .FromM = FromSyncPoint.NewMeasure
-                                    .ToM = ToSyncPoint.NewMeasure
-                                End If
+                                .NewReach = sNextReach
+                                .FromM = pPLine.ToPoint.M
+                                .ToM = pPLine.FromPoint.M
                             End With
+                            sNewReach = sNextReach
                         Else
                             Dim pNewShp As IPolyline
                             pNewShp = UnionPolylines(pPLine, pSyncPLine.NewPolyline)

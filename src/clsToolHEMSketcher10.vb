@@ -111,6 +111,27 @@ Public NotInheritable Class clsToolHEMSketcher10
 
     End Sub
 
+    ''' <summary>
+    ''' Choosing the tool takes the editor's sketch and its shape constructor and hooks the three
+    ''' editor events; Deactivate unhooks them.
+    ''' </summary>
+    Public Overrides Sub OnClick()
+        m_edSketch = m_editor
+        m_csc = m_edSketch.ShapeConstructor
+        m_csc.Activate()
+        AddHandler m_editEvents.OnSketchFinished, AddressOf m_editEvents_OnSketchFinished
+        AddHandler m_editEvents.OnSketchModified, AddressOf m_editEvents_OnSketchModified
+        AddHandler m_editEvents5.OnShapeConstructorChanged, AddressOf m_editEvents5_OnShapeConstructorChanged
+    End Sub
+
+    Public Overrides Function Deactivate() As Boolean
+        RemoveHandler m_editEvents.OnSketchFinished, AddressOf m_editEvents_OnSketchFinished
+        RemoveHandler m_editEvents.OnSketchModified, AddressOf m_editEvents_OnSketchModified
+        RemoveHandler m_editEvents5.OnShapeConstructorChanged, AddressOf m_editEvents5_OnShapeConstructorChanged
+        m_csc.Deactivate()
+        Return True
+    End Function
+
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
 

@@ -169,6 +169,7 @@ Public Class frmImportToEventsQC
             End If
             ' IsMultiEvent is checked only for polyline classes, since only those feed the
             ' multi-route checks in cmdApply_Click.
+            m_bMulti = False
             If m_pEvtFC.ShapeType = esriGeometryType.esriGeometryPolyline Then
                 Dim bMulti As Boolean = IsMultiEvent(m_pEvtFC)
                 If bMulti Then m_bMulti = True
@@ -548,6 +549,7 @@ Public Class frmImportToEventsQC
                 MsgBox("QC featureclass is not set. Cannot apply updates." _
                     & vbNewLine & "Use the 'Inputs' tab to set workspace.", _
                     MsgBoxStyle.Information, c_sMsgTitle)
+                Exit Sub
             End If
             Dim sLyr As String = ""
             Dim sCurrLyr As String = ""
@@ -985,7 +987,7 @@ Public Class frmImportToEventsQC
             ' untouched.
             If Not m_sTargetLinkFName.Trim = "" Then
                 If pNewFeat.Fields.FindField(m_sTargetLinkFName) > -1 Then
-                    If pField.Type = esriFieldType.esriFieldTypeString Then
+                    If pFields.Field(pFields.FindFieldByAliasName("HEMLinkField")).Type = esriFieldType.esriFieldTypeString Then
                         If Not IsDBNull(pOldFeat.Value(pOldFeat.Fields.FindFieldByAliasName("HEMLinkField"))) Then
                             pNewFeat.Value(pNewFeat.Fields.FindField(m_sTargetLinkFName)) = _
                                 pOldFeat.Value(pOldFeat.Fields.FindFieldByAliasName("HEMLinkField"))
@@ -1047,7 +1049,7 @@ Public Class frmImportToEventsQC
         Finally
             ' The update cursor is released on every path, including the early exit when no
             ' feature is found.
-            If Not pFCursor Is Nothing Then ReleaseComObject(pFCursor)
+            If Not pFCursor Is Nothing AndAlso IsComObject(pFCursor) Then ReleaseComObject(pFCursor)
         End Try
     End Sub
 
@@ -1095,7 +1097,7 @@ Public Class frmImportToEventsQC
             Call showErrorMessage(True, ex, "HEM Error")
             Exit Sub
         Finally
-            If Not pFCursor Is Nothing Then ReleaseComObject(pFCursor)
+            If Not pFCursor Is Nothing AndAlso IsComObject(pFCursor) Then ReleaseComObject(pFCursor)
         End Try
     End Sub
 
@@ -1211,7 +1213,7 @@ Public Class frmImportToEventsQC
             Call showErrorMessage(True, ex, "HEM Error")
             Exit Sub
         Finally
-            If Not pFCursor Is Nothing Then ReleaseComObject(pFCursor)
+            If Not pFCursor Is Nothing AndAlso IsComObject(pFCursor) Then ReleaseComObject(pFCursor)
         End Try
     End Sub
 
@@ -1301,8 +1303,8 @@ Public Class frmImportToEventsQC
             Call showErrorMessage(True, ex, "HEM Error")
             Exit Sub
         Finally
-            If Not pFCursor Is Nothing Then ReleaseComObject(pFCursor)
-            If Not pRowUpdCurs Is Nothing Then ReleaseComObject(pRowUpdCurs)
+            If Not pFCursor Is Nothing AndAlso IsComObject(pFCursor) Then ReleaseComObject(pFCursor)
+            If Not pRowUpdCurs Is Nothing AndAlso IsComObject(pRowUpdCurs) Then ReleaseComObject(pRowUpdCurs)
         End Try
     End Sub
 

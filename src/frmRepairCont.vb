@@ -34,6 +34,8 @@ Public Class frmRepairCont
         End Get
         Set(ByVal value As ESRI.ArcGIS.Framework.IApplication)
             m_pApp = value
+            ' The module's routines (TOC lookups, outlines) read the same application.
+            GetHEMApp = value
         End Set
     End Property
 #End Region
@@ -894,7 +896,7 @@ Public Class frmRepairCont
             If pFeat.Fields.FindField("FMeasure") > -1 Then pFeat.Value(pFeat.Fields.FindField("FMeasure")) = dFromM
             If pFeat.Fields.FindField("TMeasure") > -1 Then pFeat.Value(pFeat.Fields.FindField("TMeasure")) = dToM
             If pFeat.Fields.FindField("EventDate") > -1 Then pFeat.Value(pFeat.Fields.FindField("EventDate")) = Now
-            If pFeat.Fields.FindField("COMID") > -1 Then CalcIDValues(pFeat, CStr(False), False)
+            If pFeat.Fields.FindField("COMID") > -1 Then CalcIDValues(pFeat, sRID, False)
             If pFeat.Fields.FindField("ID") > -1 Then pFeat.Value(pFeat.Fields.FindField("ID")) = sRID
             If pFeat.Fields.FindField("Permanent_Identifier") > -1 Then pFeat.Value(pFeat.Fields.FindField("Permanent_Identifier")) = sRID
             ' ReachResolution gets the field's own default value.

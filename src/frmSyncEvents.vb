@@ -96,6 +96,7 @@ Public Class frmSyncEvents
 
     ' Overload OnClosing
     Protected Overrides Sub OnClosing(ByVal e As CancelEventArgs)
+        MyBase.OnClosing(e)
     End Sub
 
     Private Sub cmdAutoMatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAutoMatch.Click

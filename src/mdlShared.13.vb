@@ -433,6 +433,7 @@ Partial Module mdlShared
                 pFeatureLayer = ResetSelectableLayerArray.Element(i)
                 pFeatureLayer.Selectable = True
             Next i
+            ResetSelectableLayerArray.RemoveAll()
         Catch ex As Exception
         End Try
     End Sub

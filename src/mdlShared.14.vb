@@ -63,6 +63,7 @@ Partial Module mdlShared
                     End If
                 End If
             End If
+            pNewFeat.Store()
 
         Catch MyCOMException As System.Runtime.InteropServices.COMException
             showErrorMessage(True, MyCOMException, "COM Error.")

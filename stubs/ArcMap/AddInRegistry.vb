@@ -1,5 +1,5 @@
 ' The host stand-in program: registers the add-in's classes in the component categories, as
-' registering DORDEZO.dll for COM does, and finds them again by registry key or ProgID.
+' registering DORDEZO.dll for COM does; finds them again through the categories and by ProgID.
 Imports System.Reflection
 Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.ADF.CATIDs
@@ -11,8 +11,6 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' </summary>
 Public Class AddInRegistry
     Private ReadOnly m_assembly As Assembly
-    Private ReadOnly m_byGuid As New Dictionary(Of Guid, Type)
-    Private ReadOnly m_byProgID As New Dictionary(Of String, Type)(StringComparer.OrdinalIgnoreCase)
 
     ''' <summary>Loads DORDEZO.dll from beside this program and registers its classes.</summary>
     Public Shared Function LoadAddIn() As AddInRegistry
@@ -25,8 +23,6 @@ Public Class AddInRegistry
         m_assembly = addIn
         For Each t As Type In addIn.GetExportedTypes()
             If Not t.IsClass OrElse t.IsAbstract Then Continue For
-            m_byGuid(t.GUID) = t
-            m_byProgID(ProgIDOf(t)) = t
             Register(t)
         Next
     End Sub
@@ -37,24 +33,29 @@ Public Class AddInRegistry
         End Get
     End Property
 
-    ''' <summary>The ProgID COM registration gives a class: its ProgId attribute, else its full name.</summary>
-    Public Shared Function ProgIDOf(ByVal t As Type) As String
-        Dim attrs() As Object = t.GetCustomAttributes(GetType(ProgIdAttribute), False)
-        If attrs.Length > 0 Then Return CType(attrs(0), ProgIdAttribute).Value
-        Return t.FullName
-    End Function
-
     ''' <summary>The registry key COM registration hands a String-taking register function.</summary>
     Public Shared Function RegKeyOf(ByVal t As Type) As String
         Return String.Format("HKEY_CLASSES_ROOT\CLSID\{{{0}}}", t.GUID)
     End Function
 
-    ''' <summary>Calls the class's shared ComRegisterFunction methods (declared on the class itself)
-    ''' with the class's Type or its registry key, whichever the method takes.</summary>
+    ''' <summary>Unregisters every class again (each ComUnregisterFunction), as unregistering the
+    ''' DLL does: the add-in's classes leave the categories.</summary>
+    Public Sub Unregister()
+        For Each t As Type In m_assembly.GetExportedTypes()
+            If t.IsClass AndAlso Not t.IsAbstract Then Invoke(t, GetType(ComUnregisterFunctionAttribute))
+        Next
+    End Sub
+
     Private Shared Sub Register(ByVal t As Type)
+        Invoke(t, GetType(ComRegisterFunctionAttribute))
+    End Sub
+
+    ''' <summary>Calls the class's shared methods marked with the attribute (declared on the class
+    ''' itself) with the class's Type or its registry key, whichever the method takes.</summary>
+    Private Shared Sub Invoke(ByVal t As Type, ByVal attribute As Type)
         Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.DeclaredOnly
         For Each m As MethodInfo In t.GetMethods(flags)
-            If m.GetCustomAttributes(GetType(ComRegisterFunctionAttribute), False).Length = 0 Then Continue For
+            If m.GetCustomAttributes(attribute, False).Length = 0 Then Continue For
             Dim ps() As ParameterInfo = m.GetParameters()
             If ps.Length <> 1 Then Continue For
             If ps(0).ParameterType Is GetType(String) Then
@@ -68,36 +69,12 @@ Public Class AddInRegistry
     ''' <summary>The classes registered in a category ("MxCommands", "MxCommandBars", "GxCommands",
     ''' "GxCommandBars", "EditorExtensions"), in registration order.</summary>
     Public Function TypesIn(ByVal category As String) As List(Of Type)
-        Dim result As New List(Of Type)
-        For Each sKey As String In ComponentCategories.Registered(category)
-            Dim t As Type = TypeOfKey(sKey)
-            If t IsNot Nothing AndAlso Not result.Contains(t) Then result.Add(t)
-        Next
-        Return result
-    End Function
-
-    ''' <summary>The class a registry key "...\CLSID\{guid}" names; Nothing when it is not the add-in's.</summary>
-    Public Function TypeOfKey(ByVal regKey As String) As Type
-        Dim i As Integer = regKey.LastIndexOf("{"c)
-        Dim j As Integer = regKey.LastIndexOf("}"c)
-        If i < 0 OrElse j <= i Then Return Nothing
-        Dim g As Guid
-        Try
-            g = New Guid(regKey.Substring(i + 1, j - i - 1))
-        Catch ex As FormatException
-            Return Nothing
-        End Try
-        Dim t As Type = Nothing
-        If m_byGuid.TryGetValue(g, t) Then Return t
-        Return Nothing
+        Return ComponentCategories.RegisteredTypes(category)
     End Function
 
     ''' <summary>The class with a ProgID ("DORDEZO.clsToolbarHEM") or CLSID ("{...}"); Nothing if none.</summary>
     Public Function TypeOfID(ByVal id As String) As Type
         If String.IsNullOrEmpty(id) Then Return Nothing
-        If id.StartsWith("{") Then Return TypeOfKey(id)
-        Dim t As Type = Nothing
-        If m_byProgID.TryGetValue(id, t) Then Return t
-        Return Nothing
+        Return ESRI.ArcGIS.Framework.HostClasses.Resolve(id)
     End Function
 End Class

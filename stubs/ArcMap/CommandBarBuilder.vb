@@ -100,7 +100,7 @@ Public Class CommandBarBuilder
     ''' <summary>A ToolStrip with the toolbar definition's items in order.</summary>
     Public Function BuildToolbar(ByVal t As Type) As BarItem
         Dim bar As New BarItem
-        bar.ID = AddInRegistry.ProgIDOf(t)
+        bar.ID = HostClasses.ProgID(t)
         Dim strip As New ToolStrip
         strip.GripStyle = ToolStripGripStyle.Visible
         bar.View = strip
@@ -145,16 +145,17 @@ Public Class CommandBarBuilder
         menu.View = view
         For Each t As Type In m_registry.TypesIn(category)
             Dim nSub As Integer = 0
-            Try
-                Dim pSub As ICommandSubType = TryCast(Activator.CreateInstance(t), ICommandSubType)
-                If pSub IsNot Nothing Then nSub = pSub.GetCount()
-            Catch ex As Exception
-                nSub = 0
-            End Try
+            If GetType(ICommandSubType).IsAssignableFrom(t) Then
+                Try
+                    nSub = CType(Activator.CreateInstance(t), ICommandSubType).GetCount()
+                Catch ex As Exception
+                    nSub = 0
+                End Try
+            End If
             Dim nFrom As Integer = If(nSub > 0, 1, 0)
             For s As Integer = nFrom To nSub
                 Dim d As New ItemDef
-                d.ID = AddInRegistry.ProgIDOf(t)
+                d.ID = HostClasses.ProgID(t)
                 d.SubType = s
                 Dim item As BarItem = BuildItem(d, False)
                 menu.Items.Add(item)

@@ -24,6 +24,7 @@ Public Class MainForm
     Private m_layers As ListBox
     Private m_bars As New List(Of BarItem)
     Private m_editItems As ToolStripMenuItem()
+    Private m_lastError As String
 
     ''' <summary>The window for an application whose add-in items are built by the builder. The
     ''' editor (ArcMap only) gets the Editor menu; the map's layers get the list and the map panel.</summary>
@@ -158,8 +159,7 @@ Public Class MainForm
     ''' <summary>Selecting a layer in the list makes it the document's selected layer.</summary>
     Private Sub LayerSelected(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim pDoc As Object = m_app.Document
-            pDoc.SelectedLayer = CType(m_layers.SelectedItem, ILayer)
+            CType(m_app.Document, MxDocument).SelectedLayer = CType(m_layers.SelectedItem, ILayer)
         Catch ex As Exception
             ReportError("Selected layer", ex)
         End Try
@@ -200,11 +200,15 @@ Public Class MainForm
         End Select
     End Sub
 
-    ''' <summary>Shows a failure on the status bar and writes it to the error output.</summary>
+    ''' <summary>Shows a failure on the status bar and writes it to the error output (a failure
+    ''' repeated at once, as a tool failing on every mouse move, is written once).</summary>
     Public Sub ReportError(ByVal what As String, ByVal ex As Exception)
         Dim s As String = what & ": " & CommandBarBuilder.Describe(ex)
+        Dim sDetail As String = ex.ToString()
+        If sDetail = m_lastError Then Return
+        m_lastError = sDetail
         m_error.Text = s
         Console.Error.WriteLine(s)
-        Console.Error.WriteLine(ex.ToString())
+        Console.Error.WriteLine(sDetail)
     End Sub
 End Class

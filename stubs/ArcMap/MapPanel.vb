@@ -29,6 +29,11 @@ Public Class MapPanel
         Me.DoubleBuffered = True
         Me.SetStyle(ControlStyles.Selectable, True)
         Me.TabStop = True
+        Dim pMap As Map = TryCast(map, Map)
+        If pMap IsNot Nothing Then
+            AddHandler pMap.ViewRefreshed, Sub(sender, e) Me.Invalidate()
+            AddHandler pMap.SelectionHasChanged, Sub(sender, e) Me.Invalidate()
+        End If
     End Sub
 
     ''' <summary>The feature layers of the map, groups opened.</summary>
@@ -58,16 +63,22 @@ Public Class MapPanel
         Return result
     End Function
 
-    ''' <summary>Fits the shapes' extent (with a margin) into the panel.</summary>
+    ''' <summary>Fits the map's extent (the features' extent until something sets another), with a
+    ''' margin, into the panel.</summary>
     Private Sub Fit(ByVal shapes As List(Of IGeometry))
         Dim xMin As Double = Double.MaxValue, yMin As Double = Double.MaxValue
         Dim xMax As Double = Double.MinValue, yMax As Double = Double.MinValue
-        For Each g As IGeometry In shapes
-            Dim e As IEnvelope = g.Envelope
-            xMin = Math.Min(xMin, e.XMin) : yMin = Math.Min(yMin, e.YMin)
-            xMax = Math.Max(xMax, e.XMax) : yMax = Math.Max(yMax, e.YMax)
-        Next
-        If shapes.Count = 0 Then xMin = 0 : yMin = 0 : xMax = 1 : yMax = 1
+        Dim pExtent As IEnvelope = CType(m_map, IActiveView).Extent
+        If pExtent IsNot Nothing AndAlso Not pExtent.IsEmpty Then
+            xMin = pExtent.XMin : yMin = pExtent.YMin : xMax = pExtent.XMax : yMax = pExtent.YMax
+        Else
+            For Each g As IGeometry In shapes
+                Dim e As IEnvelope = g.Envelope
+                xMin = Math.Min(xMin, e.XMin) : yMin = Math.Min(yMin, e.YMin)
+                xMax = Math.Max(xMax, e.XMax) : yMax = Math.Max(yMax, e.YMax)
+            Next
+            If shapes.Count = 0 Then xMin = 0 : yMin = 0 : xMax = 1 : yMax = 1
+        End If
         Dim w As Double = Math.Max(xMax - xMin, 1.0E-09), h As Double = Math.Max(yMax - yMin, 1.0E-09)
         Dim cw As Double = Math.Max(Me.ClientSize.Width - 40, 1), ch As Double = Math.Max(Me.ClientSize.Height - 40, 1)
         m_scale = Math.Min(cw / w, ch / h)
@@ -97,11 +108,31 @@ Public Class MapPanel
                 Next
             End Using
             DrawSelection(e.Graphics)
+            DrawElements(e.Graphics)
             m_lastError = Nothing
         Catch ex As Exception
             m_lastError = CommandBarBuilder.Describe(ex)
         End Try
         If m_lastError IsNot Nothing Then e.Graphics.DrawString("Map: " & m_lastError, Me.Font, Brushes.Red, 4, 4)
+    End Sub
+
+    ''' <summary>The graphics the add-in put in the map's graphics container (flags, marks), over the rest.</summary>
+    Private Sub DrawElements(ByVal gr As Graphics)
+        Dim pGraphics As IGraphicsContainer = TryCast(m_map, IGraphicsContainer)
+        If pGraphics Is Nothing Then Return
+        pGraphics.Reset()
+        Using pen As New Pen(Color.Green, 2.0F), brush As New SolidBrush(Color.Green)
+            Dim pElement As IElement = pGraphics.Next()
+            Do While pElement IsNot Nothing
+                Dim pShape As IGeometry = Nothing
+                Try
+                    pShape = pElement.Geometry
+                Catch ex As NotImplementedException
+                End Try
+                If pShape IsNot Nothing AndAlso Not pShape.IsEmpty Then DrawShape(gr, pShape, pen, brush)
+                pElement = pGraphics.Next()
+            Loop
+        End Using
     End Sub
 
     ''' <summary>The map's selected features, drawn again over the others.</summary>

@@ -67,7 +67,9 @@ Public Module Program
         Dim pApp As New ESRI.ArcGIS.ArcCatalog.Application
         CType(pApp.Selection, ESRI.ArcGIS.Catalog.GxSelection).SetSelection(Nothing, New ESRI.ArcGIS.Catalog.GxDatabase(workspace))
         Dim pBuilder As New CommandBarBuilder(pApp, registry)
-        Return New MainForm(pApp, pBuilder, True, workspace, Nothing)
+        Dim pForm As New MainForm(pApp, pBuilder, True, workspace, Nothing)
+        pApp.MainWindowHandle = pForm.Handle.ToInt32()
+        Return pForm
     End Function
 
     ''' <summary>A FeatureLayer for each feature class of the workspace (at its root, then in its

@@ -50,64 +50,29 @@ Namespace ESRI.ArcGIS.ADF.CATIDs
         End Sub
     End Class
 
-    ''' <summary>ArcMap commands category.</summary>
-    Public NotInheritable Class MxCommands
-        Private Sub New()
-        End Sub
+    ''' <summary>Register/Unregister for one category, named by the class TCategory that inherits this.</summary>
+    Public MustInherit Class ComponentCategory(Of TCategory)
         Public Shared Sub Register(ByVal regKey As String)
-            ComponentCategories.Add("MxCommands", regKey)
+            ComponentCategories.Add(GetType(TCategory).Name, regKey)
         End Sub
         Public Shared Sub Unregister(ByVal regKey As String)
-            ComponentCategories.Remove("MxCommands", regKey)
+            ComponentCategories.Remove(GetType(TCategory).Name, regKey)
         End Sub
     End Class
+
+    ''' <summary>ArcMap commands category.</summary>
+    Public NotInheritable Class MxCommands : Inherits ComponentCategory(Of MxCommands) : End Class
 
     ''' <summary>ArcMap command bars category.</summary>
-    Public NotInheritable Class MxCommandBars
-        Private Sub New()
-        End Sub
-        Public Shared Sub Register(ByVal regKey As String)
-            ComponentCategories.Add("MxCommandBars", regKey)
-        End Sub
-        Public Shared Sub Unregister(ByVal regKey As String)
-            ComponentCategories.Remove("MxCommandBars", regKey)
-        End Sub
-    End Class
+    Public NotInheritable Class MxCommandBars : Inherits ComponentCategory(Of MxCommandBars) : End Class
 
     ''' <summary>ArcCatalog commands category.</summary>
-    Public NotInheritable Class GxCommands
-        Private Sub New()
-        End Sub
-        Public Shared Sub Register(ByVal regKey As String)
-            ComponentCategories.Add("GxCommands", regKey)
-        End Sub
-        Public Shared Sub Unregister(ByVal regKey As String)
-            ComponentCategories.Remove("GxCommands", regKey)
-        End Sub
-    End Class
+    Public NotInheritable Class GxCommands : Inherits ComponentCategory(Of GxCommands) : End Class
 
     ''' <summary>ArcCatalog command bars category.</summary>
-    Public NotInheritable Class GxCommandBars
-        Private Sub New()
-        End Sub
-        Public Shared Sub Register(ByVal regKey As String)
-            ComponentCategories.Add("GxCommandBars", regKey)
-        End Sub
-        Public Shared Sub Unregister(ByVal regKey As String)
-            ComponentCategories.Remove("GxCommandBars", regKey)
-        End Sub
-    End Class
+    Public NotInheritable Class GxCommandBars : Inherits ComponentCategory(Of GxCommandBars) : End Class
 
     ''' <summary>Editor extensions category.</summary>
-    Public NotInheritable Class EditorExtensions
-        Private Sub New()
-        End Sub
-        Public Shared Sub Register(ByVal regKey As String)
-            ComponentCategories.Add("EditorExtensions", regKey)
-        End Sub
-        Public Shared Sub Unregister(ByVal regKey As String)
-            ComponentCategories.Remove("EditorExtensions", regKey)
-        End Sub
-    End Class
+    Public NotInheritable Class EditorExtensions : Inherits ComponentCategory(Of EditorExtensions) : End Class
 
 End Namespace

@@ -354,58 +354,7 @@ Namespace ESRI.ArcGIS.Carto
                     pRow = pSource.NextRow()
                 Loop
             End If
-            Cursor = New RowListSearchCursor(pTable.Fields, lRows)
-        End Sub
-    End Class
-
-    ''' <summary>A search cursor over a list of rows (both ICursor and IFeatureCursor).</summary>
-    Friend Class RowListSearchCursor
-        Implements ICursor, IFeatureCursor
-
-        Private ReadOnly m_fields As IFields
-        Private ReadOnly m_rows As List(Of IRow)
-        Private m_next As Integer
-
-        Friend Sub New(ByVal pFields As IFields, ByVal lRows As List(Of IRow))
-            m_fields = pFields
-            m_rows = lRows
-        End Sub
-
-        Public ReadOnly Property Fields() As IFields Implements ICursor.Fields, IFeatureCursor.Fields
-            Get
-                Return m_fields
-            End Get
-        End Property
-        Public Function FindField(ByVal Name As String) As Integer Implements ICursor.FindField, IFeatureCursor.FindField
-            Return m_fields.FindField(Name)
-        End Function
-        Public Function NextRow() As IRow Implements ICursor.NextRow
-            If m_next >= m_rows.Count Then Return Nothing
-            m_next += 1
-            Return m_rows(m_next - 1)
-        End Function
-        Public Function NextFeature() As IFeature Implements IFeatureCursor.NextFeature
-            Return CType(NextRow(), IFeature)
-        End Function
-        Public Function InsertRow(ByVal buffer As IRowBuffer) As Object Implements ICursor.InsertRow
-            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot insert.")
-        End Function
-        Public Function InsertFeature(ByVal buffer As IFeatureBuffer) As Object Implements IFeatureCursor.InsertFeature
-            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot insert.")
-        End Function
-        Public Sub UpdateRow(ByVal Row As IRow) Implements ICursor.UpdateRow
-            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot update.")
-        End Sub
-        Public Sub UpdateFeature(ByVal Feature As IFeature) Implements IFeatureCursor.UpdateFeature
-            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot update.")
-        End Sub
-        Public Sub DeleteRow() Implements ICursor.DeleteRow
-            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot delete.")
-        End Sub
-        Public Sub DeleteFeature() Implements IFeatureCursor.DeleteFeature
-            Throw New InvalidOperationException("A selection's cursor is a search cursor: it cannot delete.")
-        End Sub
-        Public Sub Flush() Implements ICursor.Flush, IFeatureCursor.Flush
+            Cursor = New RowListCursor(lRows, pTable.Fields)
         End Sub
     End Class
 
@@ -492,27 +441,6 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
     End Class
 
-    ''' <summary>Enumerates a fixed list of features.</summary>
-    Friend Class EnumFeature
-        Implements IEnumFeature, IEnumFeatureSetup
-        Private ReadOnly m_features As List(Of IFeature)
-        Private m_next As Integer
-
-        Friend Sub New(ByVal features As List(Of IFeature))
-            m_features = features
-        End Sub
-        ''' <summary>The features always carry all their fields here.</summary>
-        Public Property AllFields() As Boolean = True Implements IEnumFeatureSetup.AllFields
-        Public Function [Next]() As IFeature Implements IEnumFeature.Next
-            If m_next >= m_features.Count Then Return Nothing
-            m_next += 1
-            Return m_features(m_next - 1)
-        End Function
-        Public Sub Reset() Implements IEnumFeature.Reset
-            m_next = 0
-        End Sub
-    End Class
-
     ''' <summary>
     ''' The map (data view): layers in table-of-contents order, standalone tables, the graphics
     ''' container, the view's extent and its screen display (1:1 with map units, draws nothing).
@@ -526,7 +454,6 @@ Namespace ESRI.ArcGIS.Carto
         Private m_nextElement As Integer
         Private m_extent As IEnvelope
         Private m_spatialReference As ISpatialReference
-        Private m_mapUnits As esriUnits = esriUnits.esriUnknownUnits
         Private ReadOnly m_screenDisplay As ESRI.ArcGIS.Display.ScreenDisplay
 
         ''' <summary>Raised by Refresh, PartialRefresh and ContentsChanged (the start program redraws).</summary>
@@ -552,20 +479,6 @@ Namespace ESRI.ArcGIS.Carto
                 If pGeo IsNot Nothing Then SpatialReference = pGeo.SpatialReference
             End If
         End Sub
-
-        ''' <summary>Removes a layer (at any depth).</summary>
-        Public Sub DeleteLayer(ByVal Layer As ILayer)
-            If Not RemoveFrom(m_layers, Layer) Then Throw New ArgumentException("The layer is not in the map.")
-        End Sub
-
-        Private Shared Function RemoveFrom(ByVal layers As List(Of ILayer), ByVal Layer As ILayer) As Boolean
-            If layers.Remove(Layer) Then Return True
-            For Each pLayer As ILayer In layers
-                Dim pGroup As GroupLayer = TryCast(pLayer, GroupLayer)
-                If pGroup IsNot Nothing AndAlso RemoveFrom(pGroup.Layers, Layer) Then Return True
-            Next
-            Return False
-        End Function
 
         ''' <summary>The top-level layer at index i (0 is the top of the table of contents).</summary>
         Public ReadOnly Property Layer(ByVal Index As Integer) As ILayer
@@ -653,7 +566,7 @@ Namespace ESRI.ArcGIS.Carto
                         lFeatures.Add(pLayer.FeatureClass.GetFeature(lID))
                     Next
                 Next
-                Return New EnumFeature(lFeatures)
+                Return New FeatureEnumerator(lFeatures)
             End Get
         End Property
 
@@ -672,18 +585,11 @@ Namespace ESRI.ArcGIS.Carto
             End Get
             Set(ByVal value As ISpatialReference)
                 m_spatialReference = value
-                If TypeOf value Is IGeographicCoordinateSystem Then m_mapUnits = esriUnits.esriDecimalDegrees
+                If TypeOf value Is IGeographicCoordinateSystem Then MapUnits = esriUnits.esriDecimalDegrees
             End Set
         End Property
 
-        Public Property MapUnits() As esriUnits Implements IMap.MapUnits
-            Get
-                Return m_mapUnits
-            End Get
-            Set(ByVal value As esriUnits)
-                m_mapUnits = value
-            End Set
-        End Property
+        Public Property MapUnits() As esriUnits = esriUnits.esriUnknownUnits Implements IMap.MapUnits
 
 #Region "Standalone tables"
         ''' <summary>Adds a table to the map's table list.</summary>
@@ -771,11 +677,6 @@ Namespace ESRI.ArcGIS.Carto
             If i < 0 Then Throw New ArgumentException("The element is not in the graphics container.", "Element")
             m_elements.RemoveAt(i)
             If i < m_nextElement Then m_nextElement -= 1
-        End Sub
-
-        Public Sub DeleteAllElements()
-            m_elements.Clear()
-            m_nextElement = 0
         End Sub
 
         ''' <summary>The element changed; it must be in the container. Drawing is the host's.</summary>

@@ -28,23 +28,17 @@ Namespace ESRI.ArcGIS.Catalog
     Public Class GxDataset
         Implements IGxObject, IGxDataset
 
-        Private ReadOnly m_dataset As ESRI.ArcGIS.Geodatabase.IDataset
-
         Public Sub New(ByVal dataset As ESRI.ArcGIS.Geodatabase.IDataset)
             If dataset Is Nothing Then Throw New ArgumentNullException("dataset")
-            m_dataset = dataset
+            Me.Dataset = dataset
         End Sub
 
         Public ReadOnly Property Dataset() As ESRI.ArcGIS.Geodatabase.IDataset Implements IGxDataset.Dataset
-            Get
-                Return m_dataset
-            End Get
-        End Property
 
         ''' <summary>Feature class, feature dataset or table, by what the dataset is.</summary>
         Public ReadOnly Property Type() As ESRI.ArcGIS.Geodatabase.esriDatasetType Implements IGxDataset.Type
             Get
-                Return TypeOfDataset(m_dataset)
+                Return TypeOfDataset(Me.Dataset)
             End Get
         End Property
 
@@ -56,7 +50,7 @@ Namespace ESRI.ArcGIS.Catalog
         End Function
 
         Public Overrides Function ToString() As String
-            Return m_dataset.Name
+            Return Me.Dataset.Name
         End Function
     End Class
 
@@ -64,21 +58,15 @@ Namespace ESRI.ArcGIS.Catalog
     Public Class GxDatabase
         Implements IGxObject, IGxDatabase
 
-        Private ReadOnly m_workspace As ESRI.ArcGIS.Geodatabase.IWorkspace
-
         Public Sub New(ByVal workspace As ESRI.ArcGIS.Geodatabase.IWorkspace)
             If workspace Is Nothing Then Throw New ArgumentNullException("workspace")
-            m_workspace = workspace
+            Me.Workspace = workspace
         End Sub
 
         Public ReadOnly Property Workspace() As ESRI.ArcGIS.Geodatabase.IWorkspace Implements IGxDatabase.Workspace
-            Get
-                Return m_workspace
-            End Get
-        End Property
 
         Public Overrides Function ToString() As String
-            Return m_workspace.PathName
+            Return Me.Workspace.PathName
         End Function
     End Class
 

@@ -124,14 +124,10 @@ Namespace ESRI.ArcGIS.CatalogUI
             lst.Items.Clear()
             Dim pWorkspace As ESRI.ArcGIS.Geodatabase.IWorkspace = OpenWorkspace(sPath)
             If pWorkspace Is Nothing Then Return
-            For Each eType As ESRI.ArcGIS.Geodatabase.esriDatasetType In New ESRI.ArcGIS.Geodatabase.esriDatasetType() {ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTFeatureClass, ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTTable}
-                Dim pEnum As ESRI.ArcGIS.Geodatabase.IEnumDataset = pWorkspace.Datasets(eType)
-                pEnum.Reset()
-                Dim pDataset As ESRI.ArcGIS.Geodatabase.IDataset = pEnum.Next()
-                Do Until pDataset Is Nothing
-                    If pKind Is Nothing OrElse pKind.Shows(pDataset) Then lst.Items.Add(New ESRI.ArcGIS.Catalog.GxDataset(pDataset))
-                    pDataset = pEnum.Next()
-                Loop
+            ' Every table and feature class, those inside feature datasets too (the host browses
+            ' into a feature dataset).
+            For Each pDataset As ESRI.ArcGIS.Geodatabase.IDataset In CType(pWorkspace, ESRI.ArcGIS.Geodatabase.Workspace).Classes
+                If pKind Is Nothing OrElse pKind.Shows(pDataset) Then lst.Items.Add(New ESRI.ArcGIS.Catalog.GxDataset(pDataset))
             Next
         End Sub
 

@@ -38,8 +38,4 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
         End Property
     End Class
 
-    Public Class AccessWorkspaceFactoryClass
-        Inherits AccessWorkspaceFactory
-    End Class
-
 End Namespace

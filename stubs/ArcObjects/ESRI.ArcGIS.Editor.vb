@@ -144,7 +144,6 @@ Namespace ESRI.ArcGIS.Editor
         Friend Const ClassID As String = "{F8842F20-BB23-11D0-802B-0000F8037368}"
         Friend Const SnappingWindowProgID As String = "esriEditor.SnappingWindow"
 
-        Private ReadOnly m_app As IApplication
         Private m_state As esriEditState = esriEditState.esriStateNotEditing
         Private m_workspace As IWorkspace
         ' The edit workspace's own edit plumbing: the session, operations, undo and row events.
@@ -157,8 +156,6 @@ Namespace ESRI.ArcGIS.Editor
         Private ReadOnly m_extensions As New List(Of KeyValuePair(Of String(), IExtension))
         Private ReadOnly m_snapAgents As New List(Of FeatureSnapAgent)
         Private ReadOnly m_snappingWindow As SnappingWindow
-        Private m_snapTolerance As Double
-        Private m_snapToleranceUnits As esriSnapToleranceUnits = esriSnapToleranceUnits.esriSnapTolerancePixels
 
         ' The sketch: its geometry type, its parts (each a list of vertices), and the geometry last
         ' set or built from them.
@@ -183,7 +180,7 @@ Namespace ESRI.ArcGIS.Editor
         ''' </summary>
         Public Sub New(ByVal app As IApplication)
             If app Is Nothing Then Throw New ArgumentNullException("app")
-            m_app = app
+            Me.Parent = app
             m_snappingWindow = New SnappingWindow(Me)
             m_shapeConstructor = New ShapeConstructor(Me)
             Dim pApp As Object = app
@@ -258,28 +255,24 @@ Namespace ESRI.ArcGIS.Editor
                         Loop
                     End If
                 End If
-                Return New FeatureList(lFeatures)
+                Return New FeatureEnumerator(lFeatures)
             End Get
         End Property
 
         Public ReadOnly Property SelectionCount() As Integer Implements IEditor.SelectionCount
             Get
-                Return CType(EditSelection, FeatureList).Count
+                Return CType(EditSelection, FeatureEnumerator).Count
             End Get
         End Property
 
         ''' <summary>The focus map of the application's document.</summary>
         Public ReadOnly Property Map() As IMap Implements IEditor.Map
             Get
-                Return CType(m_app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+                Return CType(Parent.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
             End Get
         End Property
 
         Public ReadOnly Property Parent() As IApplication Implements IEditor.Parent
-            Get
-                Return m_app
-            End Get
-        End Property
 
         ''' <summary>An editor extension or the snapping window, by ProgID / class name or CLSID
         ''' (ignoring case); Nothing when none matches.</summary>
@@ -694,22 +687,7 @@ Namespace ESRI.ArcGIS.Editor
         End Property
 
         Public Property SnapTolerance() As Double Implements ISnapEnvironment.SnapTolerance
-            Get
-                Return m_snapTolerance
-            End Get
-            Set(ByVal value As Double)
-                m_snapTolerance = value
-            End Set
-        End Property
-
-        Public Property SnapToleranceUnits() As esriSnapToleranceUnits Implements ISnapEnvironment.SnapToleranceUnits
-            Get
-                Return m_snapToleranceUnits
-            End Get
-            Set(ByVal value As esriSnapToleranceUnits)
-                m_snapToleranceUnits = value
-            End Set
-        End Property
+        Public Property SnapToleranceUnits() As esriSnapToleranceUnits = esriSnapToleranceUnits.esriSnapTolerancePixels Implements ISnapEnvironment.SnapToleranceUnits
 
         ''' <summary>One feature snap agent per feature class shown in the map, in layer order; an
         ''' agent keeps its hit type for as long as its feature class stays in the map.</summary>
@@ -733,7 +711,6 @@ Namespace ESRI.ArcGIS.Editor
         Implements IFeatureSnapAgent
 
         Friend ReadOnly FeatureClass As IFeatureClass
-        Private m_hitType As esriGeometryHitPartType = esriGeometryHitPartType.esriGeometryPartNone
 
         Friend Sub New(ByVal pFC As IFeatureClass)
             FeatureClass = pFC
@@ -745,14 +722,7 @@ Namespace ESRI.ArcGIS.Editor
             End Get
         End Property
 
-        Public Property HitType() As esriGeometryHitPartType Implements IFeatureSnapAgent.HitType
-            Get
-                Return m_hitType
-            End Get
-            Set(ByVal value As esriGeometryHitPartType)
-                m_hitType = value
-            End Set
-        End Property
+        Public Property HitType() As esriGeometryHitPartType = esriGeometryHitPartType.esriGeometryPartNone Implements IFeatureSnapAgent.HitType
     End Class
 
     ''' <summary>The snapping window, as plain state: RefreshContents copies the snap agents' names
@@ -795,34 +765,6 @@ Namespace ESRI.ArcGIS.Editor
         End Sub
     End Class
 
-    ''' <summary>An IEnumFeature over a fixed list of features.</summary>
-    Friend Class FeatureList
-        Implements IEnumFeature
-
-        Private ReadOnly m_features As List(Of IFeature)
-        Private m_next As Integer
-
-        Friend Sub New(ByVal lFeatures As List(Of IFeature))
-            m_features = lFeatures
-        End Sub
-
-        Friend ReadOnly Property Count() As Integer
-            Get
-                Return m_features.Count
-            End Get
-        End Property
-
-        Public Function [Next]() As IFeature Implements IEnumFeature.Next
-            If m_next >= m_features.Count Then Return Nothing
-            m_next += 1
-            Return m_features(m_next - 1)
-        End Function
-
-        Public Sub Reset() Implements IEnumFeature.Reset
-            m_next = 0
-        End Sub
-    End Class
-
     ''' <summary>
     ''' The editor's straight-segment shape constructor. A left click sets Location to the map point
     ''' under the mouse (no snapping) and adds it to the sketch; a double click (or F2) finishes the
@@ -833,28 +775,15 @@ Namespace ESRI.ArcGIS.Editor
 
         Private ReadOnly m_editor As Editor
         Private m_location As IPoint
-        Private m_active As Boolean
-        Private m_angleConstraint As Double
-        Private m_constraint As esriSketchConstraint = esriSketchConstraint.esriConstraintNone
-        Private m_distanceConstraint As Double
-        Private m_streaming As Boolean
 
         Friend Sub New(ByVal pEditor As Editor)
             m_editor = pEditor
         End Sub
 
-        Friend ReadOnly Property Active() As Boolean
-            Get
-                Return m_active
-            End Get
-        End Property
-
         Public Sub Activate() Implements IShapeConstructor.Activate
-            m_active = True
         End Sub
 
         Public Sub Deactivate() Implements IShapeConstructor.Deactivate
-            m_active = False
         End Sub
 
         ''' <summary>The constructor keeps no state derived from the sketch, so there is nothing to
@@ -936,40 +865,9 @@ Namespace ESRI.ArcGIS.Editor
         End Property
 
         Public Property AngleConstraint() As Double Implements ISketchTool.AngleConstraint
-            Get
-                Return m_angleConstraint
-            End Get
-            Set(ByVal value As Double)
-                m_angleConstraint = value
-            End Set
-        End Property
-
-        Public Property Constraint() As esriSketchConstraint Implements ISketchTool.Constraint
-            Get
-                Return m_constraint
-            End Get
-            Set(ByVal value As esriSketchConstraint)
-                m_constraint = value
-            End Set
-        End Property
-
+        Public Property Constraint() As esriSketchConstraint = esriSketchConstraint.esriConstraintNone Implements ISketchTool.Constraint
         Public Property DistanceConstraint() As Double Implements ISketchTool.DistanceConstraint
-            Get
-                Return m_distanceConstraint
-            End Get
-            Set(ByVal value As Double)
-                m_distanceConstraint = value
-            End Set
-        End Property
-
         Public Property IsStreaming() As Boolean Implements ISketchTool.IsStreaming
-            Get
-                Return m_streaming
-            End Get
-            Set(ByVal value As Boolean)
-                m_streaming = value
-            End Set
-        End Property
     End Class
 
     ''' <summary>
@@ -1172,18 +1070,10 @@ Namespace ESRI.ArcGIS.Editor
     Public Class SketchOperation
         Implements ISketchOperation
 
-        Private m_menuString As String = ""
         Private m_editor As Editor
         Friend SavedParts As List(Of List(Of IPoint))
 
-        Public Property MenuString() As String Implements ISketchOperation.MenuString
-            Get
-                Return m_menuString
-            End Get
-            Set(ByVal value As String)
-                m_menuString = value
-            End Set
-        End Property
+        Public Property MenuString() As String = "" Implements ISketchOperation.MenuString
 
         Public Sub Start(ByVal editor As IEditor) Implements ISketchOperation.Start
             m_editor = TryCast(editor, Editor)

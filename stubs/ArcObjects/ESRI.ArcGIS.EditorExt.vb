@@ -40,7 +40,6 @@ Namespace ESRI.ArcGIS.EditorExt
         ReadOnly Property ResultJunctions() As ESRI.ArcGIS.Geodatabase.IEnumNetEID
     End Interface
 
-
     ''' <summary>
     ''' The Utility Network Analyst: the current network (over the map's flowline feature class),
     ''' the edge flags and barriers placed on it, and the trace tasks that run on them. A flag or
@@ -51,7 +50,6 @@ Namespace ESRI.ArcGIS.EditorExt
 
         Private ReadOnly m_application As ESRI.ArcGIS.Framework.IApplication
         Private m_network As ESRI.ArcGIS.Geodatabase.IGeometricNetwork
-        Private m_snapTolerance As Integer = 10
         Private ReadOnly m_flags As New List(Of ESRI.ArcGIS.NetworkAnalysis.IEdgeFlagDisplay)
         Private ReadOnly m_barriers As New List(Of ESRI.ArcGIS.NetworkAnalysis.IEdgeFlagDisplay)
         Private ReadOnly m_tasks As New List(Of TraceTask)
@@ -131,14 +129,7 @@ Namespace ESRI.ArcGIS.EditorExt
         End Property
 
         ''' <summary>In pixels.</summary>
-        Public Property SnapTolerance() As Integer Implements INetworkAnalysisExt.SnapTolerance
-            Get
-                Return m_snapTolerance
-            End Get
-            Set(ByVal value As Integer)
-                m_snapTolerance = value
-            End Set
-        End Property
+        Public Property SnapTolerance() As Integer = 10 Implements INetworkAnalysisExt.SnapTolerance
 #End Region
 
 #Region "Flags and barriers"
@@ -246,21 +237,16 @@ Namespace ESRI.ArcGIS.EditorExt
     Friend Class TraceTask
         Implements ITraceTask, ITraceTaskResults
 
-        Private ReadOnly m_name As String
         Private ReadOnly m_kind As TraceKind
         Private m_edges As ESRI.ArcGIS.Geodatabase.IEnumNetEID
         Private m_junctions As ESRI.ArcGIS.Geodatabase.IEnumNetEID
 
         Friend Sub New(ByVal sName As String, ByVal eKind As TraceKind)
-            m_name = sName
+            Me.Name = sName
             m_kind = eKind
         End Sub
 
         Public ReadOnly Property Name() As String Implements ITraceTask.Name
-            Get
-                Return m_name
-            End Get
-        End Property
 
         Public ReadOnly Property ResultEdges() As ESRI.ArcGIS.Geodatabase.IEnumNetEID Implements ITraceTaskResults.ResultEdges
             Get
@@ -426,81 +412,36 @@ Namespace ESRI.ArcGIS.EditorExt
     ''' <summary>The Solve command of the Utility Network Analyst toolbar: runs the current trace task.</summary>
     <System.Runtime.InteropServices.ProgId("esriEditorExt.TraceSolver")>
     Public Class TraceSolver
-        Implements ESRI.ArcGIS.SystemUI.ICommand
+        Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand
 
         Private m_application As ESRI.ArcGIS.Framework.IApplication
+
+        Public Sub New()
+            m_caption = "Solve"
+            m_category = "Network Analysis"
+            m_helpFile = ""
+            m_message = "Runs the current trace task on the flags and barriers"
+            m_name = "esriEditorExt.TraceSolver"
+            m_toolTip = "Solve"
+        End Sub
 
         Private Function Extension() As UtilityNetworkAnalysisExt
             If m_application Is Nothing Then Return Nothing
             Return TryCast(m_application.FindExtensionByName("Utility Network Analyst"), UtilityNetworkAnalysisExt)
         End Function
 
-        Public ReadOnly Property Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
-            Get
-                Return 0
-            End Get
-        End Property
-
-        Public ReadOnly Property Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
-            Get
-                Return "Solve"
-            End Get
-        End Property
-
-        Public ReadOnly Property Category() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Category
-            Get
-                Return "Network Analysis"
-            End Get
-        End Property
-
-        Public ReadOnly Property Checked() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Checked
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public ReadOnly Property Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
+        Public Overrides ReadOnly Property Enabled() As Boolean
             Get
                 Dim pExt As UtilityNetworkAnalysisExt = Extension()
                 Return pExt IsNot Nothing AndAlso pExt.EdgeFlagCount > 0
             End Get
         End Property
 
-        Public ReadOnly Property HelpContextID() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.HelpContextID
-            Get
-                Return 0
-            End Get
-        End Property
-
-        Public ReadOnly Property HelpFile() As String Implements ESRI.ArcGIS.SystemUI.ICommand.HelpFile
-            Get
-                Return ""
-            End Get
-        End Property
-
-        Public ReadOnly Property Message() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Message
-            Get
-                Return "Runs the current trace task on the flags and barriers"
-            End Get
-        End Property
-
-        Public ReadOnly Property Name() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Name
-            Get
-                Return "esriEditorExt.TraceSolver"
-            End Get
-        End Property
-
-        Public ReadOnly Property Tooltip() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Tooltip
-            Get
-                Return "Solve"
-            End Get
-        End Property
-
-        Public Sub OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
+        Public Overrides Sub OnCreate(ByVal hook As Object)
             m_application = TryCast(hook, ESRI.ArcGIS.Framework.IApplication)
         End Sub
 
-        Public Sub OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
+        Public Overrides Sub OnClick()
             Dim pExt As UtilityNetworkAnalysisExt = Extension()
             If pExt Is Nothing Then Throw New InvalidOperationException("The Utility Network Analyst extension is not loaded.")
             pExt.Solve()

@@ -63,7 +63,6 @@ Namespace ESRI.ArcGIS.Framework
     Public MustInherit Class HostApplication
         Implements IApplication
 
-        Private ReadOnly m_statusBar As New StatusBar
         Private ReadOnly m_extensions As New List(Of KeyValuePair(Of String(), Object))
         Private m_currentTool As ICommandItem
 
@@ -89,11 +88,7 @@ Namespace ESRI.ArcGIS.Framework
 
         Public MustOverride ReadOnly Property Document() As IDocument Implements IApplication.Document
 
-        Public ReadOnly Property StatusBar() As IStatusBar Implements IApplication.StatusBar
-            Get
-                Return m_statusBar
-            End Get
-        End Property
+        Public ReadOnly Property StatusBar() As IStatusBar = New StatusBar Implements IApplication.StatusBar
 
         Public ReadOnly Property hWnd() As Integer Implements IApplication.hWnd
             Get
@@ -123,13 +118,6 @@ Namespace ESRI.ArcGIS.Framework
             If ext Is Nothing Then Throw New ArgumentNullException("ext")
             m_extensions.Add(New KeyValuePair(Of String(), Object)(If(ids, New String() {}), ext))
         End Sub
-
-        ''' <summary>The extensions registered, in registration order (a copy).</summary>
-        Public ReadOnly Property Extensions() As List(Of Object)
-            Get
-                Return m_extensions.ConvertAll(Function(kv) kv.Value)
-            End Get
-        End Property
 
         ''' <summary>The extension one of whose ids equals the UID's value, ignoring case; Nothing if none.</summary>
         Public Function FindExtensionByCLSID(ByVal extensionCLSID As ESRI.ArcGIS.esriSystem.IUID) As ESRI.ArcGIS.esriSystem.IExtension Implements IApplication.FindExtensionByCLSID
@@ -179,11 +167,10 @@ Namespace ESRI.ArcGIS.Framework
     Public Class CommandItem
         Implements ICommandItem
 
-        Private ReadOnly m_command As ESRI.ArcGIS.SystemUI.ICommand
         Private ReadOnly m_hook As Object
 
         Friend Sub New(ByVal command As ESRI.ArcGIS.SystemUI.ICommand, ByVal hook As Object, ByVal sID As String, ByVal lSubType As Integer)
-            m_command = command
+            Me.Command = command
             m_hook = hook
             ID = sID
             SubType = lSubType
@@ -194,14 +181,10 @@ Namespace ESRI.ArcGIS.Framework
         Public ReadOnly Property SubType() As Integer
 
         Public ReadOnly Property Command() As ESRI.ArcGIS.SystemUI.ICommand Implements ICommandItem.Command
-            Get
-                Return m_command
-            End Get
-        End Property
 
         Public ReadOnly Property Name() As String
             Get
-                Return m_command.Name
+                Return Me.Command.Name
             End Get
         End Property
 
@@ -209,10 +192,10 @@ Namespace ESRI.ArcGIS.Framework
         ''' any other command is clicked.</summary>
         Public Sub Execute() Implements ICommandItem.Execute
             Dim pApp As IApplication = TryCast(m_hook, IApplication)
-            If TypeOf m_command Is ESRI.ArcGIS.SystemUI.ITool AndAlso pApp IsNot Nothing Then
+            If TypeOf Me.Command Is ESRI.ArcGIS.SystemUI.ITool AndAlso pApp IsNot Nothing Then
                 pApp.CurrentTool = Me
             Else
-                m_command.OnClick()
+                Me.Command.OnClick()
             End If
         End Sub
     End Class

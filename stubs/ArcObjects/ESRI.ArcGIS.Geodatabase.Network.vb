@@ -92,7 +92,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Private Shared ReadOnly s_networks As New System.Runtime.CompilerServices.ConditionalWeakTable(Of IFeatureClass, GeometricNetwork)
 
-        Private ReadOnly m_class As IFeatureClass
         Private ReadOnly m_edgeOIDs As New List(Of Integer)
         Private ReadOnly m_edgeFrom As New List(Of Integer)
         Private ReadOnly m_edgeTo As New List(Of Integer)
@@ -103,7 +102,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private ReadOnly m_incident As New List(Of List(Of Integer))
 
         Private Sub New(ByVal pClass As IFeatureClass)
-            m_class = pClass
+            Me.FeatureClass = pClass
         End Sub
 
         ''' <summary>True for the classes that take part in a network: polyline classes whose name ends
@@ -136,7 +135,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_edgeOIDs.Clear() : m_edgeFrom.Clear() : m_edgeTo.Clear() : m_edgeLength.Clear()
             m_edgeVertices.Clear() : m_edgeByOID.Clear() : m_junctionByKey.Clear() : m_incident.Clear()
             Dim pShapes As New SortedDictionary(Of Integer, ESRI.ArcGIS.Geometry.IGeometry)
-            Dim pCursor As IFeatureCursor = m_class.Search(Nothing, False)
+            Dim pCursor As IFeatureCursor = FeatureClass.Search(Nothing, False)
             Dim pFeature As IFeature = pCursor.NextFeature
             Do Until pFeature Is Nothing
                 pShapes(pFeature.OID) = pFeature.Shape
@@ -172,16 +171,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
 #Region "Friend plumbing (PointToEID, the network features, the Utility Network Analyst)"
         Friend ReadOnly Property FeatureClass() As IFeatureClass
-            Get
-                Return m_class
-            End Get
-        End Property
-
-        Friend ReadOnly Property EdgeCount() As Integer
-            Get
-                Return m_edgeOIDs.Count
-            End Get
-        End Property
 
         Friend ReadOnly Property JunctionCount() As Integer
             Get
@@ -214,7 +203,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Friend Function EdgeFeature(ByVal lEID As Integer) As IFeature
-            Return m_class.GetFeature(EdgeOID(lEID))
+            Return FeatureClass.GetFeature(EdgeOID(lEID))
         End Function
 
         ''' <summary>The edge EID of a feature of the class; 0 when the feature is no edge.</summary>
@@ -280,13 +269,13 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub QueryIDs(ByVal EID As Integer, ByVal elementType As esriElementType, ByRef userClassID As Integer, ByRef userID As Integer, ByRef userSubID As Integer) Implements INetElements.QueryIDs
             If Not IsEdgeType(elementType) Then Throw New ArgumentException("Junction " & EID & " has no feature in the stand-in's network.")
             userID = EdgeOID(EID)
-            userClassID = m_class.FeatureClassID
+            userClassID = FeatureClass.FeatureClassID
             userSubID = 0
         End Sub
 
         Public ReadOnly Property ClassByID(ByVal ClassID As Integer) As IFeatureClass Implements IFeatureClassContainer.ClassByID
             Get
-                If ClassID = m_class.FeatureClassID Then Return m_class
+                If ClassID = FeatureClass.FeatureClassID Then Return FeatureClass
                 Return Nothing
             End Get
         End Property
@@ -528,42 +517,15 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class EIDHelper
         Implements IEIDHelper
 
-        Private m_geometricNetwork As IGeometricNetwork
-        Private m_returnFeatures As Boolean
-        Private m_returnGeometries As Boolean
-
         Public Property GeometricNetwork() As IGeometricNetwork Implements IEIDHelper.GeometricNetwork
-            Get
-                Return m_geometricNetwork
-            End Get
-            Set(ByVal value As IGeometricNetwork)
-                m_geometricNetwork = value
-            End Set
-        End Property
-
         Public Property ReturnFeatures() As Boolean Implements IEIDHelper.ReturnFeatures
-            Get
-                Return m_returnFeatures
-            End Get
-            Set(ByVal value As Boolean)
-                m_returnFeatures = value
-            End Set
-        End Property
-
         Public Property ReturnGeometries() As Boolean Implements IEIDHelper.ReturnGeometries
-            Get
-                Return m_returnGeometries
-            End Get
-            Set(ByVal value As Boolean)
-                m_returnGeometries = value
-            End Set
-        End Property
 
         ''' <summary>One info per EID of the enumeration, in its order. The element type is the one the
         ''' enumeration was built with.</summary>
         Public Function CreateEnumEIDInfo(ByVal enumNetEID As IEnumNetEID) As IEnumEIDInfo Implements IEIDHelper.CreateEnumEIDInfo
             If enumNetEID Is Nothing Then Throw New ArgumentNullException("enumNetEID")
-            Dim pNet As ESRI.ArcGIS.Geodatabase.GeometricNetwork = TryCast(m_geometricNetwork, ESRI.ArcGIS.Geodatabase.GeometricNetwork)
+            Dim pNet As ESRI.ArcGIS.Geodatabase.GeometricNetwork = TryCast(GeometricNetwork, ESRI.ArcGIS.Geodatabase.GeometricNetwork)
             If pNet Is Nothing Then Throw New InvalidOperationException("EIDHelper.GeometricNetwork is not set to a geometric network.")
             Dim eType As esriElementType = esriElementType.esriETEdge
             Dim pArray As EnumNetEIDArray = TryCast(enumNetEID, EnumNetEIDArray)
@@ -574,7 +536,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Do Until lEID = 0
                 If Not pNet.IsValidElement(lEID, eType) Then Throw New ArgumentException("EID " & lEID & " is not an element of the network.")
                 Dim pFeature As IFeature = Nothing
-                If m_returnFeatures AndAlso ESRI.ArcGIS.Geodatabase.GeometricNetwork.IsEdgeType(eType) Then pFeature = pNet.EdgeFeature(lEID)
+                If ReturnFeatures AndAlso ESRI.ArcGIS.Geodatabase.GeometricNetwork.IsEdgeType(eType) Then pFeature = pNet.EdgeFeature(lEID)
                 pInfos.Add(New EIDInfo(pFeature))
                 lEID = enumNetEID.Next()
             Loop
@@ -585,17 +547,11 @@ Namespace ESRI.ArcGIS.Geodatabase
     Friend Class EIDInfo
         Implements IEIDInfo
 
-        Private ReadOnly m_feature As IFeature
-
         Friend Sub New(ByVal pFeature As IFeature)
-            m_feature = pFeature
+            Me.Feature = pFeature
         End Sub
 
         Public ReadOnly Property Feature() As IFeature Implements IEIDInfo.Feature
-            Get
-                Return m_feature
-            End Get
-        End Property
     End Class
 
     Friend Class EnumEIDInfo
@@ -625,26 +581,9 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Private ReadOnly m_eids As New System.Collections.Generic.List(Of Integer)
         Private m_position As Integer
-        Private m_network As INetwork
-        Private m_elementType As esriElementType
 
         Public Property Network() As INetwork Implements IEnumNetEIDBuilder.Network
-            Get
-                Return m_network
-            End Get
-            Set(ByVal value As INetwork)
-                m_network = value
-            End Set
-        End Property
-
         Public Property ElementType() As esriElementType Implements IEnumNetEIDBuilder.ElementType
-            Get
-                Return m_elementType
-            End Get
-            Set(ByVal value As esriElementType)
-                m_elementType = value
-            End Set
-        End Property
 
         Public Sub Add(ByVal EID As Integer) Implements IEnumNetEIDBuilder.Add
             m_eids.Add(EID)

@@ -164,6 +164,15 @@ Namespace ESRI.ArcGIS.Geodatabase
                 If i = iOID Then Continue For
                 dr(i) = ToColumnValue(Info.Fields.Field(i), oValues(i))
             Next
+            ' The geodatabase keeps the shape's length and area in their fields.
+            Dim iShape As Integer = Info.ShapeIndex
+            If iShape < 0 OrElse iShape >= oValues.Length Then Exit Sub
+            Dim pShape As ESRI.ArcGIS.Geometry.IGeometry = TryCast(oValues(iShape), ESRI.ArcGIS.Geometry.IGeometry)
+            Dim sShape As String = Info.Fields.Field(iShape).Name
+            Dim iLength As Integer = Info.Fields.FindField(sShape & "_Length")
+            Dim iArea As Integer = Info.Fields.FindField(sShape & "_Area")
+            If iLength >= 0 Then dr(iLength) = If(TypeOf pShape Is ESRI.ArcGIS.Geometry.ICurve AndAlso Not pShape.IsEmpty, CObj(CType(pShape, ESRI.ArcGIS.Geometry.ICurve).Length), DBNull.Value)
+            If iArea >= 0 Then dr(iArea) = If(TypeOf pShape Is ESRI.ArcGIS.Geometry.IArea AndAlso Not pShape.IsEmpty, CObj(CType(pShape, ESRI.ArcGIS.Geometry.IArea).Area), DBNull.Value)
         End Sub
 
         ''' <summary>The values a new row starts with: the fields' defaults, null elsewhere.</summary>
@@ -485,13 +494,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     End Class
 
-    Public Class TableClass
-        Inherits Table
-        Friend Sub New(ByVal pWS As Geodatabase.Workspace, ByVal pInfo As ClassInfo)
-            MyBase.New(pWS, pInfo)
-        End Sub
-    End Class
-
     ''' <summary>A table whose rows are features: one geometry field holds their shapes.</summary>
     Public Class FeatureClass
         Inherits Table
@@ -610,13 +612,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return p.GeometryDef.SpatialReference
             End Get
         End Property
-    End Class
-
-    Public Class FeatureClassClass
-        Inherits FeatureClass
-        Friend Sub New(ByVal pWS As Geodatabase.Workspace, ByVal pInfo As ClassInfo)
-            MyBase.New(pWS, pInfo)
-        End Sub
     End Class
 
 #Region "Rows"
@@ -869,55 +864,20 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements ISelectionSet
 
         Private ReadOnly m_pTable As Table
-        Private ReadOnly m_pIDs As New List(Of Integer)
         Private ReadOnly m_pSeen As New HashSet(Of Integer)
 
         Friend Sub New(ByVal pTable As Table)
             m_pTable = pTable
         End Sub
 
-        ''' <summary>The table the IDs belong to.</summary>
-        Public ReadOnly Property Target() As ITable
-            Get
-                Return m_pTable
-            End Get
-        End Property
-
-        ''' <summary>The IDs in the order they were added.</summary>
-        Public ReadOnly Property IDs() As IList(Of Integer)
-            Get
-                Return m_pIDs.AsReadOnly()
-            End Get
-        End Property
-
         Public ReadOnly Property Count() As Integer Implements ISelectionSet.Count
             Get
-                Return m_pIDs.Count
+                Return m_pSeen.Count
             End Get
         End Property
 
         Public Sub Add(ByVal OID As Integer)
-            If m_pSeen.Add(OID) Then m_pIDs.Add(OID)
-        End Sub
-
-        Public Sub Remove(ByVal OID As Integer)
-            If m_pSeen.Remove(OID) Then m_pIDs.Remove(OID)
-        End Sub
-
-        Public Sub Clear()
-            m_pSeen.Clear()
-            m_pIDs.Clear()
-        End Sub
-
-        Public Function Contains(ByVal OID As Integer) As Boolean
-            Return m_pSeen.Contains(OID)
-        End Function
-
-        ''' <summary>Adds the IDs of another set of the same table.</summary>
-        Public Sub Combine(ByVal other As SelectionSet)
-            For Each l As Integer In other.m_pIDs
-                Add(l)
-            Next
+            m_pSeen.Add(OID)
         End Sub
 
         ''' <summary>The selected rows that pass the filter, in object ID order.</summary>
@@ -940,6 +900,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub New(ByVal pFeatures As IEnumerable(Of IFeature))
             m_pList = New List(Of IFeature)(pFeatures)
         End Sub
+
+        Friend ReadOnly Property Count() As Integer
+            Get
+                Return m_pList.Count
+            End Get
+        End Property
 
         Public Function [Next]() As IFeature Implements IEnumFeature.Next
             If m_iNext >= m_pList.Count Then Return Nothing

@@ -29,7 +29,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend Classes As New List(Of Table)
         Friend FeatureDatasets As New List(Of FeatureDataset)
         Friend Domains As New List(Of IDomain)
-        Private m_lNextClassID As Integer = 1
         Friend Factory As IWorkspaceFactory
         Friend Kind As esriWorkspaceType = esriWorkspaceType.esriLocalDatabaseWorkspace
 
@@ -37,7 +36,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private m_pEditStart As WorkspaceState
         Private m_pOperationStart As WorkspaceState
         Private ReadOnly m_pUndo As New Stack(Of WorkspaceState)
-        Private ReadOnly m_pRedo As New Stack(Of WorkspaceState)
 
         ''' <summary>Raised when a row is stored for the first time (Store of a created row, insert cursor).</summary>
         Friend Event RowCreated(ByVal row As IRow)
@@ -117,14 +115,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             WorkspaceFile.FromDataSet(Me, ds)
         End Sub
 
-        Friend Property NextClassID() As Integer
-            Get
-                Return m_lNextClassID
-            End Get
-            Set(ByVal value As Integer)
-                m_lNextClassID = value
-            End Set
-        End Property
+        Friend Property NextClassID() As Integer = 1
 
 #End Region
 
@@ -185,13 +176,28 @@ Namespace ESRI.ArcGIS.Geodatabase
             If bFeatureClass Then
                 Dim iShape As Integer = pInfo.ShapeIndex
                 If iShape < 0 Then Throw New ArgumentException("A feature class needs a geometry field" & If(String.IsNullOrEmpty(sShapeField), "", " (" & sShapeField & ")") & ".")
+                ' Line and polygon classes get the length (and area) fields that the geodatabase
+                ' keeps up to date itself.
+                Dim pShapeField As IField = pInfo.Fields.Field(iShape)
+                Dim eShape As esriGeometryType = If(pShapeField.GeometryDef Is Nothing, esriGeometryType.esriGeometryPoint, pShapeField.GeometryDef.GeometryType)
+                If eShape = esriGeometryType.esriGeometryPolyline OrElse eShape = esriGeometryType.esriGeometryPolygon Then AddMaintainedField(pInfo, pShapeField.Name & "_Length")
+                If eShape = esriGeometryType.esriGeometryPolygon Then AddMaintainedField(pInfo, pShapeField.Name & "_Area")
             End If
-            pInfo.ClassID = m_lNextClassID
-            m_lNextClassID += 1
+            pInfo.ClassID = NextClassID
+            NextClassID += 1
             Dim pTable As Table = If(bFeatureClass, New FeatureClass(Me, pInfo), New Table(Me, pInfo))
             Classes.Add(pTable)
             Return pTable
         End Function
+
+        Private Shared Sub AddMaintainedField(ByVal pInfo As ClassInfo, ByVal sName As String)
+            If pInfo.Fields.FindField(sName) >= 0 Then Exit Sub
+            Dim pField As New Field
+            pField.Name = sName
+            pField.Type = esriFieldType.esriFieldTypeDouble
+            pField.Editable = False
+            pInfo.Fields.AddField(pField)
+        End Sub
 
         Friend Sub OnRowCreated(ByVal p As IRow)
             RaiseEvent RowCreated(p)
@@ -384,7 +390,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Next
             s.FeatureDatasets = New List(Of FeatureDataset)(FeatureDatasets)
             s.Domains = New List(Of IDomain)(Domains)
-            s.NextClassID = m_lNextClassID
+            s.NextClassID = NextClassID
             Return s
         End Function
 
@@ -396,20 +402,13 @@ Namespace ESRI.ArcGIS.Geodatabase
             Next
             FeatureDatasets = New List(Of FeatureDataset)(s.FeatureDatasets)
             Domains = New List(Of IDomain)(s.Domains)
-            m_lNextClassID = s.NextClassID
+            NextClassID = s.NextClassID
         End Sub
-
-        Friend ReadOnly Property IsBeingEdited() As Boolean
-            Get
-                Return m_bEditing
-            End Get
-        End Property
 
         Public Sub StartEditing(ByVal withUndoRedo As Boolean) Implements IWorkspaceEdit.StartEditing
             If m_bEditing Then Throw New Global.System.Runtime.InteropServices.COMException("The workspace is already being edited.")
             m_pEditStart = TakeState()
             m_pUndo.Clear()
-            m_pRedo.Clear()
             m_bEditing = True
         End Sub
 
@@ -425,7 +424,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_pEditStart = Nothing
             m_pOperationStart = Nothing
             m_pUndo.Clear()
-            m_pRedo.Clear()
         End Sub
 
         Public Sub StartEditOperation() Implements IWorkspaceEdit.StartEditOperation
@@ -435,7 +433,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub StopEditOperation() Implements IWorkspaceEdit.StopEditOperation
             If m_pOperationStart Is Nothing Then Throw New Global.System.Runtime.InteropServices.COMException("No edit operation was started.")
             m_pUndo.Push(m_pOperationStart)
-            m_pRedo.Clear()
             m_pOperationStart = Nothing
         End Sub
 
@@ -446,30 +443,10 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_pOperationStart = Nothing
         End Sub
 
-        Friend ReadOnly Property HasUndo() As Boolean
-            Get
-                Return m_pUndo.Count > 0
-            End Get
-        End Property
-
-        Friend ReadOnly Property HasRedo() As Boolean
-            Get
-                Return m_pRedo.Count > 0
-            End Get
-        End Property
-
         ''' <summary>Puts back the state before the last stopped operation.</summary>
         Friend Sub UndoEditOperation()
             If m_pUndo.Count = 0 Then Throw New InvalidOperationException("There is no edit operation to undo.")
-            m_pRedo.Push(TakeState())
             PutState(m_pUndo.Pop())
-        End Sub
-
-        ''' <summary>Does again the last undone operation.</summary>
-        Friend Sub RedoEditOperation()
-            If m_pRedo.Count = 0 Then Throw New InvalidOperationException("There is no edit operation to redo.")
-            m_pUndo.Push(TakeState())
-            PutState(m_pRedo.Pop())
         End Sub
 
 #End Region
@@ -606,15 +583,10 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Friend Class WorkspaceProperty
         Implements IWorkspaceProperty
-        Private ReadOnly m_bSupported As Boolean
         Friend Sub New(ByVal bSupported As Boolean)
-            m_bSupported = bSupported
+            Me.IsSupported = bSupported
         End Sub
         Public ReadOnly Property IsSupported() As Boolean Implements IWorkspaceProperty.IsSupported
-            Get
-                Return m_bSupported
-            End Get
-        End Property
     End Class
 
     Friend Class ConfigurationKeywordEnumerator
@@ -708,30 +680,22 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements IDatasetName, IName, IFeatureClassName, ICompressionInfo
 
         Private ReadOnly m_pWS As Workspace
-        Private m_sName As String
         Private ReadOnly m_eType As esriDatasetType
 
         Friend Sub New(ByVal pWS As Workspace, ByVal sName As String, ByVal eType As esriDatasetType)
             m_pWS = pWS
-            m_sName = sName
+            Name = sName
             m_eType = eType
         End Sub
 
         Public Property Name() As String Implements IDatasetName.Name
-            Get
-                Return m_sName
-            End Get
-            Set(ByVal value As String)
-                m_sName = value
-            End Set
-        End Property
 
         ''' <summary>The names of the feature classes of a feature dataset; empty for other datasets.</summary>
         Public ReadOnly Property SubsetNames() As IEnumDatasetName Implements IDatasetName.SubsetNames
             Get
                 Dim p As New List(Of IDatasetName)
                 If m_eType = esriDatasetType.esriDTFeatureDataset Then
-                    Dim f As FeatureDataset = m_pWS.FindFeatureDataset(m_sName)
+                    Dim f As FeatureDataset = m_pWS.FindFeatureDataset(Name)
                     If f IsNot Nothing Then
                         For Each t As Table In f.Members()
                             p.Add(New DatasetName(m_pWS, t.Info.Name, esriDatasetType.esriDTFeatureClass))
@@ -743,8 +707,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         Public Function Open() As Object Implements IName.Open
-            If m_eType = esriDatasetType.esriDTFeatureDataset Then Return m_pWS.OpenFeatureDataset(m_sName)
-            Return m_pWS.OpenTable(m_sName)
+            If m_eType = esriDatasetType.esriDTFeatureDataset Then Return m_pWS.OpenFeatureDataset(Name)
+            Return m_pWS.OpenTable(Name)
         End Function
 
         ''' <summary>A local database is never compressed.</summary>
@@ -759,22 +723,17 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class WorkspaceName
         Implements IWorkspaceName, IName
 
-        Private ReadOnly m_sPath As String
         Private ReadOnly m_pFactory As IWorkspaceFactory
 
         Public Sub New(ByVal sPath As String, ByVal pFactory As IWorkspaceFactory)
-            m_sPath = sPath
+            Me.PathName = sPath
             m_pFactory = pFactory
         End Sub
 
         Public ReadOnly Property PathName() As String
-            Get
-                Return m_sPath
-            End Get
-        End Property
 
         Public Function Open() As Object Implements IName.Open
-            Dim pWS As Workspace = Workspace.OpenFile(m_sPath)
+            Dim pWS As Workspace = Workspace.OpenFile(PathName)
             If pWS.Factory Is Nothing Then pWS.Factory = m_pFactory
             Return pWS
         End Function

@@ -495,18 +495,9 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits QueryFilter
         Implements ISpatialFilter
 
-        Private m_pGeometry As IGeometry
         Private m_sGeometryField As String = ""
-        Private m_eSpatialRel As esriSpatialRelEnum = esriSpatialRelEnum.esriSpatialRelIntersects
 
         Public Property Geometry() As IGeometry Implements ISpatialFilter.Geometry
-            Get
-                Return m_pGeometry
-            End Get
-            Set(ByVal value As IGeometry)
-                m_pGeometry = value
-            End Set
-        End Property
 
         Public Property GeometryField() As String Implements ISpatialFilter.GeometryField
             Get
@@ -517,14 +508,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Set
         End Property
 
-        Public Property SpatialRel() As esriSpatialRelEnum Implements ISpatialFilter.SpatialRel
-            Get
-                Return m_eSpatialRel
-            End Get
-            Set(ByVal value As esriSpatialRelEnum)
-                m_eSpatialRel = value
-            End Set
-        End Property
+        Public Property SpatialRel() As esriSpatialRelEnum = esriSpatialRelEnum.esriSpatialRelIntersects Implements ISpatialFilter.SpatialRel
     End Class
 
 #End Region
@@ -550,13 +534,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Private m_sName As String = ""
         Private m_sAliasName As String
-        Private m_eType As esriFieldType = esriFieldType.esriFieldTypeString
-        Private m_lLength As Integer
-        Private m_bIsNullable As Boolean = True
         Private m_bEditable As Nullable(Of Boolean)
-        Private m_oDefaultValue As Object
-        Private m_pDomain As IDomain
-        Private m_pGeometryDef As IGeometryDef
 
         Public Property Name() As String Implements IField.Name, IFieldEdit.Name
             Get
@@ -578,38 +556,15 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Set
         End Property
 
-        Public Property Type() As esriFieldType Implements IField.Type, IFieldEdit.Type
-            Get
-                Return m_eType
-            End Get
-            Set(ByVal value As esriFieldType)
-                m_eType = value
-            End Set
-        End Property
-
+        Public Property Type() As esriFieldType = esriFieldType.esriFieldTypeString Implements IField.Type, IFieldEdit.Type
         Public Property Length() As Integer Implements IField.Length, IFieldEdit.Length
-            Get
-                Return m_lLength
-            End Get
-            Set(ByVal value As Integer)
-                m_lLength = value
-            End Set
-        End Property
-
-        Public Property IsNullable() As Boolean Implements IField.IsNullable, IFieldEdit.IsNullable
-            Get
-                Return m_bIsNullable
-            End Get
-            Set(ByVal value As Boolean)
-                m_bIsNullable = value
-            End Set
-        End Property
+        Public Property IsNullable() As Boolean = True Implements IField.IsNullable, IFieldEdit.IsNullable
 
         ''' <summary>False for the object ID and global ID fields unless set otherwise.</summary>
         Public Property Editable() As Boolean Implements IField.Editable
             Get
                 If m_bEditable.HasValue Then Return m_bEditable.Value
-                Return m_eType <> esriFieldType.esriFieldTypeOID AndAlso m_eType <> esriFieldType.esriFieldTypeGlobalID
+                Return Type <> esriFieldType.esriFieldTypeOID AndAlso Type <> esriFieldType.esriFieldTypeGlobalID
             End Get
             Set(ByVal value As Boolean)
                 m_bEditable = value
@@ -617,31 +572,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         Public Property DefaultValue() As Object Implements IField.DefaultValue, IFieldEdit.DefaultValue
-            Get
-                Return m_oDefaultValue
-            End Get
-            Set(ByVal value As Object)
-                m_oDefaultValue = value
-            End Set
-        End Property
-
         Public Property Domain() As IDomain Implements IField.Domain, IFieldEdit.Domain
-            Get
-                Return m_pDomain
-            End Get
-            Set(ByVal value As IDomain)
-                m_pDomain = value
-            End Set
-        End Property
-
         Public Property GeometryDef() As IGeometryDef Implements IField.GeometryDef, IFieldEdit.GeometryDef
-            Get
-                Return m_pGeometryDef
-            End Get
-            Set(ByVal value As IGeometryDef)
-                m_pGeometryDef = value
-            End Set
-        End Property
 
         ''' <summary>A new field with the same description as pSource.</summary>
         Friend Shared Function CopyOf(ByVal pSource As IField) As Field
@@ -722,26 +654,8 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class GeometryDef
         Implements IGeometryDef, IGeometryDefEdit
 
-        Private m_eGeometryType As esriGeometryType
-        Private m_pSpatialReference As ISpatialReference
-
         Public Property GeometryType() As esriGeometryType Implements IGeometryDef.GeometryType, IGeometryDefEdit.GeometryType
-            Get
-                Return m_eGeometryType
-            End Get
-            Set(ByVal value As esriGeometryType)
-                m_eGeometryType = value
-            End Set
-        End Property
-
         Public Property SpatialReference() As ISpatialReference Implements IGeometryDef.SpatialReference, IGeometryDefEdit.SpatialReference
-            Get
-                Return m_pSpatialReference
-            End Get
-            Set(ByVal value As ISpatialReference)
-                m_pSpatialReference = value
-            End Set
-        End Property
     End Class
 
     ''' <summary>An attribute index: its name, its fields, unique or not, ascending or not.</summary>
@@ -749,9 +663,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements IIndex, IIndexEdit
 
         Private m_sName As String = ""
-        Private m_pFields As IFields
-        Private m_bIsUnique As Boolean
-        Private m_bIsAscending As Boolean = True
 
         Public Property Name() As String Implements IIndex.Name, IIndexEdit.Name
             Get
@@ -763,31 +674,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         Public Property Fields() As IFields Implements IIndex.Fields, IIndexEdit.Fields
-            Get
-                Return m_pFields
-            End Get
-            Set(ByVal value As IFields)
-                m_pFields = value
-            End Set
-        End Property
-
         Public Property IsUnique() As Boolean Implements IIndex.IsUnique, IIndexEdit.IsUnique
-            Get
-                Return m_bIsUnique
-            End Get
-            Set(ByVal value As Boolean)
-                m_bIsUnique = value
-            End Set
-        End Property
-
-        Public Property IsAscending() As Boolean Implements IIndex.IsAscending, IIndexEdit.IsAscending
-            Get
-                Return m_bIsAscending
-            End Get
-            Set(ByVal value As Boolean)
-                m_bIsAscending = value
-            End Set
-        End Property
+        Public Property IsAscending() As Boolean = True Implements IIndex.IsAscending, IIndexEdit.IsAscending
     End Class
 
     ''' <summary>
@@ -797,16 +685,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class FieldChecker
         Implements IFieldChecker
 
-        Private m_pValidateWorkspace As IWorkspace
-
         Public Property ValidateWorkspace() As IWorkspace Implements IFieldChecker.ValidateWorkspace
-            Get
-                Return m_pValidateWorkspace
-            End Get
-            Set(ByVal value As IWorkspace)
-                m_pValidateWorkspace = value
-            End Set
-        End Property
 
         Public Sub Validate(ByVal Fields As IFields, ByRef fieldError As IEnumFieldError, ByRef fixedFields As IFields) Implements IFieldChecker.Validate
             If Fields Is Nothing Then Throw New ArgumentNullException("Fields")
@@ -851,9 +730,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Private m_sName As String = ""
         Private m_sDescription As String = ""
-        Private m_eFieldType As esriFieldType = esriFieldType.esriFieldTypeInteger
-        Private m_eMergePolicy As esriMergePolicyType = esriMergePolicyType.esriMPTDefaultValue
-        Private m_eSplitPolicy As esriSplitPolicyType = esriSplitPolicyType.esriSPTDefaultValue
         Private ReadOnly m_pValues As New List(Of Object)
         Private ReadOnly m_pNames As New List(Of String)
 
@@ -875,32 +751,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Set
         End Property
 
-        Public Property FieldType() As esriFieldType Implements IDomain.FieldType
-            Get
-                Return m_eFieldType
-            End Get
-            Set(ByVal value As esriFieldType)
-                m_eFieldType = value
-            End Set
-        End Property
-
-        Public Property MergePolicy() As esriMergePolicyType Implements IDomain.MergePolicy
-            Get
-                Return m_eMergePolicy
-            End Get
-            Set(ByVal value As esriMergePolicyType)
-                m_eMergePolicy = value
-            End Set
-        End Property
-
-        Public Property SplitPolicy() As esriSplitPolicyType Implements IDomain.SplitPolicy
-            Get
-                Return m_eSplitPolicy
-            End Get
-            Set(ByVal value As esriSplitPolicyType)
-                m_eSplitPolicy = value
-            End Set
-        End Property
+        Public Property FieldType() As esriFieldType = esriFieldType.esriFieldTypeInteger Implements IDomain.FieldType
+        Public Property MergePolicy() As esriMergePolicyType = esriMergePolicyType.esriMPTDefaultValue Implements IDomain.MergePolicy
+        Public Property SplitPolicy() As esriSplitPolicyType = esriSplitPolicyType.esriSPTDefaultValue Implements IDomain.SplitPolicy
 
         ''' <summary>Adds a code; a value already in the domain is refused.</summary>
         Public Sub AddCode(ByVal Value As Object, ByVal Name As String) Implements ICodedValueDomain.AddCode
@@ -942,24 +795,19 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements ICursor, IFeatureCursor
 
         Private ReadOnly m_pRows As IList(Of IRow)
-        Private ReadOnly m_pFields As IFields
         Private m_iNext As Integer
 
         Public Sub New(ByVal pRows As IList(Of IRow), ByVal pFields As IFields)
             m_pRows = pRows
-            m_pFields = pFields
-            If m_pFields Is Nothing AndAlso pRows.Count > 0 Then m_pFields = pRows(0).Fields
+            Me.Fields = pFields
+            If Fields Is Nothing AndAlso pRows.Count > 0 Then Me.Fields = pRows(0).Fields
         End Sub
 
         Public ReadOnly Property Fields() As IFields Implements ICursor.Fields, IFeatureCursor.Fields
-            Get
-                Return m_pFields
-            End Get
-        End Property
 
         Public Function FindField(ByVal Name As String) As Integer Implements ICursor.FindField, IFeatureCursor.FindField
-            If m_pFields Is Nothing Then Return -1
-            Return m_pFields.FindField(Name)
+            If Fields Is Nothing Then Return -1
+            Return Fields.FindField(Name)
         End Function
 
         Public Function NextRow() As IRow Implements ICursor.NextRow

@@ -718,10 +718,6 @@ Namespace ESRI.ArcGIS.Geometry
 
     End Class
 
-    Public Class PolygonClass
-        Inherits Polygon
-    End Class
-
     ''' <summary>Each point is one part of one vertex.</summary>
     Public Class Multipoint
         Inherits PartGeometry
@@ -736,10 +732,6 @@ Namespace ESRI.ArcGIS.Geometry
         Friend Overrides Function NewOfKind() As PartGeometry
             Return New Multipoint
         End Function
-    End Class
-
-    Public Class MultipointClass
-        Inherits Multipoint
     End Class
 
     Public Class Envelope
@@ -976,10 +968,6 @@ Namespace ESRI.ArcGIS.Geometry
             End If
         End Sub
 
-    End Class
-
-    Public Class GeometryBagClass
-        Inherits GeometryBag
     End Class
 
     ''' <summary>Plane arithmetic on vertices.</summary>

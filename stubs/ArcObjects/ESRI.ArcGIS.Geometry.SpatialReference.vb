@@ -143,19 +143,6 @@ Namespace ESRI.ArcGIS.Geometry
             Return If(i >= 0, s.Substring(i + 1), s)
         End Function
 
-        ''' <summary>A spatial reference for a factory code: geographic when the code is one of esriSRGeoCSType, projected otherwise (for the workspace file).</summary>
-        Friend Function FromCode(ByVal iCode As Integer, ByVal sName As String) As ISpatialReference
-            Dim sr As SpatialReferenceBase
-            If [Enum].IsDefined(GetType(esriSRGeoCSType), iCode) Then
-                sr = New GeographicCoordinateSystem
-            Else
-                sr = New ProjectedCoordinateSystem
-            End If
-            sr.m_Code = iCode
-            sr.m_Name = If(sName, "")
-            Return sr
-        End Function
-
         ''' <summary>True when a and b are the same system: the same object, the same non-zero factory code, or the same definition.</summary>
         Friend Function SameSystem(ByVal a As ISpatialReference, ByVal b As ISpatialReference) As Boolean
             If a Is b Then Return True

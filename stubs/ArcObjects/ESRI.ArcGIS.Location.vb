@@ -34,169 +34,43 @@ Namespace ESRI.ArcGIS.Location
     Public Class RouteMeasureLineLocation
         Implements IRouteMeasureLineLocation
 
-        Private m_routeID As Object
-        Private m_measureUnit As ESRI.ArcGIS.Geometry.esriUnits
-        Private m_lateralOffset As Double
-
         Public Property RouteID() As Object Implements IRouteLocation.RouteID
-            Get
-                Return m_routeID
-            End Get
-            Set(ByVal value As Object)
-                m_routeID = value
-            End Set
-        End Property
-
         Public Property MeasureUnit() As ESRI.ArcGIS.Geometry.esriUnits Implements IRouteLocation.MeasureUnit
-            Get
-                Return m_measureUnit
-            End Get
-            Set(ByVal value As ESRI.ArcGIS.Geometry.esriUnits)
-                m_measureUnit = value
-            End Set
-        End Property
-
         Public Property LateralOffset() As Double Implements IRouteLocation.LateralOffset
-            Get
-                Return m_lateralOffset
-            End Get
-            Set(ByVal value As Double)
-                m_lateralOffset = value
-            End Set
-        End Property
-
-        Private m_fromMeasure As Double
-        Private m_toMeasure As Double
 
         Public Property FromMeasure() As Double Implements IRouteMeasureLineLocation.FromMeasure
-            Get
-                Return m_fromMeasure
-            End Get
-            Set(ByVal value As Double)
-                m_fromMeasure = value
-            End Set
-        End Property
-
         Public Property ToMeasure() As Double Implements IRouteMeasureLineLocation.ToMeasure
-            Get
-                Return m_toMeasure
-            End Get
-            Set(ByVal value As Double)
-                m_toMeasure = value
-            End Set
-        End Property
     End Class
 
     ''' <summary>One measure on a route.</summary>
     Public Class RouteMeasurePointLocation
         Implements IRouteMeasurePointLocation
 
-        Private m_routeID As Object
-        Private m_measureUnit As ESRI.ArcGIS.Geometry.esriUnits
-        Private m_lateralOffset As Double
-
         Public Property RouteID() As Object Implements IRouteLocation.RouteID
-            Get
-                Return m_routeID
-            End Get
-            Set(ByVal value As Object)
-                m_routeID = value
-            End Set
-        End Property
-
         Public Property MeasureUnit() As ESRI.ArcGIS.Geometry.esriUnits Implements IRouteLocation.MeasureUnit
-            Get
-                Return m_measureUnit
-            End Get
-            Set(ByVal value As ESRI.ArcGIS.Geometry.esriUnits)
-                m_measureUnit = value
-            End Set
-        End Property
-
         Public Property LateralOffset() As Double Implements IRouteLocation.LateralOffset
-            Get
-                Return m_lateralOffset
-            End Get
-            Set(ByVal value As Double)
-                m_lateralOffset = value
-            End Set
-        End Property
-
-        Private m_measure As Double
 
         Public Property Measure() As Double Implements IRouteMeasurePointLocation.Measure
-            Get
-                Return m_measure
-            End Get
-            Set(ByVal value As Double)
-                m_measure = value
-            End Set
-        End Property
     End Class
 
     ''' <summary>Names a route locator: the route feature class and how routes are identified.</summary>
     Public Class RouteMeasureLocatorName
         Implements IRouteLocatorName, ESRI.ArcGIS.Geodatabase.IName
 
-        Private m_routeFeatureClassName As ESRI.ArcGIS.Geodatabase.IName
-        Private m_routeIDFieldName As String = ""
-        Private m_routeIDIsUnique As Boolean
-        Private m_routeMeasureUnit As ESRI.ArcGIS.Geometry.esriUnits
-        Private m_routeWhereClause As String = ""
-
         ''' <summary>The route locator over the named route feature class.</summary>
         Public Function Open() As Object Implements ESRI.ArcGIS.Geodatabase.IName.Open
-            If m_routeFeatureClassName Is Nothing Then Throw New InvalidOperationException("RouteFeatureClassName is not set.")
-            Dim pRoutes As ESRI.ArcGIS.Geodatabase.IFeatureClass = TryCast(m_routeFeatureClassName.Open(), ESRI.ArcGIS.Geodatabase.IFeatureClass)
+            If RouteFeatureClassName Is Nothing Then Throw New InvalidOperationException("RouteFeatureClassName is not set.")
+            Dim pRoutes As ESRI.ArcGIS.Geodatabase.IFeatureClass = TryCast(RouteFeatureClassName.Open(), ESRI.ArcGIS.Geodatabase.IFeatureClass)
             If pRoutes Is Nothing Then Throw New InvalidOperationException("RouteFeatureClassName does not name a feature class.")
-            If String.IsNullOrEmpty(m_routeIDFieldName) Then Throw New InvalidOperationException("RouteIDFieldName is not set.")
-            Return New RouteMeasureLocator(pRoutes, m_routeIDFieldName, m_routeIDIsUnique, m_routeWhereClause)
+            If String.IsNullOrEmpty(RouteIDFieldName) Then Throw New InvalidOperationException("RouteIDFieldName is not set.")
+            Return New RouteMeasureLocator(pRoutes, RouteIDFieldName, RouteIDIsUnique, RouteWhereClause)
         End Function
 
         Public Property RouteFeatureClassName() As ESRI.ArcGIS.Geodatabase.IName Implements IRouteLocatorName.RouteFeatureClassName
-            Get
-                Return m_routeFeatureClassName
-            End Get
-            Set(ByVal value As ESRI.ArcGIS.Geodatabase.IName)
-                m_routeFeatureClassName = value
-            End Set
-        End Property
-
-        Public Property RouteIDFieldName() As String Implements IRouteLocatorName.RouteIDFieldName
-            Get
-                Return m_routeIDFieldName
-            End Get
-            Set(ByVal value As String)
-                m_routeIDFieldName = value
-            End Set
-        End Property
-
+        Public Property RouteIDFieldName() As String = "" Implements IRouteLocatorName.RouteIDFieldName
         Public Property RouteIDIsUnique() As Boolean Implements IRouteLocatorName.RouteIDIsUnique
-            Get
-                Return m_routeIDIsUnique
-            End Get
-            Set(ByVal value As Boolean)
-                m_routeIDIsUnique = value
-            End Set
-        End Property
-
         Public Property RouteMeasureUnit() As ESRI.ArcGIS.Geometry.esriUnits Implements IRouteLocatorName.RouteMeasureUnit
-            Get
-                Return m_routeMeasureUnit
-            End Get
-            Set(ByVal value As ESRI.ArcGIS.Geometry.esriUnits)
-                m_routeMeasureUnit = value
-            End Set
-        End Property
-
-        Public Property RouteWhereClause() As String Implements IRouteLocatorName.RouteWhereClause
-            Get
-                Return m_routeWhereClause
-            End Get
-            Set(ByVal value As String)
-                m_routeWhereClause = value
-            End Set
-        End Property
+        Public Property RouteWhereClause() As String = "" Implements IRouteLocatorName.RouteWhereClause
     End Class
 
     ''' <summary>

@@ -4,7 +4,8 @@ Imports ArcMapHost
 ''' <summary>
 ''' The host stand-in program's start against the real add-in: registration through the add-in's
 ''' ComRegisterFunctions, then the toolbars built from its IToolBarDef / IMenuDef / BaseMenu
-''' classes, every item created with its caption.
+''' classes, every item created with its caption. Each test unregisters again, so the categories
+''' (process-wide) do not start the add-in's editor extension in later tests.
 ''' </summary>
 Public Class StartTests
 
@@ -50,6 +51,7 @@ Public Class StartTests
             Assert.Equal(14 + 7, pDrop.DropDownItems.Count)
         Finally
             CType(pBar.View, ToolStrip).Dispose()
+            pRegistry.Unregister()
         End Try
     End Sub
 
@@ -64,6 +66,7 @@ Public Class StartTests
                          "Update Event featureclasses to the latest format.|Help", Captions(pBar.Items))
         Finally
             CType(pBar.View, ToolStrip).Dispose()
+            pRegistry.Unregister()
         End Try
     End Sub
 
