@@ -17,12 +17,11 @@ Public Class frmTextReport
     End Property
 
     ''' <summary>
-    ''' Hiding instead of disposing keeps the form and its text so it can be shown again. The
-    ''' report is shown modally: a dialog result hides it and ends ShowDialog (Mono's Hide does not).
+    ''' Hiding instead of disposing keeps the form and its text so it can be shown again.
     ''' </summary>
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
 
-        Me.DialogResult = DialogResult.Cancel
+        Me.Hide()
 
     End Sub
 

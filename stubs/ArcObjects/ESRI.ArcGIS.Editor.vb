@@ -12,7 +12,6 @@ Namespace ESRI.ArcGIS.Editor
         ReadOnly Property EditState() As esriEditState
         ReadOnly Property EditWorkspace() As IWorkspace
         ReadOnly Property EditSelection() As IEnumFeature
-        ReadOnly Property SelectionCount() As Integer
         ReadOnly Property Map() As IMap
         ReadOnly Property Parent() As IApplication
         Function FindExtension(ByVal extensionID As UID) As IExtension
@@ -44,7 +43,6 @@ Namespace ESRI.ArcGIS.Editor
         ReadOnly Property ShapeConstructor() As IShapeConstructor
         Sub FinishSketch()
         Sub FinishSketchPart()
-        Sub RefreshSketch()
     End Interface
 
     Public Interface IEditEvents_Event
@@ -52,8 +50,6 @@ Namespace ESRI.ArcGIS.Editor
         Event OnStopEditing As IEditEvents_OnStopEditingEventHandler
         Event OnSketchFinished As IEditEvents_OnSketchFinishedEventHandler
         Event OnCreateFeature As IEditEvents_OnCreateFeatureEventHandler
-        Event OnChangeFeature As IEditEvents_OnChangeFeatureEventHandler
-        Event OnDeleteFeature As IEditEvents_OnDeleteFeatureEventHandler
         Event OnSaveEdits As IEditEvents_OnSaveEditsEventHandler
         Event OnSketchModified As IEditEvents_OnSketchModifiedEventHandler
     End Interface
@@ -124,8 +120,6 @@ Namespace ESRI.ArcGIS.Editor
     Public Delegate Sub IEditEvents_OnStopEditingEventHandler(ByVal save As Boolean)
     Public Delegate Sub IEditEvents_OnSketchFinishedEventHandler()
     Public Delegate Sub IEditEvents_OnCreateFeatureEventHandler(ByVal obj As IObject)
-    Public Delegate Sub IEditEvents_OnChangeFeatureEventHandler(ByVal obj As IObject)
-    Public Delegate Sub IEditEvents_OnDeleteFeatureEventHandler(ByVal obj As IObject)
     Public Delegate Sub IEditEvents_OnSaveEditsEventHandler()
     Public Delegate Sub IEditEvents_OnSketchModifiedEventHandler()
     Public Delegate Sub IEditEvents5_OnShapeConstructorChangedEventHandler()
@@ -164,12 +158,15 @@ Namespace ESRI.ArcGIS.Editor
         Private m_sketchGeometry As IGeometry
         Private m_shapeConstructor As ShapeConstructor
 
+        ' The edit task the user picked in the host's Task list; a finished sketch runs it.
+        Friend Const CreateNewFeatureTask As String = "Create New Feature"
+        Friend Const CutPolygonsTask As String = "Cut Polygon Features"
+        Private m_taskName As String = CreateNewFeatureTask
+
         Public Event OnStartEditing As IEditEvents_OnStartEditingEventHandler Implements IEditEvents_Event.OnStartEditing
         Public Event OnStopEditing As IEditEvents_OnStopEditingEventHandler Implements IEditEvents_Event.OnStopEditing
         Public Event OnSketchFinished As IEditEvents_OnSketchFinishedEventHandler Implements IEditEvents_Event.OnSketchFinished
         Public Event OnCreateFeature As IEditEvents_OnCreateFeatureEventHandler Implements IEditEvents_Event.OnCreateFeature
-        Public Event OnChangeFeature As IEditEvents_OnChangeFeatureEventHandler Implements IEditEvents_Event.OnChangeFeature
-        Public Event OnDeleteFeature As IEditEvents_OnDeleteFeatureEventHandler Implements IEditEvents_Event.OnDeleteFeature
         Public Event OnSaveEdits As IEditEvents_OnSaveEditsEventHandler Implements IEditEvents_Event.OnSaveEdits
         Public Event OnSketchModified As IEditEvents_OnSketchModifiedEventHandler Implements IEditEvents_Event.OnSketchModified
         Public Event OnShapeConstructorChanged As IEditEvents5_OnShapeConstructorChangedEventHandler Implements IEditEvents5_Event.OnShapeConstructorChanged
@@ -259,12 +256,6 @@ Namespace ESRI.ArcGIS.Editor
             End Get
         End Property
 
-        Public ReadOnly Property SelectionCount() As Integer Implements IEditor.SelectionCount
-            Get
-                Return CType(EditSelection, FeatureEnumerator).Count
-            End Get
-        End Property
-
         ''' <summary>The focus map of the application's document.</summary>
         Public ReadOnly Property Map() As IMap Implements IEditor.Map
             Get
@@ -311,7 +302,7 @@ Namespace ESRI.ArcGIS.Editor
                     Exit For
                 End If
             Next
-            ResetSketch(CurrentLayerShapeType())
+            ResetSketch(TaskShapeType())
             RaiseEvent OnStartEditing()
         End Sub
 
@@ -394,14 +385,6 @@ Namespace ESRI.ArcGIS.Editor
             If TypeOf row Is IObject Then RaiseEvent OnCreateFeature(CType(row, IObject))
         End Sub
 
-        Private Sub WorkspaceRowChanged(ByVal row As IRow) Handles m_editWS.RowChanged
-            If TypeOf row Is IObject Then RaiseEvent OnChangeFeature(CType(row, IObject))
-        End Sub
-
-        Private Sub WorkspaceRowDeleted(ByVal row As IRow) Handles m_editWS.RowDeleted
-            If TypeOf row Is IObject Then RaiseEvent OnDeleteFeature(CType(row, IObject))
-        End Sub
-
         ' --- IEditLayers ---
 
         Public ReadOnly Property CurrentLayer() As IFeatureLayer Implements IEditLayers.CurrentLayer
@@ -422,13 +405,20 @@ Namespace ESRI.ArcGIS.Editor
         Public Sub SetCurrentLayer(ByVal layer As IFeatureLayer, ByVal subtype As Integer) Implements IEditLayers.SetCurrentLayer
             If Not IsEditable(layer) Then Throw New ArgumentException("Editor.SetCurrentLayer: the layer is not editable.", "layer")
             m_currentLayer = layer
-            ResetSketch(CurrentLayerShapeType())
+            ResetSketch(TaskShapeType())
         End Sub
 
         Private Function InEditWorkspace(ByVal pClass As Object) As Boolean
             Dim pDS As IDataset = TryCast(pClass, IDataset)
             If pDS Is Nothing OrElse m_workspace Is Nothing Then Return False
             Return pDS.Workspace Is m_workspace
+        End Function
+
+        ''' <summary>The sketch type of the current task: a line to cut with, else the current
+        ''' layer's shape type.</summary>
+        Private Function TaskShapeType() As esriGeometryType
+            If m_taskName = CutPolygonsTask Then Return esriGeometryType.esriGeometryPolyline
+            Return CurrentLayerShapeType()
         End Function
 
         Private Function CurrentLayerShapeType() As esriGeometryType
@@ -502,6 +492,21 @@ Namespace ESRI.ArcGIS.Editor
             End Get
         End Property
 
+        ''' <summary>The edit task the user picked in the host's Task list: "Create New Feature"
+        ''' (the default) or "Cut Polygon Features" (the sketch is a line that cuts the selected
+        ''' polygons when it is finished). While editing, picking a task starts an empty sketch of
+        ''' its type.</summary>
+        Public Property CurrentTaskName() As String
+            Get
+                Return m_taskName
+            End Get
+            Set(ByVal value As String)
+                If value <> CreateNewFeatureTask AndAlso value <> CutPolygonsTask Then Throw New ArgumentException("Editor.CurrentTaskName: no edit task named " & value & ".", "value")
+                m_taskName = value
+                If m_state = esriEditState.esriStateEditing Then ResetSketch(TaskShapeType())
+            End Set
+        End Property
+
         ''' <summary>Finishes the sketch: raises OnSketchFinished (the tool that drew the sketch reads
         ''' Geometry there), then starts an empty sketch. A sketch too short for its type is not
         ''' finished.</summary>
@@ -517,14 +522,11 @@ Namespace ESRI.ArcGIS.Editor
             RaiseEvent OnSketchModified()
         End Sub
 
-        ''' <summary>The stand-in draws no sketch, so there is nothing to redraw.</summary>
-        Public Sub RefreshSketch() Implements IEditSketch3.RefreshSketch
-        End Sub
-
         ''' <summary>
-        ''' Finishes the sketch. With createFeature (the built-in Sketch tool), a feature with the
-        ''' simplified sketch as its shape is first created in the current layer in its own operation, so
-        ''' OnCreateFeature comes before OnSketchFinished.
+        ''' Finishes the sketch. With the task "Cut Polygon Features" and a line sketch, the selected
+        ''' polygons are first cut by it (CutSelectedPolygons). Otherwise, with createFeature (the
+        ''' built-in Sketch tool), a feature with the simplified sketch as its shape is first created
+        ''' in the current layer in its own operation, so OnCreateFeature comes before OnSketchFinished.
         ''' </summary>
         Friend Sub FinishSketchCore(ByVal createFeature As Boolean)
             If m_state <> esriEditState.esriStateEditing Then Throw New InvalidOperationException("Editor.FinishSketch: no edit session is running.")
@@ -532,7 +534,9 @@ Namespace ESRI.ArcGIS.Editor
             If pGeom Is Nothing OrElse pGeom.IsEmpty Then Return
             ' The vertex steps of a finished sketch leave the undo history.
             DropSketchOperations()
-            If createFeature Then
+            If m_taskName = CutPolygonsTask AndAlso pGeom.GeometryType = esriGeometryType.esriGeometryPolyline Then
+                CutSelectedPolygons(CType(pGeom, GeometryBase))
+            ElseIf createFeature Then
                 If m_currentLayer Is Nothing Then Throw New InvalidOperationException("Editor.FinishSketch: there is no current layer to create the feature in.")
                 StartOperation()
                 Try
@@ -550,6 +554,59 @@ Namespace ESRI.ArcGIS.Editor
             RaiseEvent OnSketchFinished()
             m_parts = New List(Of List(Of IPoint))
             m_sketchGeometry = Nothing
+        End Sub
+
+        ''' <summary>
+        ''' The "Cut Polygon Features" task, in one operation: each polygon feature of the edit
+        ''' selection in the current layer that the line divides is cut into its pieces (the
+        ''' polygons NetTopologySuite forms from the polygon's rings noded with the line). The largest
+        ''' piece stays in the feature; each other piece becomes a new feature with the feature's
+        ''' editable attribute values.
+        ''' </summary>
+        Private Sub CutSelectedPolygons(ByVal pLine As GeometryBase)
+            If m_currentLayer Is Nothing OrElse m_currentLayer.FeatureClass.ShapeType <> esriGeometryType.esriGeometryPolygon Then Return
+            Dim pFC As IFeatureClass = m_currentLayer.FeatureClass
+            Dim gLine As NetTopologySuite.Geometries.Geometry = GeometryOps.ToNts(pLine)
+            Dim lDone As New List(Of Integer)
+            StartOperation()
+            Try
+                Dim pSel As IEnumFeature = EditSelection
+                Dim pFeat As IFeature = pSel.Next()
+                Do Until pFeat Is Nothing
+                    If pFeat.Class Is pFC AndAlso Not lDone.Contains(pFeat.OID) Then
+                        lDone.Add(pFeat.OID)
+                        Dim pShape As GeometryBase = CType(pFeat.Shape, GeometryBase)
+                        Dim gPoly As NetTopologySuite.Geometries.Geometry = GeometryOps.ToNts(pShape)
+                        Dim pPolygonizer As New NetTopologySuite.Operation.Polygonize.Polygonizer()
+                        pPolygonizer.Add(gPoly.Boundary.Union(gLine))
+                        Dim lPieces As New List(Of NetTopologySuite.Geometries.Geometry)
+                        For Each g As NetTopologySuite.Geometries.Geometry In pPolygonizer.GetPolygons()
+                            If gPoly.Contains(g.InteriorPoint) Then lPieces.Add(g)
+                        Next
+                        If lPieces.Count > 1 Then
+                            lPieces.Sort(Function(a, b) b.Area.CompareTo(a.Area))
+                            For i As Integer = 0 To lPieces.Count - 1
+                                Dim pPart As IGeometry = GeometryOps.FromNts(lPieces(i), esriGeometryType.esriGeometryPolygon, pShape, New IGeometry() {pShape, pLine})
+                                Dim pTarget As IFeature = pFeat
+                                If i > 0 Then
+                                    pTarget = pFC.CreateFeature()
+                                    For j As Integer = 0 To pFeat.Fields.FieldCount - 1
+                                        Dim pField As IField = pFeat.Fields.Field(j)
+                                        If pField.Editable AndAlso pField.Type <> esriFieldType.esriFieldTypeGeometry Then pTarget.Value(j) = pFeat.Value(j)
+                                    Next
+                                End If
+                                pTarget.Shape = pPart
+                                pTarget.Store()
+                            Next
+                        End If
+                    End If
+                    pFeat = pSel.Next()
+                Loop
+            Catch
+                AbortOperation()
+                Throw
+            End Try
+            StopOperation(CutPolygonsTask)
         End Sub
 
         ''' <summary>Adds a vertex to the current part of the sketch (a point sketch holds one).</summary>

@@ -341,12 +341,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Public ReadOnly Property ObjectClassID() As Integer Implements IObjectClass.ObjectClassID
-            Get
-                Return Info.ClassID
-            End Get
-        End Property
-
         Public ReadOnly Property AliasName() As String Implements IObjectClass.AliasName
             Get
                 Return If(String.IsNullOrEmpty(Info.AliasName), Info.Name, Info.AliasName)
@@ -405,9 +399,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             For Each l As Integer In FindOIDs(QueryFilter)
                 Dim dr As DataRow = FindDataRow(l)
                 If dr Is Nothing Then Continue For
-                Dim pRow As Row = MakeRow(dr)
                 Data.Rows.Remove(dr)
-                m_pWS.OnRowDeleted(pRow)
             Next
         End Sub
 
@@ -515,12 +507,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Dim p As IField = ShapeField
                 If p Is Nothing OrElse p.GeometryDef Is Nothing Then Return esriGeometryType.esriGeometryNull
                 Return p.GeometryDef.GeometryType
-            End Get
-        End Property
-
-        Public ReadOnly Property FeatureType() As esriFeatureType Implements IFeatureClass.FeatureType
-            Get
-                Return esriFeatureType.esriFTSimple
             End Get
         End Property
 
@@ -704,8 +690,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             If m_bNew Then
                 m_bNew = False
                 m_pTable.m_pWS.OnRowCreated(Me)
-            Else
-                m_pTable.m_pWS.OnRowChanged(Me)
             End If
         End Sub
 
@@ -713,7 +697,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim dr As DataRow = m_pTable.FindDataRow(m_lOID)
             If dr Is Nothing Then Throw New Global.System.Runtime.InteropServices.COMException("The row " & m_lOID & " of " & m_pTable.Info.Name & " no longer exists.")
             m_pTable.Data.Rows.Remove(dr)
-            m_pTable.m_pWS.OnRowDeleted(Me)
         End Sub
     End Class
 
@@ -900,12 +883,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub New(ByVal pFeatures As IEnumerable(Of IFeature))
             m_pList = New List(Of IFeature)(pFeatures)
         End Sub
-
-        Friend ReadOnly Property Count() As Integer
-            Get
-                Return m_pList.Count
-            End Get
-        End Property
 
         Public Function [Next]() As IFeature Implements IEnumFeature.Next
             If m_iNext >= m_pList.Count Then Return Nothing

@@ -39,10 +39,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ''' <summary>Raised when a row is stored for the first time (Store of a created row, insert cursor).</summary>
         Friend Event RowCreated(ByVal row As IRow)
-        ''' <summary>Raised when a stored row is stored again with its changes.</summary>
-        Friend Event RowChanged(ByVal row As IRow)
-        ''' <summary>Raised when a row is deleted.</summary>
-        Friend Event RowDeleted(ByVal row As IRow)
 
         Private Sub New(ByVal sPath As String, ByVal sFile As String)
             m_sPath = sPath
@@ -201,14 +197,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Friend Sub OnRowCreated(ByVal p As IRow)
             RaiseEvent RowCreated(p)
-        End Sub
-
-        Friend Sub OnRowChanged(ByVal p As IRow)
-            RaiseEvent RowChanged(p)
-        End Sub
-
-        Friend Sub OnRowDeleted(ByVal p As IRow)
-            RaiseEvent RowDeleted(p)
         End Sub
 
 #End Region

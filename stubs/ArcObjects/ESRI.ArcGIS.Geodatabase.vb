@@ -57,7 +57,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IObjectClass
         Inherits IClass
-        ReadOnly Property ObjectClassID() As Integer
         ReadOnly Property AliasName() As String
     End Interface
 
@@ -77,7 +76,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IFeatureClass
         Inherits IObjectClass
         ReadOnly Property ShapeType() As esriGeometryType
-        ReadOnly Property FeatureType() As esriFeatureType
         ReadOnly Property ShapeFieldName() As String
         ReadOnly Property AreaField() As IField
         ReadOnly Property LengthField() As IField
@@ -137,7 +135,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IQueryFilter
         Property WhereClause() As String
-        Property SubFields() As String
     End Interface
 
     Public Interface ISpatialFilter
@@ -460,12 +457,11 @@ Namespace ESRI.ArcGIS.Geodatabase
 
 #Region "Filters"
 
-    ''' <summary>An attribute filter: a where clause and the fields wanted.</summary>
+    ''' <summary>An attribute filter: a where clause.</summary>
     Public Class QueryFilter
         Implements IQueryFilter
 
         Private m_sWhereClause As String = ""
-        Private m_sSubFields As String = "*"
 
         Public Property WhereClause() As String Implements IQueryFilter.WhereClause
             Get
@@ -473,15 +469,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
             Set(ByVal value As String)
                 m_sWhereClause = If(value, "")
-            End Set
-        End Property
-
-        Public Property SubFields() As String Implements IQueryFilter.SubFields
-            Get
-                Return m_sSubFields
-            End Get
-            Set(ByVal value As String)
-                m_sSubFields = If(String.IsNullOrEmpty(value), "*", value)
             End Set
         End Property
     End Class

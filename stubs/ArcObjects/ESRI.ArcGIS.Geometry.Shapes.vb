@@ -228,11 +228,6 @@ Namespace ESRI.ArcGIS.Geometry
             V.Y = Y
         End Sub
 
-        Public Sub QueryCoords(ByRef X As Double, ByRef Y As Double) Implements IPoint.QueryCoords
-            X = V.X
-            Y = V.Y
-        End Sub
-
         Friend Overrides ReadOnly Property Kind As esriGeometryType
             Get
                 Return esriGeometryType.esriGeometryPoint

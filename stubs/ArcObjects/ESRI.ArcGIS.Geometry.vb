@@ -22,7 +22,6 @@ Namespace ESRI.ArcGIS.Geometry
         Property M As Double
         Property Z As Double
         Sub PutCoords(ByVal X As Double, ByVal Y As Double)
-        Sub QueryCoords(ByRef X As Double, ByRef Y As Double)
     End Interface
 
     Public Interface ICurve
