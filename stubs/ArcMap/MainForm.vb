@@ -137,6 +137,9 @@ Public Class MainForm
 
     ''' <summary>The host's idle work: poll the commands and the status bar, redraw the map.</summary>
     Private Sub Poll(ByVal sender As Object, ByVal e As EventArgs)
+        ' A modal dialog that the add-in hides (rather than closes) leaves its owner disabled under
+        ' Mono; the host window comes back once no modal dialog is shown.
+        If Not Me.Enabled AndAlso Not ModalShown() Then Me.Enabled = True
         m_builder.Poll()
         Try
             Dim s As String = m_app.StatusBar.Message(0)
@@ -156,6 +159,13 @@ Public Class MainForm
         If m_map IsNot Nothing Then m_map.Invalidate()
     End Sub
 
+    Private Shared Function ModalShown() As Boolean
+        For Each f As Form In Application.OpenForms
+            If f.Modal AndAlso f.Visible Then Return True
+        Next
+        Return False
+    End Function
+
     ''' <summary>Selecting a layer in the list makes it the document's selected layer.</summary>
     Private Sub LayerSelected(ByVal sender As Object, ByVal e As EventArgs)
         Try
@@ -173,6 +183,20 @@ Public Class MainForm
         Dim [stop] As New ToolStripMenuItem("Stop Editing", Nothing, Sub(s, e) EditorCall("Stop Editing", AddressOf StopEditing))
         m_editItems = New ToolStripMenuItem() {start, save, [stop]}
         menu.DropDownItems.AddRange(m_editItems)
+        ' Task: what the editor does with a finished sketch.
+        Dim task As New ToolStripMenuItem("Task")
+        For Each sTask As String In New String() {"Create New Feature", "Cut Polygon Features"}
+            Dim sName As String = sTask
+            Dim item As New ToolStripMenuItem(sName, Nothing, Sub(s, e) EditorCall("Task", Sub() CType(m_editor, ESRI.ArcGIS.Editor.Editor).CurrentTaskName = sName))
+            task.DropDownItems.Add(item)
+        Next
+        AddHandler task.DropDownOpening, Sub()
+                                             For Each item As ToolStripMenuItem In task.DropDownItems
+                                                 item.Checked = (item.Text = CType(m_editor, ESRI.ArcGIS.Editor.Editor).CurrentTaskName)
+                                             Next
+                                         End Sub
+        menu.DropDownItems.Add(New ToolStripSeparator())
+        menu.DropDownItems.Add(task)
         Return menu
     End Function
 

@@ -431,6 +431,38 @@ Public Class EventTests
     End Sub
 
     <Fact>
+    Public Sub SplitAreaEvent_TheHostCutsIt_RejectedThenAccepted()
+        ' The whole-waterbody event (x 20-60, y 10-50) cut by a line along x = 30, the host's edit
+        ' task being "Cut Polygon Features": pieces of 1200 (kept in the event) and 400.
+        Task("Create Area Event - Entire Waterbody", "HEMArea")
+        SelectAt(40, 30)
+        Dim sPID As String = Rows("HEMArea", "Permanent_Identifier")(0)
+        m_pEditor.CurrentTaskName = "Cut Polygon Features"
+        Task("Split Event", "HEMArea")
+        Using d As New DialogAnswerer()
+            d.Answer(DialogResult.No)
+            SelectAt(40, 30)
+            Sketch(30, 0, 30, 60)
+            m_pSketch.OnDblClick()
+            ' Rejected: the cut is undone.
+            Assert.Equal(New String() {"HEM: Split Event: Accept these split geometries?"}, d.Seen.ToArray())
+            Assert.Equal(New String() {"W1 1600 " & sPID}, Rows("HEMArea", "ReachCode", "AREA", "Permanent_Identifier").ToArray())
+
+            d.Answer(DialogResult.Yes)
+            Sketch(30, 0, 30, 60)
+            m_pSketch.OnDblClick()
+            Assert.Equal(3, d.Seen.Count)
+            Assert.Equal(New String() {"W1 1200", "W1 400"}, Rows("HEMArea", "ReachCode", "AREA").ToArray())
+            ' Accepted: each piece gets its own new identifier, listed in the closing message.
+            Dim lPIDs As List(Of String) = Rows("HEMArea", "Permanent_Identifier")
+            Assert.DoesNotContain(sPID, lPIDs)
+            Assert.NotEqual(lPIDs(0), lPIDs(1))
+            Assert.Contains("PermID: " & UCase(lPIDs(0)), d.Seen(2))
+            Assert.Contains("PermID: " & UCase(lPIDs(1)), d.Seen(2))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MeasureLinearDistanceAndGoXDistance()
         Task("Measure Linear Distance", "HEMLine")
         Dim sMeters As String = Nothing
