@@ -121,10 +121,6 @@ Partial Public Class clsEditEvents
                     pCmdBars = m_pApp.Document.CommandBars
                     pCmdBars.Find(uid, False, False)
                 End If
-                ' The combos are the windows the toolbar shows for the two controls' hWnd; a host
-                ' that has not read them yet gets them made here, by the same routines.
-                If mdlShared.mUCEditTask Is Nothing Then GetEditTaskHandle()
-                If mdlShared.mUCEditTarget Is Nothing Then GetEditTargetHandle()
                 LoadEditTasks()
                 LoadEditTargets("POINT")
                 m_HEMDict = New clsHEMObjectsDict

@@ -236,7 +236,11 @@ Namespace ESRI.ArcGIS.Framework
                 Dim pUID As New ESRI.ArcGIS.esriSystem.UID
                 pUID.Value = pDef.ID
                 pUID.SubType = pDef.SubType
-                Add(pUID)
+                Dim pItem As ICommandItem = Add(pUID)
+                ' The host shows a tool control's window on the bar, so it asks for the window
+                ' (hWnd) when the bar is made.
+                Dim pControl As ESRI.ArcGIS.SystemUI.IToolControl = If(pItem Is Nothing, Nothing, TryCast(pItem.Command, ESRI.ArcGIS.SystemUI.IToolControl))
+                If pControl IsNot Nothing Then pControl.hWnd.ToString()
             Next
         End Sub
 
