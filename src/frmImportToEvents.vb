@@ -130,6 +130,7 @@ Public Class frmImportToEvents
     ''' </summary>
     Private Sub cmdImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdImport.Click
         Dim pFCur As IFeatureCursor = Nothing
+        Dim bQCWasOn As Boolean = ImportQCIsOn
         Try
             Dim pMxDoc As IMxDocument = m_pApp.Document
             Dim pTargetFC As IFeatureClass
@@ -191,6 +192,9 @@ Public Class frmImportToEvents
             Else
                 pFeatSel.SelectionSet.Search(Nothing, False, pFCur)
             End If
+            ' With ImportQCIsOn and no QC form open, MakeFlag returns no flag for an ambiguous
+            ' SUPPRESS choice instead of asking, so the feature is listed for review.
+            ImportQCIsOn = True
             SetHourglass(True)
             pFeat = pFCur.NextFeature
             Do Until pFeat Is Nothing
@@ -230,6 +234,7 @@ Public Class frmImportToEvents
             SetHourglass(False)
             Call showErrorMessage(True, ex, "HEM Error")
         Finally
+            ImportQCIsOn = bQCWasOn
             pFCur = Nothing
         End Try
     End Sub
