@@ -45,6 +45,24 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_sFile = sFile
         End Sub
 
+        ''' <summary>A personal geodatabase keeps what is written outside an edit session at once:
+        ''' here such writes reach the file when an edit session starts or the program ends.</summary>
+        Shared Sub New()
+            AddHandler AppDomain.CurrentDomain.ProcessExit,
+                Sub()
+                    SyncLock s_pOpen
+                        For Each pWS As Workspace In s_pOpen.Values
+                            If Not pWS.m_bEditing AndAlso pWS.Kind = esriWorkspaceType.esriLocalDatabaseWorkspace Then
+                                Try
+                                    pWS.Save()
+                                Catch ex As Exception
+                                End Try
+                            End If
+                        Next
+                    End SyncLock
+                End Sub
+        End Sub
+
 #Region "Files"
 
         ''' <summary>The file a path names: the path itself, or workspace.xml inside a folder.</summary>
@@ -395,6 +413,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public Sub StartEditing(ByVal withUndoRedo As Boolean) Implements IWorkspaceEdit.StartEditing
             If m_bEditing Then Throw New Global.System.Runtime.InteropServices.COMException("The workspace is already being edited.")
+            If Kind = esriWorkspaceType.esriLocalDatabaseWorkspace Then Save()
             m_pEditStart = TakeState()
             m_pUndo.Clear()
             m_bEditing = True
