@@ -240,7 +240,9 @@ Namespace ESRI.ArcGIS.Framework
                 ' The host shows a tool control's window on the bar, so it asks for the window
                 ' (hWnd) when the bar is made.
                 Dim pControl As ESRI.ArcGIS.SystemUI.IToolControl = If(pItem Is Nothing, Nothing, TryCast(pItem.Command, ESRI.ArcGIS.SystemUI.IToolControl))
-                If pControl IsNot Nothing Then pControl.hWnd.ToString()
+                If pControl IsNot Nothing Then
+                    Dim hWnd As Integer = pControl.hWnd
+                End If
             Next
         End Sub
 
