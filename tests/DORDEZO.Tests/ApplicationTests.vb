@@ -9,30 +9,6 @@ Imports ESRI.ArcGIS.Geometry
 ''' </summary>
 Public Class ApplicationTests
 
-    Private Shared Function NewField(ByVal sName As String, ByVal eType As esriFieldType, Optional ByVal eShape As esriGeometryType = esriGeometryType.esriGeometryNull) As IField
-        Dim pField As IFieldEdit = New Field
-        pField.Name = sName
-        pField.Type = eType
-        If eType = esriFieldType.esriFieldTypeString Then pField.Length = 50
-        If eType = esriFieldType.esriFieldTypeGeometry Then
-            Dim pDef As IGeometryDefEdit = New GeometryDef
-            pDef.GeometryType = eShape
-            pField.GeometryDef = pDef
-        End If
-        Return pField
-    End Function
-
-    ''' <summary>An empty feature class: OBJECTID, Shape, then the text fields given.</summary>
-    Private Shared Function NewClass(ByVal ws As IWorkspace, ByVal sName As String, ByVal eShape As esriGeometryType, ByVal ParamArray sTextFields() As String) As IFeatureClass
-        Dim pFields As IFieldsEdit = New Fields
-        pFields.AddField(NewField("OBJECTID", esriFieldType.esriFieldTypeOID))
-        pFields.AddField(NewField("Shape", esriFieldType.esriFieldTypeGeometry, eShape))
-        For Each s As String In sTextFields
-            pFields.AddField(NewField(s, esriFieldType.esriFieldTypeString))
-        Next
-        Return CType(ws, IFeatureWorkspace).CreateFeatureClass(sName, pFields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-    End Function
-
     Private Shared Function Layer(ByVal fc As IFeatureClass) As FeatureLayer
         Return New FeatureLayer With {.FeatureClass = fc, .Name = CType(fc, IDataset).Name}
     End Function

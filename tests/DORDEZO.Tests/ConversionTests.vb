@@ -41,8 +41,8 @@ Public Class ConversionTests
 
         NewTable("NHDStatus", "ID:I", "Permanent_Identifier:S", "Status:I")
         Dim pParams As ITable = NewTable("NHDProcessingParameters", "ParameterName:S", "ParameterValue:S")
-        AddRow(pParams, "ParameterName", "SchemaVersion", "ParameterValue", sSchemaVersion)
-        AddRow(pParams, "ParameterName", "Processing_Organization", "ParameterValue", "")
+        SetValues(pParams.CreateRow, "ParameterName", "SchemaVersion", "ParameterValue", sSchemaVersion)
+        SetValues(pParams.CreateRow, "ParameterName", "Processing_Organization", "ParameterValue", "")
         ' The HEM metadata tables came with the tracking table; the NHD ones have the same fields.
         For Each sName As String In {"Metadata", "FeatureToMetadata", "SourceCitation"}
             Dim pHEMFields As IFields = m_pFWS.OpenTable("HEM" & sName).Fields
@@ -53,10 +53,6 @@ Public Class ConversionTests
             m_pFWS.CreateTable("NHD" & sName, pFields, Nothing, Nothing, "")
         Next
     End Sub
-
-    Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
-    End Function
 
     ''' <summary>A new table; each field is "name:S" (text) or "name:I" (integer), all nullable.</summary>
     Private Function NewTable(ByVal sName As String, ByVal ParamArray fields() As String) As ITable
@@ -69,41 +65,18 @@ Public Class ConversionTests
         Return m_pFWS.CreateTable(sName, pFields, Nothing, Nothing, "")
     End Function
 
-    Private Shared Sub AddRow(ByVal pTable As ITable, ByVal ParamArray nameValues() As Object)
-        Dim pRow As IRow = pTable.CreateRow
-        For i As Integer = 0 To nameValues.Length - 1 Step 2
-            pRow.Value(pRow.Fields.FindField(CStr(nameValues(i)))) = nameValues(i + 1)
-        Next
-        pRow.Store()
-    End Sub
-
     Private Shared Sub AddPoint(ByVal pFC As IFeatureClass, ByVal sPermID As String, ByVal lComID As Integer, ByVal dMeasure As Double)
         Dim pPoint As IPoint = New ESRI.ArcGIS.Geometry.Point
         pPoint.PutCoords(dMeasure, 0)
         Dim pFeat As IFeature = pFC.CreateFeature
         pFeat.Shape = pPoint
-        AddValues(pFeat, "ComID", lComID, "Permanent_Identifier", If(sPermID, CObj(DBNull.Value)), "ReachCode", "17110005000001",
+        SetValues(pFeat, "ComID", lComID, "Permanent_Identifier", If(sPermID, CObj(DBNull.Value)), "ReachCode", "17110005000001",
                   "ReachSMDate", #1/2/2010#, "EventDate", #3/4/2011#, "Measure", dMeasure, "EventType", 1)
-    End Sub
-
-    Private Shared Sub AddValues(ByVal pRow As IRow, ByVal ParamArray nameValues() As Object)
-        For i As Integer = 0 To nameValues.Length - 1 Step 2
-            pRow.Value(pRow.Fields.FindField(CStr(nameValues(i)))) = nameValues(i + 1)
-        Next
-        pRow.Store()
     End Sub
 
     ''' <summary>The rows of a table (ordered by ObjectID), as "v1,v2,..." per row joined by "|".</summary>
     Private Function Rows(ByVal sTable As String, ByVal ParamArray fields() As String) As String
-        Dim pTable As ITable = m_pFWS.OpenTable(sTable)
-        Dim pCursor As ICursor = pTable.Search(Nothing, False)
-        Dim lRows As New List(Of String)
-        Dim pRow As IRow = pCursor.NextRow
-        Do Until pRow Is Nothing
-            lRows.Add(String.Join(",", fields.Select(Function(f) Convert.ToString(pRow.Value(pRow.Fields.FindField(f))))))
-            pRow = pCursor.NextRow
-        Loop
-        Return String.Join("|", lRows)
+        Return HostFixture.Rows(m_pFWS.OpenTable(sTable), fields)
     End Function
 
     ''' <summary>Creates the command on the catalog and clicks it, answering the dialogs in turn.</summary>
@@ -141,9 +114,9 @@ Public Class ConversionTests
             pFeat = pCursor.NextFeature
         Loop
         AddPoint(pHEM, "P3", 3, 30)
-        AddRow(m_pFWS.OpenTable("HEMFeatureToMetadata"), "ComID", 3, "DuuID", 5, "Permanent_Identifier", "P3", "Meta_ProcessID", "M1")
-        AddRow(m_pFWS.OpenTable("HEMMetadata"), "DuuID", 5, "Meta_ProcessID", "M1", "ProcessDescription", "field survey")
-        AddRow(m_pFWS.OpenTable("HEMSourceCitation"), "Source_DatasetID", "S1", "DuuID", 5, "Meta_ProcessID", "M1", "Title", "survey")
+        SetValues(m_pFWS.OpenTable("HEMFeatureToMetadata").CreateRow, "ComID", 3, "DuuID", 5, "Permanent_Identifier", "P3", "Meta_ProcessID", "M1")
+        SetValues(m_pFWS.OpenTable("HEMMetadata").CreateRow, "DuuID", 5, "Meta_ProcessID", "M1", "ProcessDescription", "field survey")
+        SetValues(m_pFWS.OpenTable("HEMSourceCitation").CreateRow, "Source_DatasetID", "S1", "DuuID", 5, "Meta_ProcessID", "M1", "Title", "survey")
     End Sub
 
     <Fact>
@@ -240,12 +213,12 @@ Public Class ConversionTests
         For Each sID As String In {"A", "B"}
             Dim pFeat As IFeature = pFC.CreateFeature
             pFeat.Shape = New ESRI.ArcGIS.Geometry.Point With {.X = 1, .Y = 2}
-            AddValues(pFeat, "ComID", If(sID = "A", 1, 2), "ID", sID, "OFFSET", 2.5, "ReachCode", "17110005000001",
+            SetValues(pFeat, "ComID", If(sID = "A", 1, 2), "ID", sID, "OFFSET", 2.5, "ReachCode", "17110005000001",
                       "ReachSMDate", #1/2/2010#, "Measure", 50.0, "EventType", 1)
         Next
-        AddRow(m_pFWS.OpenTable("HEMMetadata"), "DuuID", 7, "ProcessDescription", "old session")
-        AddRow(m_pFWS.OpenTable("HEMFeatureToMetadata"), "ComID", 1, "DuuID", 7)
-        AddRow(m_pFWS.OpenTable("HEMSourceCitation"), "DuuID", 7, "Title", "old source")
+        SetValues(m_pFWS.OpenTable("HEMMetadata").CreateRow, "DuuID", 7, "ProcessDescription", "old session")
+        SetValues(m_pFWS.OpenTable("HEMFeatureToMetadata").CreateRow, "ComID", 1, "DuuID", 7)
+        SetValues(m_pFWS.OpenTable("HEMSourceCitation").CreateRow, "DuuID", 7, "Title", "old source")
     End Sub
 
     <Fact>
@@ -290,10 +263,7 @@ Public Class ConversionTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-            f.Dispose()
-        Next
+        CloseOpenForms()
         m_pMainWindow.Dispose()
     End Sub
 

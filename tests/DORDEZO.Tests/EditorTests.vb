@@ -12,7 +12,6 @@ Imports ESRI.ArcGIS.Geometry
 Public Class EditorTests
     Implements IDisposable
 
-    Private ReadOnly m_sRegKey As String = "HKEY_CLASSES_ROOT\CLSID\{" & GetType(clsEditEvents).GUID.ToString() & "}"
     Private ReadOnly m_pWS As IWorkspace
     Private ReadOnly m_pApp As ESRI.ArcGIS.ArcMap.Application
     Private ReadOnly m_pEditor As Editor
@@ -25,44 +24,14 @@ Public Class EditorTests
         mUCEditTask = New ucEditTask
         mUCEditTarget = New ucEditTarget
         m_pWS = NewWorkspace()
-        Dim pSetupApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap()
-        For Each sClass As String In New String() {"HEMPointEvents:POINT", "HEMAreaEvents:AREA", "NHDWaterbody:AREA", "NHDFlowline:LINE", "HYDRO_NET_Junctions:POINT"}
-            Dim s() As String = sClass.Split(":"c)
-            Assert.NotNull(CreateEventObjects(pSetupApp, m_pWS, s(0), s(1), False, False, New ProjectedCoordinateSystem))
-        Next
+        CreateEventClasses(m_pWS, "HEMPointEvents:POINT", "HEMAreaEvents:AREA", "NHDWaterbody:AREA", "NHDFlowline:LINE", "HYDRO_NET_Junctions:POINT")
         m_pApp = NewArcMap(m_pWS)
-        clsEditEvents.Reg(m_sRegKey)
-        m_pEditor = New Editor(m_pApp)
+        m_pEditor = NewEditorWithHEMExtension(m_pApp)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If m_pEditor.EditState = esriEditState.esriStateEditing Then m_pEditor.StopEditing(False)
-        m_pEditor.Shutdown()
-        clsEditEvents.Unreg(m_sRegKey)
-        mUCEditTask.Dispose()
-        mUCEditTarget.Dispose()
-        mUCEditTask = Nothing
-        mUCEditTarget = Nothing
+        ShutDownEditorWithHEMExtension(m_pEditor)
     End Sub
-
-    Private Function Layer(ByVal sName As String) As IFeatureLayer
-        Dim pEnum As IEnumLayer = CType(m_pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.Layers(Nothing, True)
-        pEnum.Reset()
-        Dim pLayer As ILayer = pEnum.Next()
-        Do Until pLayer Is Nothing OrElse pLayer.Name = sName
-            pLayer = pEnum.Next()
-        Loop
-        Return CType(pLayer, IFeatureLayer)
-    End Function
-
-    ' The combos are Friend controls of the user controls; the tests reach them by name.
-    Private Shared Function TaskCombo() As System.Windows.Forms.ComboBox
-        Return CType(mUCEditTask.Controls("cboEditTask"), System.Windows.Forms.ComboBox)
-    End Function
-
-    Private Shared Function TargetCombo() As System.Windows.Forms.ComboBox
-        Return CType(mUCEditTarget.Controls("cboEditTarget"), System.Windows.Forms.ComboBox)
-    End Function
 
     Private Shared Function Items(ByVal cbo As System.Windows.Forms.ComboBox) As String()
         Dim l As New List(Of String)
@@ -96,11 +65,11 @@ Public Class EditorTests
         MetadataSessionON = False
         m_Candidate = New clsCandidate
         m_Candidate.Route = "01020003000123"
-        Dim pAreas As IFeatureClass = Layer("HEMAreaEvents").FeatureClass
+        Dim pAreas As IFeatureClass = LayerNamed(m_pApp, "HEMAreaEvents").FeatureClass
 
         ' The built-in Sketch tool draws the area in the target layer; clsEditEvents keeps the new
         ' feature from OnCreateFeature.
-        CType(m_pEditor, IEditLayers).SetCurrentLayer(Layer("HEMAreaEvents"), 0)
+        CType(m_pEditor, IEditLayers).SetCurrentLayer(LayerNamed(m_pApp, "HEMAreaEvents"), 0)
         Dim pSketch As New SketchTool
         pSketch.OnCreate(m_pApp)
         pSketch.OnClick()

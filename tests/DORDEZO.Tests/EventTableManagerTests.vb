@@ -29,10 +29,7 @@ Public Class EventTableManagerTests
         Dim pWS As IWorkspace = NewWorkspace()
         Dim pTrack As ITable = GetHEMTrackTable(CType(pWS, IFeatureWorkspace), Nothing, True)
         For i As Integer = 0 To entries.Length - 1 Step 2
-            Dim pRow As IRow = pTrack.CreateRow
-            pRow.Value(pRow.Fields.FindField("EVENT_NAME")) = entries(i)
-            pRow.Value(pRow.Fields.FindField("EVENT_TYPE")) = entries(i + 1)
-            pRow.Store()
+            SetValues(pTrack.CreateRow, "EVENT_NAME", entries(i), "EVENT_TYPE", entries(i + 1))
         Next
         Return pWS
     End Function
@@ -139,10 +136,7 @@ Public Class EventTableManagerTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-            f.Dispose()
-        Next
+        CloseOpenForms()
         m_pMainWindow.Dispose()
     End Sub
 

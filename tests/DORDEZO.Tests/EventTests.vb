@@ -18,7 +18,6 @@ Imports ESRI.ArcGIS.SystemUI
 Public Class EventTests
     Implements IDisposable
 
-    Private ReadOnly m_sRegKey As String = "HKEY_CLASSES_ROOT\CLSID\{" & GetType(clsEditEvents).GUID.ToString() & "}"
     Private ReadOnly m_pWS As IWorkspace
     Private ReadOnly m_pApp As ESRI.ArcGIS.ArcMap.Application
     Private ReadOnly m_pEditor As Editor
@@ -42,11 +41,11 @@ Public Class EventTests
         mUCEditTarget = Nothing
 
         m_pWS = NewWorkspace()
-        Dim pFL As IFeatureClass = NewClass("NHDFlowline", esriGeometryType.esriGeometryPolyline, "ReachCode", "FType", "FCode", "Permanent_Identifier")
+        Dim pFL As IFeatureClass = NewClass(m_pWS, "NHDFlowline", esriGeometryType.esriGeometryPolyline, "ReachCode", "FType", "FCode", "Permanent_Identifier")
         For i As Integer = 0 To 2
-            AddFeature(pFL, Line(i * 100, 0, i * 100 + 100, 0, True), "R" & (i + 1), "460", "46000", "F" & (i + 1))
+            AddFeature(pFL, Line(i * 100, 0, 100, i * 100 + 100, 0, 0), "R" & (i + 1), "460", "46000", "F" & (i + 1))
         Next
-        Dim pWB As IFeatureClass = NewClass("NHDWaterbody", esriGeometryType.esriGeometryPolygon, "ReachCode", "FType", "FCode", "Permanent_Identifier")
+        Dim pWB As IFeatureClass = NewClass(m_pWS, "NHDWaterbody", esriGeometryType.esriGeometryPolygon, "ReachCode", "FType", "FCode", "Permanent_Identifier")
         AddFeature(pWB, Square(20, 10, 40), "W1", "390", "39004", "WB1")
         ' The reaches' dates (GetReachSMDate).
         Dim pFields As IFieldsEdit = New Fields
@@ -68,12 +67,11 @@ Public Class EventTests
 
         m_pApp = NewArcMap(m_pWS)
         Dim pUNA As New ESRI.ArcGIS.EditorExt.UtilityNetworkAnalysisExt(m_pApp)
-        clsEditEvents.Reg(m_sRegKey)
-        m_pEditor = New Editor(m_pApp)
-        Item("DORDEZO.clsCmdEditTask")
-        Item("DORDEZO.clsCmdEditTarget")
-        m_pSelect = CType(Item("DORDEZO.clsToolSelectEvent").Command, ITool)
-        m_pSketch = CType(Item("DORDEZO.clsToolHEMSketcher10").Command, ITool)
+        m_pEditor = NewEditorWithHEMExtension(m_pApp)
+        CommandItem(m_pApp, "DORDEZO.clsCmdEditTask")
+        CommandItem(m_pApp, "DORDEZO.clsCmdEditTarget")
+        m_pSelect = CType(CommandItem(m_pApp, "DORDEZO.clsToolSelectEvent").Command, ITool)
+        m_pSketch = CType(CommandItem(m_pApp, "DORDEZO.clsToolHEMSketcher10").Command, ITool)
         m_pEditor.StartEditing(m_pWS)
         DrawHEMElements = True
         AllowNullBlankReach = False
@@ -83,71 +81,12 @@ Public Class EventTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_pApp.CurrentTool = Nothing
-        If m_pEditor.EditState = esriEditState.esriStateEditing Then m_pEditor.StopEditing(False)
-        m_pEditor.Shutdown()
-        clsEditEvents.Unreg(m_sRegKey)
-        mUCEditTask.Dispose()
-        mUCEditTarget.Dispose()
-        mUCEditTask = Nothing
-        mUCEditTarget = Nothing
+        ShutDownEditorWithHEMExtension(m_pEditor)
         m_CandidateEvtSelect = Nothing
         m_Candidate = Nothing
     End Sub
 
 #Region "Builders"
-
-    Private Function Item(ByVal sProgID As String) As ICommandItem
-        Dim pUID As New UID
-        pUID.Value = sProgID
-        Return m_pApp.Document.CommandBars.Find(pUID)
-    End Function
-
-    Private Shared Function NewField(ByVal sName As String, ByVal eType As esriFieldType, Optional ByVal eShape As esriGeometryType = esriGeometryType.esriGeometryNull) As IField
-        Dim pField As IFieldEdit = New Field
-        pField.Name = sName
-        pField.Type = eType
-        If eType = esriFieldType.esriFieldTypeString Then pField.Length = 50
-        If eType = esriFieldType.esriFieldTypeGeometry Then
-            Dim pDef As IGeometryDefEdit = New GeometryDef
-            pDef.GeometryType = eShape
-            pField.GeometryDef = pDef
-        End If
-        Return pField
-    End Function
-
-    Private Function NewClass(ByVal sName As String, ByVal eShape As esriGeometryType, ByVal ParamArray sTextFields() As String) As IFeatureClass
-        Dim pFields As IFieldsEdit = New Fields
-        pFields.AddField(NewField("OBJECTID", esriFieldType.esriFieldTypeOID))
-        pFields.AddField(NewField("Shape", esriFieldType.esriFieldTypeGeometry, eShape))
-        For Each s As String In sTextFields
-            pFields.AddField(NewField(s, esriFieldType.esriFieldTypeString))
-        Next
-        Return CType(m_pWS, IFeatureWorkspace).CreateFeatureClass(sName, pFields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-    End Function
-
-    Private Shared Function Pt(ByVal x As Double, ByVal y As Double, Optional ByVal m As Double = Double.NaN) As IPoint
-        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.PutCoords(x, y)
-        p.M = m
-        Return p
-    End Function
-
-    ''' <summary>A straight line; with measures, 100 at its start and 0 at its end.</summary>
-    Private Shared Function Line(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, Optional ByVal bMeasured As Boolean = False) As IPolyline
-        Dim pLine As New Polyline
-        CType(pLine, IMAware).MAware = bMeasured
-        CType(pLine, IPointCollection).AddPoint(Pt(x1, y1, 100))
-        CType(pLine, IPointCollection).AddPoint(Pt(x2, y2, 0))
-        Return pLine
-    End Function
-
-    Private Shared Function Square(ByVal x As Double, ByVal y As Double, ByVal d As Double) As IPolygon
-        Dim pPoly As New Polygon
-        For Each p As IPoint In New IPoint() {Pt(x, y), Pt(x, y + d), Pt(x + d, y + d), Pt(x + d, y), Pt(x, y)}
-            CType(pPoly, IPointCollection).AddPoint(p)
-        Next
-        Return pPoly
-    End Function
 
     Private Shared Function AddFeature(ByVal fc As IFeatureClass, ByVal g As IGeometry, ByVal ParamArray sValues() As String) As IFeature
         Dim f As IFeature = fc.CreateFeature()
@@ -185,19 +124,19 @@ Public Class EventTests
 
     ''' <summary>Chooses the task and target in the toolbar's combos, as the user does.</summary>
     Private Sub Task(ByVal sTask As String, Optional ByVal sTarget As String = Nothing)
-        CType(mUCEditTask.Controls("cboEditTask"), ComboBox).SelectedItem = sTask
-        If sTarget IsNot Nothing Then CType(mUCEditTarget.Controls("cboEditTarget"), ComboBox).SelectedItem = sTarget
+        TaskCombo().SelectedItem = sTask
+        If sTarget IsNot Nothing Then TargetCombo().SelectedItem = sTarget
     End Sub
 
     ''' <summary>Makes the sketch tool current (the host clicks it) and clicks at (x, y).</summary>
     Private Sub Click(ByVal x As Integer, ByVal y As Integer, Optional ByVal iShift As Integer = 0)
-        m_pApp.CurrentTool = Item("DORDEZO.clsToolHEMSketcher10")
+        m_pApp.CurrentTool = CommandItem(m_pApp, "DORDEZO.clsToolHEMSketcher10")
         m_pSketch.OnMouseDown(1, iShift, x, y)
         m_pSketch.OnMouseUp(1, iShift, x, y)
     End Sub
 
     Private Sub SelectAt(ByVal x As Integer, ByVal y As Integer)
-        m_pApp.CurrentTool = Item("DORDEZO.clsToolSelectEvent")
+        m_pApp.CurrentTool = CommandItem(m_pApp, "DORDEZO.clsToolSelectEvent")
         m_pSelect.OnMouseDown(1, 0, x, y)
         m_pSelect.OnMouseUp(1, 0, x, y)
     End Sub
@@ -205,10 +144,6 @@ Public Class EventTests
     Private Shared Sub NoDialogs(ByVal d As DialogAnswerer)
         If d.Seen.Count > 0 Then Throw New Xunit.Sdk.XunitException("Dialogs: " & String.Join(" | ", d.Seen))
     End Sub
-
-    Private Shared Function Errors(ByVal d As DialogAnswerer) As List(Of String)
-        Return d.Seen.FindAll(Function(s) s.Contains("Error"))
-    End Function
 
 #End Region
 
@@ -289,10 +224,10 @@ Public Class EventTests
             Task("Update Point Event", "HEMPoint")
             SelectAt(130, 0)
             Assert.True(SelEventComplete)
-            Assert.Same(Item("DORDEZO.clsToolHEMSketcher10"), m_pApp.CurrentTool)
+            Assert.Same(CommandItem(m_pApp, "DORDEZO.clsToolHEMSketcher10"), m_pApp.CurrentTool)
             Sketch(170, 1)
             Assert.Equal(New String() {"R2 30 " & sPointPID}, Rows("HEMPoint", "ReachCode", "Measure", "Permanent_Identifier").ToArray())
-            Assert.Same(Item("DORDEZO.clsToolSelectEvent"), m_pApp.CurrentTool)
+            Assert.Same(CommandItem(m_pApp, "DORDEZO.clsToolSelectEvent"), m_pApp.CurrentTool)
 
             ' The line's from end goes to x 160, its to end to x 190: R2 10-40, same identifier.
             Task("Update Line Event", "HEMLine")
@@ -349,7 +284,7 @@ Public Class EventTests
             ' sketch tool and finished with a double click.
             Task("Create Area Event - Partial Waterbody", "HEMArea")
             SelectAt(40, 30)
-            Assert.Same(Item("DORDEZO.clsToolHEMSketcher10"), m_pApp.CurrentTool)
+            Assert.Same(CommandItem(m_pApp, "DORDEZO.clsToolHEMSketcher10"), m_pApp.CurrentTool)
             Sketch(25, 15, 25, 45, 45, 45)
             m_pSketch.OnDblClick()
             NoDialogs(d)
@@ -365,7 +300,7 @@ Public Class EventTests
             Task("Update Area Event", "HEMArea")
             SelectAt(26, 40)
             Assert.Equal(New String() {"Select Event: ", "HEM: Update Area Event: Change to new Waterbody?"}, d.Seen.ToArray())
-            Assert.Same(Item("DORDEZO.clsToolHEMSketcher10"), m_pApp.CurrentTool)
+            Assert.Same(CommandItem(m_pApp, "DORDEZO.clsToolHEMSketcher10"), m_pApp.CurrentTool)
             Sketch(30, 20, 30, 40, 50, 40, 50, 20)
             m_pSketch.OnDblClick()
             Assert.Equal(New String() {"Select Event: ", "HEM: Update Area Event: Change to new Waterbody?"}, d.Seen.ToArray())
@@ -396,7 +331,7 @@ Public Class EventTests
             d.Answer(Press("cmdOK", AddressOf SelectAll))
             d.Answer(Press("cmdOK"))
             Task("Merge Events", "HEMLine")
-            m_pApp.CurrentTool = Item("DORDEZO.clsToolSelectEvent")
+            m_pApp.CurrentTool = CommandItem(m_pApp, "DORDEZO.clsToolSelectEvent")
             m_pSelect.OnMouseDown(1, 0, 140, -1)
             m_pSelect.OnMouseMove(1, 0, 160, 1)
             m_pSelect.OnMouseUp(1, 0, 160, 1)

@@ -16,7 +16,6 @@ Imports ESRI.ArcGIS.SystemUI
 Public Class ImportTests
     Implements IDisposable
 
-    Private ReadOnly m_sRegKey As String = "HKEY_CLASSES_ROOT\CLSID\{" & GetType(clsEditEvents).GUID.ToString() & "}"
     Private ReadOnly m_pWS As IWorkspace
     Private ReadOnly m_pApp As ESRI.ArcGIS.ArcMap.Application
     Private ReadOnly m_pEditor As Editor
@@ -35,11 +34,7 @@ Public Class ImportTests
         mUCEditTask = New ucEditTask
         mUCEditTarget = New ucEditTarget
         m_pWS = NewWorkspace()
-        Dim pSetupApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap()
-        For Each sClass As String In New String() {"HEMPointEvents:POINT", "HEMLineEvents:LINE", "HEMAreaEvents:AREA", "NHDWaterbody:AREA"}
-            Dim s() As String = sClass.Split(":"c)
-            Assert.NotNull(CreateEventObjects(pSetupApp, m_pWS, s(0), s(1), False, False, New ProjectedCoordinateSystem))
-        Next
+        CreateEventClasses(m_pWS, "HEMPointEvents:POINT", "HEMLineEvents:LINE", "HEMAreaEvents:AREA", "NHDWaterbody:AREA")
         Dim pFWS As IFeatureWorkspace = CType(m_pWS, IFeatureWorkspace)
         Dim pFlow As IFeatureClass = pFWS.CreateFeatureClass("NHDFlowline", NewFields(esriGeometryType.esriGeometryPolyline, "ReachCode:S", "Permanent_Identifier:S", "Resolution:I"), Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
         Dim pDates As ITable = pFWS.CreateTable("NHDReachCode_ComID", NewFields(Nothing, "ReachCode:S", "ReachSMDate:D"), Nothing, Nothing, "")
@@ -52,47 +47,16 @@ Public Class ImportTests
         Next
         AddFeature(pFWS.OpenFeatureClass("NHDWaterbody"), Square(0, 10, 50), "ReachCode", "W1", "Permanent_Identifier", "PW1")
         m_pApp = NewArcMap(m_pWS)
-        clsEditEvents.Reg(m_sRegKey)
-        m_pEditor = New Editor(m_pApp)
+        m_pEditor = NewEditorWithHEMExtension(m_pApp)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If m_pEditor.EditState = esriEditState.esriStateEditing Then m_pEditor.StopEditing(False)
-        m_pEditor.Shutdown()
-        clsEditEvents.Unreg(m_sRegKey)
-        mUCEditTask.Dispose()
-        mUCEditTarget.Dispose()
-        mUCEditTask = Nothing
-        mUCEditTarget = Nothing
+        ShutDownEditorWithHEMExtension(m_pEditor)
         MetaIDTab = Nothing
         ImportQCIsOn = False
     End Sub
 
 #Region "Data builders"
-    Private Shared Function Pt(ByVal x As Double, ByVal y As Double, Optional ByVal m As Double = Double.NaN) As IPoint
-        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.X = x
-        p.Y = y
-        p.M = m
-        Return p
-    End Function
-
-    Private Shared Function Line(ByVal x1 As Double, ByVal y1 As Double, ByVal m1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal m2 As Double) As IPolyline
-        Dim pLine As New Polyline
-        CType(pLine, IMAware).MAware = Not Double.IsNaN(m1)
-        CType(pLine, IPointCollection).AddPoint(Pt(x1, y1, m1))
-        CType(pLine, IPointCollection).AddPoint(Pt(x2, y2, m2))
-        Return pLine
-    End Function
-
-    Private Shared Function Square(ByVal x As Double, ByVal y As Double, ByVal d As Double) As IPolygon
-        Dim pPoly As New Polygon
-        For Each c As Double() In New Double()() {New Double() {x, y}, New Double() {x, y + d}, New Double() {x + d, y + d}, New Double() {x + d, y}, New Double() {x, y}}
-            CType(pPoly, IPointCollection).AddPoint(Pt(c(0), c(1)))
-        Next
-        Return pPoly
-    End Function
-
     ''' <summary>OBJECTID, an optional shape field, then "Name:T" fields (T: S string 20, D date,
     ''' F double, I integer).</summary>
     Private Shared Function NewFields(ByVal eShape As Object, ByVal ParamArray sFields() As String) As IFields
@@ -133,21 +97,8 @@ Public Class ImportTests
     Private Shared Function AddFeature(ByVal pFC As IFeatureClass, ByVal pShape As IGeometry, ByVal ParamArray vals() As Object) As IFeature
         Dim f As IFeature = pFC.CreateFeature()
         f.Shape = pShape
-        For i As Integer = 0 To vals.Length - 1 Step 2
-            f.Value(pFC.FindField(CStr(vals(i)))) = vals(i + 1)
-        Next
-        f.Store()
+        SetValues(f, vals)
         Return f
-    End Function
-
-    Private Function Layer(ByVal sName As String) As IFeatureLayer
-        Dim pEnum As IEnumLayer = CType(m_pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.Layers(Nothing, True)
-        pEnum.Reset()
-        Dim pLayer As ILayer = pEnum.Next()
-        Do Until pLayer Is Nothing OrElse pLayer.Name = sName
-            pLayer = pEnum.Next()
-        Loop
-        Return CType(pLayer, IFeatureLayer)
     End Function
 
     ''' <summary>Rows of the class as "field=value,..." per feature, in OID order.</summary>
@@ -173,32 +124,13 @@ Public Class ImportTests
     ''' <summary>Starts editing with the task and target chosen on the HEM toolbar.</summary>
     Private Sub StartEditing(ByVal sTask As String, ByVal sTarget As String)
         If m_pEditor.EditState <> esriEditState.esriStateEditing Then m_pEditor.StartEditing(m_pWS)
-        CType(mUCEditTask.Controls("cboEditTask"), ComboBox).SelectedItem = sTask
-        CType(mUCEditTarget.Controls("cboEditTarget"), ComboBox).SelectedItem = sTarget
+        TaskCombo().SelectedItem = sTask
+        TargetCombo().SelectedItem = sTarget
     End Sub
 
     Private Sub SelectLayer(ByVal pLayer As ILayer)
         CType(m_pApp.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).SelectedLayer = pLayer
     End Sub
-
-    ''' <summary>The command as the host's command list creates it (by ProgID, OnCreate called).</summary>
-    Private Function Command(ByVal sProgID As String) As ICommand
-        Dim pUID As New UID
-        pUID.Value = sProgID
-        Return m_pApp.Document.CommandBars.Find(pUID).Command
-    End Function
-
-    Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
-    End Function
-
-    ''' <summary>An answer that runs act on the dialog after the answerer's tick and leaves it open.</summary>
-    Private Shared Function Later(ByVal act As Action(Of Form)) As Func(Of Form, DialogResult)
-        Return Function(f)
-                   f.BeginInvoke(New MethodInvoker(Sub() act(f)))
-                   Return DialogResult.None
-               End Function
-    End Function
 
     ''' <summary>Picks the link fields in frmLinkFields and presses OK.</summary>
     Private Shared Function LinkFields(ByVal sFrom As String, ByVal sTo As String) As Func(Of Form, DialogResult)
@@ -235,17 +167,17 @@ Public Class ImportTests
             StartEditing("Create Point Event", "HEMPointEvents")
             SelectLayer(pPts)
             d.Answer(DialogResult.Yes)
-            Command("DORDEZO.clsImportPoints").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsImportPoints").Command.OnClick()
             StartEditing("Create Line Event", "HEMLineEvents")
             SelectLayer(pLines)
             d.Answer(DialogResult.Yes)
             d.Answer(LinkFields("SITE_ID", "Source_FeatureID"))
-            Command("DORDEZO.clsImportLines").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsImportLines").Command.OnClick()
             StartEditing("Create Area Event - Partial Waterbody", "HEMAreaEvents")
             SelectLayer(pAreas)
             d.Answer(DialogResult.Yes)
             d.Answer(LinkFields("SITE_ID", "Source_FeatureID"))
-            Command("DORDEZO.clsImportAreas").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsImportAreas").Command.OnClick()
             Assert.Equal(New String() {"HEM: Import Points: No selected features for layer: SrcPoints. Do you want to import all points from this layer?",
                                        "HEM: Import Points: ",
                                        "HEM: Import Lines: No selected features for layer: SrcLines. Do you want to import all lines from this layer?",
@@ -281,9 +213,9 @@ Public Class ImportTests
         Using d As New DialogAnswerer()
             StartEditing("Create Point Event", "HEMPointEvents")
             SelectLayer(pPts)
-            CType(mUCEditTarget.Controls("cboEditTarget"), ComboBox).SelectedIndex = -1
+            TargetCombo().SelectedIndex = -1
             d.Answer(DialogResult.Yes)
-            Command("DORDEZO.clsImportPoints").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsImportPoints").Command.OnClick()
             Assert.Equal("HEM Error: No target event featureclass found in map document.", d.Seen(1))
             Assert.Equal(0, pEvents.FeatureCount(Nothing))
 
@@ -294,7 +226,7 @@ Public Class ImportTests
                          sReport = Ctl(Of Control)(f, "txtTextReport").Text
                          Return DialogResult.OK
                      End Function)
-            Command("DORDEZO.clsImportPoints").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsImportPoints").Command.OnClick()
             Assert.Equal(5, d.Seen.Count)
         End Using
         Assert.Contains("Successfully imported: 1" & vbCr & vbCr & "Failed to import: 1" & vbCr & "From OID: 2", sReport)
@@ -305,7 +237,7 @@ Public Class ImportTests
     ''' <summary>Job 16: each selected flowline's reach becomes one line event over the whole reach.</summary>
     <Fact>
     Public Sub ImportSelectedFlowlines_EachSelectedReachBecomesALineEvent()
-        Dim pFlow As IFeatureLayer = Layer("NHDFlowline")
+        Dim pFlow As IFeatureLayer = LayerNamed(m_pApp, "NHDFlowline")
         CType(pFlow, IFeatureSelection).Add(pFlow.FeatureClass.GetFeature(1))
         CType(pFlow, IFeatureSelection).Add(pFlow.FeatureClass.GetFeature(3))
         Dim sReport As String = ""
@@ -315,7 +247,7 @@ Public Class ImportTests
                          sReport = Ctl(Of Control)(f, "txtTextReport").Text
                          Return DialogResult.OK
                      End Function)
-            Command("DORDEZO.clsCmdImportSelFlowlines").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsCmdImportSelFlowlines").Command.OnClick()
             Assert.Equal(1, d.Seen.Count)
         End Using
         Assert.Contains("Successfully Imported Flowlines:  2" & vbCr & "Failed to Import Flowlines:  0", sReport)
@@ -346,7 +278,7 @@ Public Class ImportTests
         Dim sReport As String = ""
         StartEditing("Create Point Event", "HEMPointEvents")
         Using d As New DialogAnswerer()
-            Command("DORDEZO.clsImportToEvents").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsImportToEvents").Command.OnClick()
             Dim frmIE As frmImportToEvents = OpenForm(Of frmImportToEvents)()
             Ctl(Of ComboBox)(frmIE, "cboSrcLayer").SelectedItem = "SrcPoints"
             Ctl(Of ComboBox)(frmIE, "cboLinkField").SelectedItem = "SITE_ID"
@@ -372,7 +304,7 @@ Public Class ImportTests
         m_pEditor.StopEditing(False)
         Dim frmQC As frmImportToEventsQC
         Using d As New DialogAnswerer()
-            Command("DORDEZO.clsImportToEventsQC").OnClick()
+            CommandItem(m_pApp, "DORDEZO.clsImportToEventsQC").Command.OnClick()
             frmQC = OpenForm(Of frmImportToEventsQC)()
             d.Answer(Later(Sub(f)
                                Ctl(Of TextBox)(f, "txtPath").Text = pQCWS.PathName

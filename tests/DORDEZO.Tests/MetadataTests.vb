@@ -70,21 +70,6 @@ Public Class MetadataTests
         Next
     End Sub
 
-    Private Shared Sub SetValues(ByVal pRow As IRow, ByVal ParamArray pairs() As Object)
-        For i As Integer = 0 To pairs.Length - 1 Step 2
-            pRow.Value(pRow.Fields.FindField(CStr(pairs(i)))) = pairs(i + 1)
-        Next
-        pRow.Store()
-    End Sub
-
-    Private Shared Function OpenForm(Of T As Form)() As T
-        Return System.Windows.Forms.Application.OpenForms.OfType(Of T)().LastOrDefault()
-    End Function
-
-    Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
-    End Function
-
     Private Function Rows(ByVal sTable As String) As List(Of IRow)
         Dim pList As New List(Of IRow)
         Dim pCursor As ICursor = m_pFWS.OpenTable(sTable).Search(Nothing, False)

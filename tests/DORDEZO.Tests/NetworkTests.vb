@@ -10,48 +10,13 @@ Imports ESRI.ArcGIS.Geometry
 ''' </summary>
 Public Class NetworkTests
 
-    Private Shared Function Pt(ByVal x As Double, ByVal y As Double, Optional ByVal m As Double = Double.NaN) As IPoint
-        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.X = x
-        p.Y = y
-        p.M = m
-        Return p
-    End Function
-
-    Private Shared Function NewField(ByVal sName As String, ByVal eType As esriFieldType, Optional ByVal eShape As esriGeometryType = esriGeometryType.esriGeometryNull) As IField
-        Dim pField As IFieldEdit = New Field
-        pField.Name = sName
-        pField.Type = eType
-        If eType = esriFieldType.esriFieldTypeString Then pField.Length = 50
-        If eType = esriFieldType.esriFieldTypeGeometry Then
-            Dim pDef As IGeometryDefEdit = New GeometryDef
-            pDef.GeometryType = eShape
-            pField.GeometryDef = pDef
-        End If
-        Return pField
-    End Function
-
-    Private Shared Function NewClass(ByVal ws As IWorkspace, ByVal sName As String, ByVal eShape As esriGeometryType, ByVal ParamArray sTextFields() As String) As IFeatureClass
-        Dim pFields As IFieldsEdit = New Fields
-        pFields.AddField(NewField("OBJECTID", esriFieldType.esriFieldTypeOID))
-        pFields.AddField(NewField("Shape", esriFieldType.esriFieldTypeGeometry, eShape))
-        For Each s As String In sTextFields
-            pFields.AddField(NewField(s, esriFieldType.esriFieldTypeString))
-        Next
-        Return CType(ws, IFeatureWorkspace).CreateFeatureClass(sName, pFields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-    End Function
-
     ''' <summary>The three flowlines; returns the OIDs of R1, R2, R3.</summary>
     Private Shared Function AddFlowlines(ByVal ws As IWorkspace, ByRef fc As IFeatureClass) As Integer()
         fc = NewClass(ws, "NHDFlowline", esriGeometryType.esriGeometryPolyline, "ReachCode", "Permanent_Identifier")
         Dim lOIDs(2) As Integer
         For i As Integer = 0 To 2
-            Dim pLine As New Polyline
-            CType(pLine, IMAware).MAware = True
-            CType(pLine, IPointCollection).AddPoint(Pt(i * 100, 0, 100))
-            CType(pLine, IPointCollection).AddPoint(Pt(i * 100 + 100, 0, 0))
             Dim f As IFeature = fc.CreateFeature()
-            f.Shape = pLine
+            f.Shape = Line(i * 100, 0, 100, i * 100 + 100, 0, 0)
             f.Value(fc.FindField("ReachCode")) = "R" & (i + 1)
             f.Value(fc.FindField("Permanent_Identifier")) = "P" & (i + 1)
             f.Store()
@@ -60,8 +25,14 @@ Public Class NetworkTests
         Return lOIDs
     End Function
 
-    Private Shared Function Errors(ByVal d As DialogAnswerer) As List(Of String)
-        Return d.Seen.FindAll(Function(s) s.Contains("Error"))
+    ''' <summary>The reaches of the last trace as "reach from-to", sorted.</summary>
+    Private Shared Function TracedReaches() As String()
+        Dim pFound As New List(Of String)
+        For Each pReach As DORDEZO.clsReach In DORDEZO.mdlShared.GetFinalReachColl
+            pFound.Add(pReach.ReachCode & " " & Math.Round(pReach.FMeas, 6) & "-" & Math.Round(pReach.TMeas, 6))
+        Next
+        pFound.Sort()
+        Return pFound.ToArray()
     End Function
 
     <Fact>
@@ -138,12 +109,7 @@ Public Class NetworkTests
 
         ' R1 from the flag to its to end (measures 0 to 50), R2 whole, R3 from its from end to the
         ' flag (50 to 100): 50 + 100 + 50 long.
-        Dim pFound As New List(Of String)
-        For Each pReach As DORDEZO.clsReach In DORDEZO.mdlShared.GetFinalReachColl
-            pFound.Add(pReach.ReachCode & " " & Math.Round(pReach.FMeas, 6) & "-" & Math.Round(pReach.TMeas, 6))
-        Next
-        pFound.Sort()
-        Assert.Equal(New String() {"R1 0-50", "R2 0-100", "R3 50-100"}, pFound.ToArray())
+        Assert.Equal(New String() {"R1 0-50", "R2 0-100", "R3 50-100"}, TracedReaches())
         Assert.Equal(200, pLine.Length, 6)
     End Sub
 
@@ -163,12 +129,7 @@ Public Class NetworkTests
             Assert.Empty(Errors(d))
         End Using
 
-        Dim pFound As New List(Of String)
-        For Each pReach As DORDEZO.clsReach In DORDEZO.mdlShared.GetFinalReachColl
-            pFound.Add(pReach.ReachCode & " " & Math.Round(pReach.FMeas, 6) & "-" & Math.Round(pReach.TMeas, 6))
-        Next
-        pFound.Sort()
-        Assert.Equal(New String() {"R2 0-70", "R3 0-100"}, pFound.ToArray())
+        Assert.Equal(New String() {"R2 0-70", "R3 0-100"}, TracedReaches())
     End Sub
 
     <Fact>

@@ -18,7 +18,6 @@ Public Class QCRepairTests
     Private ReadOnly m_pFWS As IFeatureWorkspace
     Private ReadOnly m_pMainWindow As New Form
     Private m_pEditor As ESRI.ArcGIS.Editor.Editor
-    Private ReadOnly m_sRegKey As String = "HKEY_CLASSES_ROOT\CLSID\{" & GetType(clsEditEvents).GUID.ToString() & "}"
 
     Public Sub New()
         CalcSrcFeatID = False
@@ -55,34 +54,13 @@ Public Class QCRepairTests
         Next
         Dim pFeat As IFeature = pFC.CreateFeature
         pFeat.Shape = pLine
-        For Each nv As Object() In {New Object() {"ReachCode", sReach}, New Object() {"ReachSMDate", #5/6/2012#},
-                                    New Object() {"FMeasure", m1}, New Object() {"TMeasure", m2}, New Object() {"EventType", 1},
-                                    New Object() {"Permanent_Identifier", sReach & "-" & m1}, New Object() {"ComID", 0}}
-            pFeat.Value(pFC.FindField(CStr(nv(0)))) = nv(1)
-        Next
-        pFeat.Store()
+        SetValues(pFeat, "ReachCode", sReach, "ReachSMDate", #5/6/2012#, "FMeasure", m1, "TMeasure", m2, "EventType", 1,
+                  "Permanent_Identifier", sReach & "-" & m1, "ComID", 0)
     End Sub
-
-    Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
-    End Function
-
-    ''' <summary>The rows of a table (ordered by ObjectID), as "v1,v2,..." per row joined by "|".</summary>
-    Private Shared Function Rows(ByVal pTable As ITable, ByVal ParamArray fields() As String) As String
-        Dim pCursor As ICursor = pTable.Search(Nothing, False)
-        Dim lRows As New List(Of String)
-        Dim pRow As IRow = pCursor.NextRow
-        Do Until pRow Is Nothing
-            lRows.Add(String.Join(",", fields.Select(Function(f) Convert.ToString(pRow.Value(pRow.Fields.FindField(f))))))
-            pRow = pCursor.NextRow
-        Loop
-        Return String.Join("|", lRows)
-    End Function
 
     <Fact>
     Public Sub CheckContinuous_ExportsTheRoutesToANewQCGeodatabaseAndItsReportUpToTheOleDbStep()
-        Dim sOutDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "DORDEZO.Tests", Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(sOutDir)
+        Dim sOutDir As String = NewTempFolder()
         Dim pApp As New ESRI.ArcGIS.ArcCatalog.Application
         CType(pApp.Selection, GxSelection).SetSelection(Nothing, New GxDatabase(m_pWS))
         Dim pCmd As New clsEventQCContinuous
@@ -128,8 +106,7 @@ Public Class QCRepairTests
     ''' routes selected on the map (R2) exported.</summary>
     <Fact>
     Public Sub CheckContinuous_FromArcMapExportsTheSelectedRoutes()
-        Dim sOutDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "DORDEZO.Tests", Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(sOutDir)
+        Dim sOutDir As String = NewTempFolder()
         Dim pApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap(m_pWS)
         pApp.MainWindowHandle = m_pMainWindow.Handle.ToInt32()
         Dim pDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument = CType(pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument)
@@ -204,8 +181,7 @@ Public Class QCRepairTests
         For Each sProgID As String In {"DORDEZO.clsCmdEditTask", "DORDEZO.clsCmdEditTarget"}
             pApp.Document.CommandBars.Find(New ESRI.ArcGIS.esriSystem.UID With {.Value = sProgID})
         Next
-        clsEditEvents.Reg(m_sRegKey)
-        m_pEditor = New ESRI.ArcGIS.Editor.Editor(pApp)
+        m_pEditor = NewEditorWithHEMExtension(pApp)
         m_pEditor.StartEditing(m_pWS)
         Dim pIDs As ITable = m_pFWS.OpenTable("HEMMetadataIDs")
         Dim pIDRow As IRow = pIDs.Search(Nothing, False).NextRow
@@ -300,7 +276,7 @@ Public Class QCRepairTests
             If m_pEditor.EditState <> ESRI.ArcGIS.Editor.esriEditState.esriStateNotEditing Then m_pEditor.StopEditing(False)
             m_pEditor.Shutdown()
         End If
-        clsEditEvents.Unreg(m_sRegKey)
+        clsEditEvents.Unreg(EditEventsRegistryKey)
         For Each uc As UserControl In {mUCEditTask, mUCEditTarget}
             If uc IsNot Nothing Then uc.Dispose()
         Next

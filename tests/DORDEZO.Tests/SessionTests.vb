@@ -15,7 +15,6 @@ Imports ESRI.ArcGIS.SystemUI
 Public Class SessionTests
     Implements IDisposable
 
-    Private ReadOnly m_sRegKey As String = "HKEY_CLASSES_ROOT\CLSID\{" & GetType(clsEditEvents).GUID.ToString() & "}"
     Private ReadOnly m_pWS As IWorkspace
     Private ReadOnly m_pApp As ESRI.ArcGIS.ArcMap.Application
     Private ReadOnly m_pEditor As Editor
@@ -36,42 +35,21 @@ Public Class SessionTests
         mUCEditTarget = Nothing
 
         m_pWS = NewWorkspace()
-        Dim pSetupApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap()
-        For Each sClass As String In New String() {"HEMPointEvents:POINT", "HEMAreaEvents:AREA", "NHDFlowline:LINE"}
-            Dim s() As String = sClass.Split(":"c)
-            Assert.NotNull(CreateEventObjects(pSetupApp, m_pWS, s(0), s(1), False, False, New ProjectedCoordinateSystem))
-        Next
+        CreateEventClasses(m_pWS, "HEMPointEvents:POINT", "HEMAreaEvents:AREA", "NHDFlowline:LINE")
         m_pApp = NewArcMap(m_pWS)
-        clsEditEvents.Reg(m_sRegKey)
-        m_pEditor = New Editor(m_pApp)
-        m_pTaskCmd = ToolbarItem("DORDEZO.clsCmdEditTask")
-        m_pTargetCmd = ToolbarItem("DORDEZO.clsCmdEditTarget")
+        m_pEditor = NewEditorWithHEMExtension(m_pApp)
+        m_pTaskCmd = CommandItem(m_pApp, "DORDEZO.clsCmdEditTask").Command
+        m_pTargetCmd = CommandItem(m_pApp, "DORDEZO.clsCmdEditTarget").Command
         Assert.NotEqual(0, CType(m_pTaskCmd, IToolControl).hWnd)
         Assert.NotEqual(0, CType(m_pTargetCmd, IToolControl).hWnd)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If m_pEditor.EditState = esriEditState.esriStateEditing Then m_pEditor.StopEditing(False)
-        m_pEditor.Shutdown()
-        clsEditEvents.Unreg(m_sRegKey)
-        mUCEditTask.Dispose()
-        mUCEditTarget.Dispose()
-        mUCEditTask = Nothing
-        mUCEditTarget = Nothing
+        ShutDownEditorWithHEMExtension(m_pEditor)
         CalcSrcFeatID = False
         SrcFeatIdIsSet = False
         ToggleSrcFtrAutoStart = False
     End Sub
-
-    Private Function ToolbarItem(ByVal sProgID As String) As ICommand
-        Dim pUID As New UID
-        pUID.Value = sProgID
-        Return m_pApp.Document.CommandBars.Find(pUID).Command
-    End Function
-
-    Private Shared Function Combo(ByVal uc As UserControl, ByVal sName As String) As ComboBox
-        Return CType(uc.Controls(sName), ComboBox)
-    End Function
 
     Private Shared Function Items(ByVal cbo As ComboBox) As String
         Dim l As New List(Of String)
@@ -86,8 +64,8 @@ Public Class SessionTests
         Assert.False(m_pTaskCmd.Enabled)
         m_pEditor.StartEditing(m_pWS)
         Assert.True(m_pTaskCmd.Enabled)
-        Dim cboTask As ComboBox = Combo(mUCEditTask, "cboEditTask")
-        Dim cboTarget As ComboBox = Combo(mUCEditTarget, "cboEditTarget")
+        Dim cboTask As ComboBox = TaskCombo()
+        Dim cboTarget As ComboBox = TargetCombo()
         Assert.Equal(15, cboTask.Items.Count)
         Assert.Equal("HEMPointEvents", Items(cboTarget))
 
@@ -115,20 +93,16 @@ Public Class SessionTests
     Public Sub StopEditing_AfterSaveKeepsTheStartedSourceFeatureIDWithoutSaveStopsIt()
         Assert.NotNull(GetHEMTrackTable(CType(m_pWS, IFeatureWorkspace), Nothing, True))
         ToggleSrcFtrAutoStart = True
-        Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "DORDEZO.Tests", Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(sDir)
+        Dim sDir As String = NewTempFolder()
         Dim sIDs As String = IO.Path.Combine(sDir, "ids.txt")
         IO.File.WriteAllText(sIDs, "NY-101" & vbLf)
 
         ' Start Editing runs the Source Feature ID command, which asks for the ID source.
         Using d As New DialogAnswerer()
-            d.Answer(Function(f)
-                         f.BeginInvoke(New MethodInvoker(Sub()
-                                                             CType(f.Controls.Find("txtTextFile", True)(0), TextBox).Text = sIDs
-                                                             CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-                                                         End Sub))
-                         Return DialogResult.None
-                     End Function)
+            d.Answer(Later(Sub(f)
+                               Ctl(Of TextBox)(f, "txtTextFile").Text = sIDs
+                               Ctl(Of Button)(f, "cmdOK").PerformClick()
+                           End Sub))
             m_pEditor.StartEditing(m_pWS)
             Assert.Equal(New String() {"HEM: Source_FeatureID Source: "}, d.Seen.ToArray())
         End Using
@@ -175,7 +149,7 @@ Public Class SessionTests
         m_pEditor.StartEditing(m_pWS)
         ' Creating tasks take no selection.
         Assert.False(pCmd.Enabled)
-        Combo(mUCEditTask, "cboEditTask").SelectedItem = "Update Point Event"
+        TaskCombo().SelectedItem = "Update Point Event"
         Assert.True(pCmd.Enabled)
         Assert.False(SelEventComplete)
 

@@ -10,20 +10,6 @@ Imports ESRI.ArcGIS.Geometry
 ''' </summary>
 Public Class SmallJobTests
 
-    ''' <summary>The control named sName on f (the forms' controls are Friend to the add-in).</summary>
-    Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
-    End Function
-
-    ''' <summary>An answer that runs act on the dialog after the answerer's tick (so that a message
-    ''' box it opens is answered by the next queued answer) and leaves the dialog open.</summary>
-    Private Shared Function Later(ByVal act As Action(Of Form)) As Func(Of Form, DialogResult)
-        Return Function(f)
-                   f.BeginInvoke(New MethodInvoker(Sub() act(f)))
-                   Return DialogResult.None
-               End Function
-    End Function
-
     Private m_sMessage As String = ""
 
     ''' <summary>Closes the message box shown over a dialog (the answerer finds the dialog first),
@@ -41,8 +27,7 @@ Public Class SmallJobTests
     End Function
 
     Private Shared Function TempFile(ByVal sName As String, ByVal sText As String) As String
-        Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "DORDEZO.Tests", Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(sDir)
+        Dim sDir As String = NewTempFolder()
         Dim sPath As String = IO.Path.Combine(sDir, sName)
         IO.File.WriteAllText(sPath, sText)
         Return sPath
@@ -224,36 +209,6 @@ Public Class SmallJobTests
         End Try
     End Sub
 
-    Private Shared Function Pt(ByVal x As Double, ByVal y As Double, Optional ByVal m As Double = Double.NaN) As IPoint
-        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.X = x
-        p.Y = y
-        p.M = m
-        Return p
-    End Function
-
-    ''' <summary>An empty feature class: OBJECTID, Shape, then the text fields given.</summary>
-    Private Shared Function NewClass(ByVal ws As IWorkspace, ByVal sName As String, ByVal eShape As esriGeometryType, ByVal ParamArray sTextFields() As String) As IFeatureClass
-        Dim pFields As IFieldsEdit = New Fields
-        For Each s As String In New String() {"OBJECTID", "Shape"}.Concat(sTextFields)
-            Dim pField As IFieldEdit = New Field
-            pField.Name = s
-            If s = "OBJECTID" Then
-                pField.Type = esriFieldType.esriFieldTypeOID
-            ElseIf s = "Shape" Then
-                pField.Type = esriFieldType.esriFieldTypeGeometry
-                Dim pDef As IGeometryDefEdit = New GeometryDef
-                pDef.GeometryType = eShape
-                pField.GeometryDef = pDef
-            Else
-                pField.Type = esriFieldType.esriFieldTypeString
-                pField.Length = 50
-            End If
-            pFields.AddField(pField)
-        Next
-        Return CType(ws, IFeatureWorkspace).CreateFeatureClass(sName, pFields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-    End Function
-
     Private Shared Sub AddFeature(ByVal fc As IFeatureClass, ByVal pShape As IGeometry)
         Dim f As IFeature = fc.CreateFeature()
         f.Shape = pShape
@@ -267,11 +222,7 @@ Public Class SmallJobTests
         Dim ws As IWorkspace = NewWorkspace()
         Dim pLines As IFeatureClass = NewClass(ws, "NHDFlowline", esriGeometryType.esriGeometryPolyline, "ReachCode")
         For i As Integer = 0 To 1
-            Dim pLine As New Polyline
-            CType(pLine, IMAware).MAware = True
-            CType(pLine, IPointCollection).AddPoint(Pt(i * 100, 0, 100))
-            CType(pLine, IPointCollection).AddPoint(Pt(i * 100 + 100, 0, 0))
-            AddFeature(pLines, pLine)
+            AddFeature(pLines, Line(i * 100, 0, 100, i * 100 + 100, 0, 0))
         Next
         Dim pPoints As IFeatureClass = NewClass(ws, "Gauges", esriGeometryType.esriGeometryPoint)
         AddFeature(pPoints, Pt(130, 3))
@@ -279,13 +230,7 @@ Public Class SmallJobTests
         Dim pApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap(ws)
         Dim pUNA As New ESRI.ArcGIS.EditorExt.UtilityNetworkAnalysisExt(pApp)
         Dim pDoc As ESRI.ArcGIS.ArcMapUI.MxDocument = CType(pApp.Document, ESRI.ArcGIS.ArcMapUI.MxDocument)
-        Dim pLayers As IEnumLayer = pDoc.FocusMap.Layers(Nothing, True)
-        pLayers.Reset()
-        Dim pLayer As ILayer = pLayers.Next()
-        Do Until pLayer.Name = "Gauges"
-            pLayer = pLayers.Next()
-        Loop
-        pDoc.SelectedLayer = pLayer
+        pDoc.SelectedLayer = LayerNamed(pApp, "Gauges")
         Dim pCmd As New clsConvPtToFlag
         pCmd.OnCreate(pApp)
         Dim pFlags As ESRI.ArcGIS.EditorExt.INetworkAnalysisExtFlags = pUNA

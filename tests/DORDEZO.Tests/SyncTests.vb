@@ -136,19 +136,6 @@ Public Class SyncTests
         Return pPoly
     End Function
 
-    Private Shared Function NewField(ByVal sName As String, ByVal eType As esriFieldType, Optional ByVal eShape As esriGeometryType = esriGeometryType.esriGeometryNull) As IField
-        Dim pField As IFieldEdit = New Field
-        pField.Name = sName
-        pField.Type = eType
-        If eType = esriFieldType.esriFieldTypeString Then pField.Length = 50
-        If eType = esriFieldType.esriFieldTypeGeometry Then
-            Dim pDef As IGeometryDefEdit = New GeometryDef
-            pDef.GeometryType = eShape
-            pField.GeometryDef = pDef
-        End If
-        Return pField
-    End Function
-
     ''' <summary>An NHD class: ComID, Permanent_Identifier, GNIS_ID, ReachCode.</summary>
     Private Shared Function NewClass(ByVal pFDS As IFeatureDataset, ByVal sName As String, ByVal eShape As esriGeometryType) As IFeatureClass
         Dim pFields As IFieldsEdit = New Fields
@@ -215,14 +202,6 @@ Public Class SyncTests
 #End Region
 
 #Region "Forms"
-    Private Shared Function OpenForm(Of T As Form)() As T
-        Return System.Windows.Forms.Application.OpenForms.OfType(Of T)().LastOrDefault()
-    End Function
-
-    Private Shared Function Ctl(Of T As Control)(ByVal f As Control, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
-    End Function
-
     ''' <summary>Ticks every class offered by the modal frmSelEventTabs and returns.</summary>
     Private Shared Function CheckAllClasses(ByVal f As Form) As DialogResult
         f.BeginInvoke(New MethodInvoker(Sub()
