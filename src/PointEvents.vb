@@ -39,10 +39,7 @@ Public Class PointEvents
                     If pFlag Is Nothing Then Exit Sub
                     CreateHEMEvent(pFlag.Geometry, pEvtFC, "POINT", pFlag)
                 Case 1
-                    ' A new start drops the last line's graphics, flags and end.
-                    ClearElements()
-                    EndLineFlag = Nothing
-                    StartLineFlag = PlaceFlag(dX, dY, 1, dInMeas)
+                    PlaceStartFlag(dX, dY, dInMeas)
                 Case 2
                     pLine = TraceToEnd(dX, dY, dInMeas)
                     If pLine Is Nothing Then Exit Sub
@@ -89,10 +86,7 @@ Public Class PointEvents
                     sPID = UpdateHEMEvent(pFeat, pFlag.Geometry, "POINT", pFlag)
                 Case 1
                     ' The from end only sets the start; the to end (type 2) writes the event.
-                    ClearElements()
-                    EndLineFlag = Nothing
-                    StartLineFlag = PlaceFlag(dX, dY, 1, -1)
-                    m_CandidateEvtSelect.SuccessfulEdit = Not StartLineFlag Is Nothing
+                    m_CandidateEvtSelect.SuccessfulEdit = Not PlaceStartFlag(dX, dY, -1) Is Nothing
                     Exit Sub
                 Case 2
                     pLine = TraceToEnd(dX, dY, -1)
@@ -182,9 +176,7 @@ Public Class PointEvents
         Try
             If Not StartFlags(pApp) Then Exit Sub
             If iType = 1 Then
-                ClearElements()
-                EndLineFlag = Nothing
-                StartLineFlag = PlaceFlag(dX, dY, 1, -1)
+                PlaceStartFlag(dX, dY, -1)
             ElseIf iType = 2 Then
                 pLine = TraceToEnd(dX, dY, -1)
                 If pLine Is Nothing Then Exit Sub
@@ -617,11 +609,8 @@ Public Class PointEvents
             pEvent.SuccessfulPreview = False
             If Not StartFlags(pApp) Then Exit Sub
             If iType = 1 Then
-                ClearElements()
-                EndLineFlag = Nothing
                 PreviewPolyline = Nothing
-                StartLineFlag = PlaceFlag(dX, dY, 1, -1)
-                pEvent.SuccessfulPreview = Not StartLineFlag Is Nothing
+                pEvent.SuccessfulPreview = Not PlaceStartFlag(dX, dY, -1) Is Nothing
             ElseIf iType = 2 Then
                 PreviewPolyline = TraceToEnd(dX, dY, -1)
                 pEvent.SuccessfulPreview = Not PreviewPolyline Is Nothing
@@ -692,6 +681,17 @@ Public Class PointEvents
         End If
         m_pNAFlags.AddEdgeFlag(pFlag)
         Return pFlag
+    End Function
+
+    ''' <summary>
+    ''' A new line start drops the last line's graphics, flags and end, and places the start flag
+    ''' (StartLineFlag, also returned; Nothing when no flowline is in reach).
+    ''' </summary>
+    Private Function PlaceStartFlag(ByVal dX As Double, ByVal dY As Double, ByVal dInMeas As Double) As clsEMFlag
+        ClearElements()
+        EndLineFlag = Nothing
+        StartLineFlag = PlaceFlag(dX, dY, 1, dInMeas)
+        Return StartLineFlag
     End Function
 
     ''' <summary>Places the end flag and traces the path from the start flag to it (SolveNHDTrace Find Path).</summary>

@@ -1060,7 +1060,7 @@ Public Class frmMetaCreateSess
         End Try
     End Sub
     ''' <summary>Get datagridview value from table cell value.</summary>
-    Private Function GetValue(ByVal x As Integer, ByVal pRow As IRow) As String
+    Friend Shared Function GetValue(ByVal x As Integer, ByVal pRow As IRow) As String
         Dim sVal As String
         Dim dDate As Date
 

@@ -17,10 +17,6 @@ Imports ESRI.ArcGIS.Geodatabase
 ''' </summary>
 Public Class frmMetaSelSess
 
-    Private Const c_sMetadata As String = "HEMMetadata"
-    Private Const c_sFeat2Meta As String = "HEMFeatureToMetadata"
-    Private Const c_sSrcCite As String = "HEMSourceCitation"
-
     Private m_pApp As IApplication
     Private m_pEditWorkspace As IWorkspace
 
@@ -107,19 +103,13 @@ Public Class frmMetaSelSess
 
     ''' <summary>
     ''' The row's values in grid column order (the HEMMetadata field order), dates as MM/dd/yyyy
-    ''' and nulls as empty text, as frmMetaCreateSess writes them.
+    ''' and nulls as empty text, as frmMetaCreateSess shows them (its GetValue).
     ''' </summary>
     Private Function GetGridRowArray(ByVal pRow As IRow) As Object()
         Dim pObj(dgMetaSess.Columns.Count - 1) As Object
         Dim lFld As Integer
         For lFld = 0 To Math.Min(pRow.Fields.FieldCount, pObj.Length) - 1
-            If IsDBNull(pRow.Value(lFld)) Then
-                pObj(lFld) = ""
-            ElseIf pRow.Fields.Field(lFld).Type = esriFieldType.esriFieldTypeDate Then
-                pObj(lFld) = Format(CDate(pRow.Value(lFld)), "MM/dd/yyyy")
-            Else
-                pObj(lFld) = pRow.Value(lFld).ToString
-            End If
+            pObj(lFld) = frmMetaCreateSess.GetValue(lFld, pRow)
         Next lFld
         Return pObj
     End Function

@@ -99,14 +99,7 @@ Public Class frmMetaSrcCite
             Dim lFld As Integer
             For Each pBox As TextBox In FieldBoxes()
                 lFld = EditRow.Fields.FindField(CStr(pBox.Tag))
-                If lFld < 0 Then Continue For
-                If IsDBNull(EditRow.Value(lFld)) Then
-                    pBox.Text = ""
-                ElseIf EditRow.Fields.Field(lFld).Type = esriFieldType.esriFieldTypeDate Then
-                    pBox.Text = Format(CDate(EditRow.Value(lFld)), "MM/dd/yyyy")
-                Else
-                    pBox.Text = EditRow.Value(lFld).ToString
-                End If
+                If lFld > -1 Then pBox.Text = frmMetaCreateSess.GetValue(lFld, EditRow)
             Next
         Catch ex As COMException
             showErrorMessage(True, ex, "COM Error.")
