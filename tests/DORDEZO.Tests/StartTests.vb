@@ -50,7 +50,10 @@ Public Class StartTests
             Dim pDrop As ToolStripDropDownButton = Assert.IsType(Of ToolStripDropDownButton)(pBar.Items(4).View)
             Assert.Equal(14 + 7, pDrop.DropDownItems.Count)
         Finally
+            ' Disposing the bar disposes the two combos the module holds: later tests get new ones.
             CType(pBar.View, ToolStrip).Dispose()
+            mUCEditTask = Nothing
+            mUCEditTarget = Nothing
             pRegistry.Unregister()
         End Try
     End Sub
