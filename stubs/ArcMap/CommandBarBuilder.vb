@@ -81,13 +81,6 @@ Public Class CommandBarBuilder
         m_registry = registry
     End Sub
 
-    ''' <summary>Every command and menu item built so far (polled by Poll).</summary>
-    Public ReadOnly Property AllItems() As List(Of BarItem)
-        Get
-            Return m_all
-        End Get
-    End Property
-
     ''' <summary>A toolbar for each IToolBarDef registered in the category (MxCommandBars or GxCommandBars).</summary>
     Public Function BuildToolbars(ByVal category As String) As List(Of BarItem)
         Dim bars As New List(Of BarItem)
@@ -123,17 +116,6 @@ Public Class CommandBarBuilder
             strip.Items.Add(New ToolStripLabel(bar.ID & ": " & Describe(ex)))
         End Try
         Return bar
-    End Function
-
-    ''' <summary>A top-level menu (ToolStripMenuItem) from a menu definition.</summary>
-    Public Function BuildMenu(ByVal pDef As IMenuDef) As BarItem
-        Dim menu As New BarItem
-        menu.Definition = pDef
-        Dim view As New ToolStripMenuItem
-        menu.View = view
-        FillMenu(menu, pDef, view.DropDownItems)
-        view.Text = menu.Caption
-        Return menu
     End Function
 
     ''' <summary>A menu item for every class registered in a commands category (MxCommands or

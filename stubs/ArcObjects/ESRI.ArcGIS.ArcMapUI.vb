@@ -27,9 +27,6 @@ Namespace ESRI.ArcGIS.ArcMapUI
         Private ReadOnly m_map As New Map
         Private ReadOnly m_commandBars As ESRI.ArcGIS.Framework.CommandBars
 
-        ''' <summary>Raised by UpdateContents (the start program redraws its layer list).</summary>
-        Public Event ContentsUpdated As EventHandler
-
         ''' <summary>app is the application the document's commands are created for.</summary>
         Public Sub New(ByVal app As ESRI.ArcGIS.Framework.IApplication)
             m_commandBars = New ESRI.ArcGIS.Framework.CommandBars(app, "MxCommands", "MxCommandBars")
@@ -77,8 +74,8 @@ Namespace ESRI.ArcGIS.ArcMapUI
             End Get
         End Property
 
+        ''' <summary>Nothing to redraw: the start program fills its layer list once.</summary>
         Public Sub UpdateContents() Implements IMxDocument.UpdateContents
-            RaiseEvent ContentsUpdated(Me, EventArgs.Empty)
         End Sub
     End Class
 

@@ -425,19 +425,16 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>Enumerates a fixed list of layers.</summary>
     Friend Class EnumLayer
         Implements IEnumLayer
-        Private ReadOnly m_layers As List(Of ILayer)
-        Private m_next As Integer
+        Private ReadOnly m_layers As ESRI.ArcGIS.esriSystem.ListCursor(Of ILayer)
 
         Friend Sub New(ByVal layers As List(Of ILayer))
-            m_layers = layers
+            m_layers = New ESRI.ArcGIS.esriSystem.ListCursor(Of ILayer)(layers)
         End Sub
         Public Function [Next]() As ILayer Implements IEnumLayer.Next
-            If m_next >= m_layers.Count Then Return Nothing
-            m_next += 1
-            Return m_layers(m_next - 1)
+            Return m_layers.Next()
         End Function
         Public Sub Reset() Implements IEnumLayer.Reset
-            m_next = 0
+            m_layers.Reset()
         End Sub
     End Class
 

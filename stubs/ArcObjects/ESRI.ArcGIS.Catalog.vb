@@ -73,19 +73,16 @@ Namespace ESRI.ArcGIS.Catalog
     ''' <summary>Enumerates a fixed list of catalog objects.</summary>
     Public Class EnumGxObject
         Implements IEnumGxObject
-        Private ReadOnly m_objects As List(Of IGxObject)
-        Private m_next As Integer
+        Private ReadOnly m_objects As ESRI.ArcGIS.esriSystem.ListCursor(Of IGxObject)
 
         Public Sub New(ByVal objects As IEnumerable(Of IGxObject))
-            m_objects = New List(Of IGxObject)(objects)
+            m_objects = New ESRI.ArcGIS.esriSystem.ListCursor(Of IGxObject)(New List(Of IGxObject)(objects))
         End Sub
         Public Function [Next]() As IGxObject Implements IEnumGxObject.Next
-            If m_next >= m_objects.Count Then Return Nothing
-            m_next += 1
-            Return m_objects(m_next - 1)
+            Return m_objects.Next()
         End Function
         Public Sub Reset() Implements IEnumGxObject.Reset
-            m_next = 0
+            m_objects.Reset()
         End Sub
     End Class
 

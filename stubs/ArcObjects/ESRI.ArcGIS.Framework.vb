@@ -146,9 +146,6 @@ Namespace ESRI.ArcGIS.Framework
         Implements IStatusBar
         Private ReadOnly m_messages As New Dictionary(Of Integer, String)
 
-        ''' <summary>Raised when a pane's message changes (the start program shows it).</summary>
-        Public Event MessageChanged As EventHandler
-
         Public Property Message(ByVal pane As Integer) As String Implements IStatusBar.Message
             Get
                 Dim s As String = Nothing
@@ -157,7 +154,6 @@ Namespace ESRI.ArcGIS.Framework
             End Get
             Set(ByVal value As String)
                 m_messages(pane) = value
-                RaiseEvent MessageChanged(Me, EventArgs.Empty)
             End Set
         End Property
     End Class

@@ -557,21 +557,18 @@ Namespace ESRI.ArcGIS.Geodatabase
     Friend Class EnumEIDInfo
         Implements IEnumEIDInfo
 
-        Private ReadOnly m_infos As List(Of IEIDInfo)
-        Private m_position As Integer
+        Private ReadOnly m_infos As ESRI.ArcGIS.esriSystem.ListCursor(Of IEIDInfo)
 
         Friend Sub New(ByVal pInfos As List(Of IEIDInfo))
-            m_infos = pInfos
+            m_infos = New ESRI.ArcGIS.esriSystem.ListCursor(Of IEIDInfo)(pInfos)
         End Sub
 
         Public Function [Next]() As IEIDInfo Implements IEnumEIDInfo.Next
-            If m_position >= m_infos.Count Then Return Nothing
-            m_position += 1
-            Return m_infos(m_position - 1)
+            Return m_infos.Next()
         End Function
 
         Public Sub Reset() Implements IEnumEIDInfo.Reset
-            m_position = 0
+            m_infos.Reset()
         End Sub
     End Class
 
@@ -579,24 +576,21 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class EnumNetEIDArray
         Implements IEnumNetEIDBuilder, IEnumNetEID
 
-        Private ReadOnly m_eids As New System.Collections.Generic.List(Of Integer)
-        Private m_position As Integer
+        Private ReadOnly m_eids As New ESRI.ArcGIS.esriSystem.ListCursor(Of Integer)(New System.Collections.Generic.List(Of Integer))
 
         Public Property Network() As INetwork Implements IEnumNetEIDBuilder.Network
         Public Property ElementType() As esriElementType Implements IEnumNetEIDBuilder.ElementType
 
         Public Sub Add(ByVal EID As Integer) Implements IEnumNetEIDBuilder.Add
-            m_eids.Add(EID)
+            m_eids.Items.Add(EID)
         End Sub
 
         Public Function [Next]() As Integer Implements IEnumNetEID.Next
-            If m_position >= m_eids.Count Then Return 0
-            m_position += 1
-            Return m_eids(m_position - 1)
+            Return m_eids.Next()
         End Function
 
         Public Sub Reset() Implements IEnumNetEID.Reset
-            m_position = 0
+            m_eids.Reset()
         End Sub
     End Class
 

@@ -877,21 +877,18 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class FeatureEnumerator
         Implements IEnumFeature, IEnumFeatureSetup
 
-        Private ReadOnly m_pList As List(Of IFeature)
-        Private m_iNext As Integer
+        Private ReadOnly m_pList As ListCursor(Of IFeature)
 
         Public Sub New(ByVal pFeatures As IEnumerable(Of IFeature))
-            m_pList = New List(Of IFeature)(pFeatures)
+            m_pList = New ListCursor(Of IFeature)(New List(Of IFeature)(pFeatures))
         End Sub
 
         Public Function [Next]() As IFeature Implements IEnumFeature.Next
-            If m_iNext >= m_pList.Count Then Return Nothing
-            m_iNext += 1
-            Return m_pList(m_iNext - 1)
+            Return m_pList.Next()
         End Function
 
         Public Sub Reset() Implements IEnumFeature.Reset
-            m_iNext = 0
+            m_pList.Reset()
         End Sub
 
         ''' <summary>Features always carry all their fields here.</summary>
@@ -925,21 +922,18 @@ Namespace ESRI.ArcGIS.Geodatabase
     Friend Class IndexEnumerator
         Implements IEnumIndex
 
-        Private ReadOnly m_pList As List(Of IIndex)
-        Private m_iNext As Integer
+        Private ReadOnly m_pList As ListCursor(Of IIndex)
 
         Friend Sub New(ByVal pList As List(Of IIndex))
-            m_pList = pList
+            m_pList = New ListCursor(Of IIndex)(pList)
         End Sub
 
         Public Function [Next]() As IIndex Implements IEnumIndex.Next
-            If m_iNext >= m_pList.Count Then Return Nothing
-            m_iNext += 1
-            Return m_pList(m_iNext - 1)
+            Return m_pList.Next()
         End Function
 
         Public Sub Reset() Implements IEnumIndex.Reset
-            m_iNext = 0
+            m_pList.Reset()
         End Sub
     End Class
 

@@ -746,37 +746,62 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
     End Class
 
+    ''' <summary>What the stand-in's workspace factories share: a workspace is a file (or a folder),
+    ''' opened by its path or the DATABASE property, the same object every time.</summary>
+    Public MustInherit Class FileWorkspaceFactory
+        Implements IWorkspaceFactory
+
+        ''' <summary>Opens the file or folder named by the DATABASE property.</summary>
+        Public Function Open(ByVal ConnectionProperties As IPropertySet, ByVal hWnd As Integer) As IWorkspace Implements IWorkspaceFactory.Open
+            If ConnectionProperties Is Nothing Then Throw New ArgumentNullException("ConnectionProperties")
+            Return OpenFromFile(CStr(ConnectionProperties.GetProperty("DATABASE")), hWnd)
+        End Function
+
+        ''' <summary>The workspace of the file or folder: the same object every time.</summary>
+        Public Function OpenFromFile(ByVal fileName As String, ByVal hWnd As Integer) As IWorkspace Implements IWorkspaceFactory.OpenFromFile
+            Dim pWS As Workspace = Workspace.OpenFile(fileName)
+            If pWS.Factory Is Nothing Then pWS.Factory = Me
+            Return pWS
+        End Function
+
+        ''' <summary>A new empty workspace at NewPath.</summary>
+        Public Function Create(ByVal parentDirectory As String, ByVal Name As String, ByVal ConnectionProperties As IPropertySet, ByVal hWnd As Integer) As IWorkspaceName Implements IWorkspaceFactory.Create
+            Dim pWS As Workspace = Workspace.CreateFile(NewPath(If(parentDirectory, "").Replace("\"c, Global.System.IO.Path.DirectorySeparatorChar), Name))
+            pWS.Factory = Me
+            Return New WorkspaceName(pWS.PathName, Me)
+        End Function
+
+        ''' <summary>The path of a new workspace Name in the folder sParent (Name checked, the place made ready).</summary>
+        Friend MustOverride Function NewPath(ByVal sParent As String, ByVal Name As String) As String
+
+        Public MustOverride ReadOnly Property WorkspaceDescription(ByVal plural As Boolean) As String Implements IWorkspaceFactory.WorkspaceDescription
+    End Class
+
     Friend Class DatasetEnumerator
         Implements IEnumDataset
-        Private ReadOnly m_pList As List(Of IDataset)
-        Private m_iNext As Integer
+        Private ReadOnly m_pList As ListCursor(Of IDataset)
         Friend Sub New(ByVal pList As List(Of IDataset))
-            m_pList = pList
+            m_pList = New ListCursor(Of IDataset)(pList)
         End Sub
         Public Function [Next]() As IDataset Implements IEnumDataset.Next
-            If m_iNext >= m_pList.Count Then Return Nothing
-            m_iNext += 1
-            Return m_pList(m_iNext - 1)
+            Return m_pList.Next()
         End Function
         Public Sub Reset() Implements IEnumDataset.Reset
-            m_iNext = 0
+            m_pList.Reset()
         End Sub
     End Class
 
     Friend Class DatasetNameEnumerator
         Implements IEnumDatasetName
-        Private ReadOnly m_pList As List(Of IDatasetName)
-        Private m_iNext As Integer
+        Private ReadOnly m_pList As ListCursor(Of IDatasetName)
         Friend Sub New(ByVal pList As List(Of IDatasetName))
-            m_pList = pList
+            m_pList = New ListCursor(Of IDatasetName)(pList)
         End Sub
         Public Function [Next]() As IDatasetName Implements IEnumDatasetName.Next
-            If m_iNext >= m_pList.Count Then Return Nothing
-            m_iNext += 1
-            Return m_pList(m_iNext - 1)
+            Return m_pList.Next()
         End Function
         Public Sub Reset() Implements IEnumDatasetName.Reset
-            m_iNext = 0
+            m_pList.Reset()
         End Sub
     End Class
 

@@ -150,11 +150,6 @@ Namespace ESRI.ArcGIS.Geometry
                 If s <> t Then Throw New FormatException("WKT: """ & t & """ expected, """ & s & """ found.")
             End Sub
 
-            Private Function IsNumber(ByVal s As String) As Boolean
-                Dim d As Double
-                Return Double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, d)
-            End Function
-
             Friend Function ReadGeometry() As IGeometry
                 Dim sType As String = Take().ToUpperInvariant()
                 Dim bZ As Boolean = False, bM As Boolean = False

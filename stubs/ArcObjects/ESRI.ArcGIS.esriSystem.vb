@@ -96,27 +96,45 @@ Namespace ESRI.ArcGIS.esriSystem
         End Function
     End Class
 
+    ''' <summary>A read cursor over a list, what the stand-in's enumerators share: Next hands out the
+    ''' items in order, then the type's default (Nothing, 0 for a number); Reset starts again.</summary>
+    Friend Class ListCursor(Of T)
+        Friend ReadOnly Items As List(Of T)
+        Private m_next As Integer
+
+        Friend Sub New(ByVal pItems As List(Of T))
+            Items = pItems
+        End Sub
+
+        Friend Function [Next]() As T
+            If m_next >= Items.Count Then Return Nothing
+            m_next += 1
+            Return Items(m_next - 1)
+        End Function
+
+        Friend Sub Reset()
+            m_next = 0
+        End Sub
+    End Class
+
     ''' <summary>An unordered collection of distinct objects with a read cursor (Reset/Next).</summary>
     Public Class [Set]
         Implements ISet
-        Private ReadOnly m_items As New List(Of Object)
-        Private m_cursor As Integer
+        Private ReadOnly m_items As New ListCursor(Of Object)(New List(Of Object))
 
         Public ReadOnly Property Count() As Integer Implements ISet.Count
             Get
-                Return m_items.Count
+                Return m_items.Items.Count
             End Get
         End Property
         Public Sub Add(ByVal unk As Object) Implements ISet.Add
-            If Not m_items.Contains(unk) Then m_items.Add(unk)
+            If Not m_items.Items.Contains(unk) Then m_items.Items.Add(unk)
         End Sub
         Public Function [Next]() As Object Implements ISet.Next
-            If m_cursor >= m_items.Count Then Return Nothing
-            m_cursor += 1
-            Return m_items(m_cursor - 1)
+            Return m_items.Next()
         End Function
         Public Sub Reset() Implements ISet.Reset
-            m_cursor = 0
+            m_items.Reset()
         End Sub
     End Class
 
