@@ -113,12 +113,17 @@ Public NotInheritable Class clsToolHEMSketcher10
 
     ''' <summary>
     ''' Choosing the tool takes the editor's sketch and its shape constructor and hooks the three
-    ''' editor events; Deactivate unhooks them.
+    ''' editor events; Deactivate unhooks them. As in the other sketch tool, without SyncQCIsOn
+    ''' the edit workspace's metadata ID table is loaded for the new events' IDs, and the events
+    ''' are not hooked when it has none.
     ''' </summary>
     Public Overrides Sub OnClick()
         m_edSketch = m_editor
         m_csc = m_edSketch.ShapeConstructor
         m_csc.Activate()
+        If Not SyncQCIsOn Then
+            If GetMetadataIDTable(EditWorkspace) Is Nothing Then Exit Sub
+        End If
         AddHandler m_editEvents.OnSketchFinished, AddressOf m_editEvents_OnSketchFinished
         AddHandler m_editEvents.OnSketchModified, AddressOf m_editEvents_OnSketchModified
         AddHandler m_editEvents5.OnShapeConstructorChanged, AddressOf m_editEvents5_OnShapeConstructorChanged

@@ -397,13 +397,14 @@ Public Class frmImportToEvents
             pQCFeat.Shape = pGeom
             If pQCFeat.Fields.FindField("Permanent_Identifier") > -1 Then pQCFeat.Value(pQCFeat.Fields.FindField("Permanent_Identifier")) = sPermID
             If pQCFeat.Fields.FindField("EventDate") > -1 Then pQCFeat.Value(pQCFeat.Fields.FindField("EventDate")) = Now
+            ' Every row gets its reach code, empty where none was found, as the QA/QC form reads it.
+            If m_bMulti Then
+                pQCFeat.Value(pQCFeat.Fields.FindField("FReachCode")) = sRch
+                pQCFeat.Value(pQCFeat.Fields.FindField("TReachCode")) = sRch
+            ElseIf pQCFeat.Fields.FindField("ReachCode") > -1 Then
+                pQCFeat.Value(pQCFeat.Fields.FindField("ReachCode")) = sRch
+            End If
             If bSucc Then
-                If m_bMulti Then
-                    pQCFeat.Value(pQCFeat.Fields.FindField("FReachCode")) = sRch
-                    pQCFeat.Value(pQCFeat.Fields.FindField("TReachCode")) = sRch
-                ElseIf pQCFeat.Fields.FindField("ReachCode") > -1 Then
-                    pQCFeat.Value(pQCFeat.Fields.FindField("ReachCode")) = sRch
-                End If
                 If pQCFeat.Fields.FindField("ReachSMDate") > -1 And Not sRch.Trim = "" Then
                     pQCFeat.Value(pQCFeat.Fields.FindField("ReachSMDate")) = GetReachSMDate(RouteWorkspace, sRch)
                 End If

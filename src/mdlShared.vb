@@ -70,7 +70,7 @@ Partial Public Module mdlShared
     Private m_pRouteWS As IWorkspace
     Private m_pSrcFeatIDSet As Boolean
     Private m_pCalcSrcFeatID As Boolean  'Source feature id set via add-in code.
-    Private m_pSrcFeatID As String
+    Private m_pSrcFeatID As String = ""
     Private m_pSrcFeatIDInputType As String
     Private m_pSrcFeatIDGxObj As IGxObject
     Private m_pSrcFeatIDInputName As String

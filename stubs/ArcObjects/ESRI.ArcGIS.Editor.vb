@@ -1146,8 +1146,8 @@ Namespace ESRI.ArcGIS.Editor
     End Class
 
     Public Enum esriEditState
-        esriStateEditing = 0
-        esriStateNotEditing = 1
+        esriStateNotEditing = 0
+        esriStateEditing = 1
     End Enum
 
     Public Enum esriSketchConstraint

@@ -35,6 +35,7 @@ Public Class EventTests
         ChangeWaterbody = False
         m_CandidateEvtSelect = Nothing
         StartLineFlag = Nothing
+        MetaIDTab = Nothing
         If mUCEditTask IsNot Nothing Then mUCEditTask.Dispose()
         If mUCEditTarget IsNot Nothing Then mUCEditTarget.Dispose()
         mUCEditTask = Nothing
@@ -152,12 +153,15 @@ Public Class EventTests
         Task("Create Point Event", "HEMPoint")
         Using d As New DialogAnswerer()
             ' 30 along R2, 2 off it: measure 70. (130, 5) is beyond the tolerance, (150, 40) off every flowline.
+            ' The sketch tool, the first tool used, takes the IDs from HEMMetadataIDs.
             Click(130, 2)
+            Click(230, -1)
             Click(130, 5)
             Click(150, 40)
             NoDialogs(d)
         End Using
-        Assert.Equal(New String() {"R2 70"}, Rows("HEMPoint", "ReachCode", "Measure").ToArray())
+        Assert.Equal(New String() {"R2 70 -200", "R3 70 -201"}, Rows("HEMPoint", "ReachCode", "Measure", "ComID").ToArray())
+        Assert.Equal(New String() {"-202"}, Rows("HEMMetadataIDs", "ComID").ToArray())
         Dim pShape As IPoint = CType(FC("HEMPoint").GetFeature(1).Shape, IPoint)
         Assert.Equal(130, pShape.X, 6)
         Assert.Equal(0, pShape.Y, 6)

@@ -167,6 +167,8 @@ Public Class ImportTests
             StartEditing("Create Point Event", "HEMPointEvents")
             SelectLayer(pPts)
             d.Answer(DialogResult.Yes)
+            ' Enabled in an edit session only, as the host shows it in Commands.
+            Assert.True(CommandItem(m_pApp, "DORDEZO.clsImportPoints").Command.Enabled)
             CommandItem(m_pApp, "DORDEZO.clsImportPoints").Command.OnClick()
             StartEditing("Create Line Event", "HEMLineEvents")
             SelectLayer(pLines)
@@ -274,6 +276,7 @@ Public Class ImportTests
         Dim pPts As IFeatureLayer = SourceLayer("SrcPoints", esriGeometryType.esriGeometryPoint, "SITE_ID:S")
         AddFeature(pPts.FeatureClass, Pt(130, 0.5), "SITE_ID", "S-1")
         AddFeature(pPts.FeatureClass, Pt(160, 2), "SITE_ID", "S-2")
+        AddFeature(pPts.FeatureClass, Pt(150, 5000), "SITE_ID", "S-3")
         Dim pQCWS As IWorkspace = NewWorkspace()
         Dim sReport As String = ""
         StartEditing("Create Point Event", "HEMPointEvents")
@@ -296,9 +299,10 @@ Public Class ImportTests
             Ctl(Of Button)(frmIE, "cmdClose").PerformClick()
             Assert.Equal(2, d.Seen.Count)
         End Using
-        Assert.Contains("Successfully imported: 2" & vbCr & vbCr & "Failed to import: 0", sReport)
+        Assert.Contains("Successfully imported: 2" & vbCr & vbCr & "Failed to import: 1", sReport)
         Dim pQCFC As IFeatureClass = CType(pQCWS, IFeatureWorkspace).OpenFeatureClass("HEMPointEvents_QC")
-        Assert.Equal("R2,70,0.5,1,0,S-1;R2,40,2,1,0,S-2", Rows(pQCFC, "ReachCode", "Measure", "HEMMaxDist", "HEMImpSucc", "HEMImpApproved", "SITE_ID"))
+        ' The feature far from the flowlines is stored failed, with an empty reach code.
+        Assert.Equal("R2,70,0.5,1,0,S-1;R2,40,2,1,0,S-2;,null,null,0,0,S-3", Rows(pQCFC, "ReachCode", "Measure", "HEMMaxDist", "HEMImpSucc", "HEMImpApproved", "SITE_ID"))
         Assert.Equal("SITE_ID", pQCFC.Fields.Field(pQCFC.Fields.FindFieldByAliasName("HEMLinkField")).Name)
 
         m_pEditor.StopEditing(False)
@@ -319,8 +323,11 @@ Public Class ImportTests
             Ctl(Of Button)(frmQC, "cmdNext").PerformClick()
             Assert.Same(pQCWS, m_pEditor.EditWorkspace)
             Assert.Equal("R2,40,2,1,0,S-2", Rows(pQCFC, "ReachCode", "Measure", "HEMMaxDist", "HEMImpSucc", "HEMImpApproved", "SITE_ID").Split(";"c)(1))
-            Assert.Equal(1, Ctl(Of DataGridView)(frmQC, "dgvReview").RowCount)
-            Assert.Equal("Approved: 1   Unapproved: 1", Ctl(Of Label)(frmQC, "lblApproved").Text)
+            ' S-2 is beyond the distance; the failed S-3 is listed with its empty reach code.
+            Dim dgv As DataGridView = Ctl(Of DataGridView)(frmQC, "dgvReview")
+            Assert.Equal(2, dgv.RowCount)
+            Assert.Equal(",0", dgv.Rows(1).Cells(1).Value & "," & dgv.Rows(1).Cells(2).Value)
+            Assert.Equal("Approved: 1   Unapproved: 2", Ctl(Of Label)(frmQC, "lblApproved").Text)
             d.Answer(DialogResult.Yes)
             Ctl(Of Button)(frmQC, "cmdNext2").PerformClick()
             Assert.Equal(esriEditState.esriStateNotEditing, m_pEditor.EditState)

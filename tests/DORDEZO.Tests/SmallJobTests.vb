@@ -141,6 +141,32 @@ Public Class SmallJobTests
         SrcFeatIdIsSet = False
     End Sub
 
+    ''' <summary>Use Previous in the Source_FeatureID dialog before any ID is set, in a program
+    ''' just started: a new application domain, with the add-in's shared values as they start.</summary>
+    <Fact>
+    Public Sub SourceFeatureID_UsePreviousBeforeAnyIsSetSaysNoneIsSet()
+        Dim pDomain As AppDomain = AppDomain.CreateDomain("Started", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            pDomain.DoCallBack(AddressOf UsePrevious)
+            Assert.Equal("No Source_FeatureID currently set.", pDomain.GetData("Message"))
+        Finally
+            AppDomain.Unload(pDomain)
+        End Try
+    End Sub
+
+    Private Shared Sub UsePrevious()
+        Dim t As New SmallJobTests
+        Using d As New DialogAnswerer()
+            d.Answer(Later(Sub(f) Ctl(Of Button)(f, "cmdPrevious").PerformClick()))
+            d.Answer(Function(f) t.CloseMessage())  ' the message over the dialog
+            d.Answer(DialogResult.Cancel)           ' the dialog, still open
+            Using frm As New frmSrcFeatID
+                frm.ShowDialog()
+            End Using
+        End Using
+        AppDomain.CurrentDomain.SetData("Message", t.m_sMessage)
+    End Sub
+
     <Fact>
     Public Sub SourceFeatureID_EmptyFileIsRefusedAndCancelLeavesEntryOff()
         Dim sEmpty As String = TempFile("empty.txt", vbLf & "  " & vbLf)
