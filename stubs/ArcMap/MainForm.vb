@@ -107,10 +107,13 @@ Public Class MainForm
             Next
             split.Panel2.Controls.Add(contents)
         Else
+            ' The table of contents: the workspace (its source view), then the layers.
             Dim pDoc As IMxDocument = CType(m_app.Document, IMxDocument)
             m_layers = New ListBox
+            m_layers.Name = "Layers"
             m_layers.Dock = DockStyle.Fill
             m_layers.DisplayMember = "Name"
+            m_layers.Items.Add(workspace)
             Dim pEnum As IEnumLayer = pDoc.FocusMap.Layers(Nothing, True)
             Dim pLayer As ILayer = pEnum.Next()
             Do While pLayer IsNot Nothing
@@ -137,9 +140,7 @@ Public Class MainForm
 
     ''' <summary>The host's idle work: poll the commands and the status bar, redraw the map.</summary>
     Private Sub Poll(ByVal sender As Object, ByVal e As EventArgs)
-        ' A modal dialog that the add-in hides (rather than closes) leaves its owner disabled under
-        ' Mono; the host window comes back once no modal dialog is shown.
-        If Not Me.Enabled AndAlso Not ModalShown() Then Me.Enabled = True
+        EnableFormsLeftDisabled()
         m_builder.Poll()
         Try
             Dim s As String = m_app.StatusBar.Message(0)
@@ -159,17 +160,24 @@ Public Class MainForm
         If m_map IsNot Nothing Then m_map.Invalidate()
     End Sub
 
-    Private Shared Function ModalShown() As Boolean
+    ''' <summary>A modal dialog that the add-in hides (rather than closes) leaves the forms under it
+    ''' disabled under Mono: each open form comes back once no modal dialog opened after it is shown.</summary>
+    Private Shared Sub EnableFormsLeftDisabled()
+        Dim lForms As New List(Of Form)
         For Each f As Form In Application.OpenForms
-            If f.Modal AndAlso f.Visible Then Return True
+            lForms.Add(f)
         Next
-        Return False
-    End Function
+        Dim bModalAbove As Boolean = False
+        For i As Integer = lForms.Count - 1 To 0 Step -1
+            If Not bModalAbove AndAlso Not lForms(i).Enabled Then lForms(i).Enabled = True
+            If lForms(i).Modal AndAlso lForms(i).Visible Then bModalAbove = True
+        Next
+    End Sub
 
-    ''' <summary>Selecting a layer in the list makes it the document's selected layer.</summary>
+    ''' <summary>Selecting a layer or the workspace in the list makes it the document's selected item.</summary>
     Private Sub LayerSelected(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            CType(m_app.Document, MxDocument).SelectedLayer = CType(m_layers.SelectedItem, ILayer)
+            CType(m_app.Document, MxDocument).SelectedItem = m_layers.SelectedItem
         Catch ex As Exception
             ReportError("Selected layer", ex)
         End Try

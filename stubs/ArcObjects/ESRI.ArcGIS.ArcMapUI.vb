@@ -64,8 +64,13 @@ Namespace ESRI.ArcGIS.ArcMapUI
             End Set
         End Property
 
-        ''' <summary>The search tolerance in pixels (the stand-in's setting, 3 unless changed).</summary>
-        Public Property SearchTolerancePixels() As Integer = 3 Implements IMxDocument.SearchTolerancePixels
+        ''' <summary>The search tolerance in pixels (the stand-in's setting, 3), which the map's
+        ''' selection by a point also uses.</summary>
+        Public ReadOnly Property SearchTolerancePixels() As Integer Implements IMxDocument.SearchTolerancePixels
+            Get
+                Return m_map.SearchTolerancePixels
+            End Get
+        End Property
 
         ''' <summary>The search tolerance in map units, through the view's display transformation.</summary>
         Public ReadOnly Property SearchTolerance() As Double Implements IMxDocument.SearchTolerance

@@ -271,8 +271,19 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>The selection of a layer or standalone table: selected object ids in the order they
     ''' were selected, over the table that the getter gives.</summary>
     Friend Class OidSelection
-        Friend ReadOnly IDs As New List(Of Integer)
+        Private ReadOnly m_ids As New List(Of Integer)
         Private ReadOnly m_table As Func(Of ITable)
+
+        ''' <summary>The selected ids; a row deleted since it was selected has left the selection.</summary>
+        Friend ReadOnly Property IDs() As List(Of Integer)
+            Get
+                If m_ids.Count > 0 Then
+                    Dim pTable As Table = TryCast(m_table(), Table)
+                    If pTable IsNot Nothing Then m_ids.RemoveAll(Function(lID) pTable.FindDataRow(lID) Is Nothing)
+                End If
+                Return m_ids
+            End Get
+        End Property
 
         Friend Sub New(ByVal table As Func(Of ITable))
             m_table = table
@@ -532,10 +543,15 @@ Namespace ESRI.ArcGIS.Carto
 #End Region
 
 #Region "Selection"
-        ''' <summary>Selects in every selectable valid feature layer the features the shape intersects
-        ''' (a new selection; with justOne, only the first feature found over all layers).</summary>
+        ''' <summary>The document's search tolerance in pixels.</summary>
+        Friend ReadOnly SearchTolerancePixels As Integer = 3
+
+        ''' <summary>Selects in every selectable valid feature layer the features the shape intersects,
+        ''' a point within the search tolerance of it (a new selection; with justOne, only the first
+        ''' feature found over all layers).</summary>
         Public Sub SelectByShape(ByVal Shape As IGeometry, ByVal env As Object, ByVal justOne As Boolean) Implements IMap.SelectByShape
             If Shape Is Nothing Then Throw New ArgumentNullException("Shape")
+            If TypeOf Shape Is IPoint Then Shape = CType(Shape, ITopologicalOperator).Buffer(m_screenDisplay.DisplayTransformation.FromPoints(SearchTolerancePixels))
             Dim bFound As Boolean
             For Each pLayer As FeatureLayer In FeatureLayers()
                 If Not pLayer.Valid OrElse Not pLayer.Selectable Then Continue For

@@ -224,9 +224,10 @@ Public Class EventTests
             Dim sLinePID As String = Rows("HEMLine", "Permanent_Identifier")(0)
 
             ' The select tool makes the event under the click the one to update, then hands over
-            ' to the sketch tool; its click moves the point to 70 along R2 (measure 30).
+            ' to the sketch tool; its click moves the point to 70 along R2 (measure 30). A click
+            ' within the search tolerance of the point selects it.
             Task("Update Point Event", "HEMPoint")
-            SelectAt(130, 0)
+            SelectAt(131, 1)
             Assert.True(SelEventComplete)
             Assert.Same(CommandItem(m_pApp, "DORDEZO.clsToolHEMSketcher10"), m_pApp.CurrentTool)
             Sketch(170, 1)
@@ -347,6 +348,10 @@ Public Class EventTests
             ' Delete the event at x 125; copy an area event into its own class.
             Task("Delete Event", "HEMLine")
             SelectAt(125, 0)
+            ' The deleted event has left the selection, which the map reads to draw it.
+            Dim pSel As IEnumFeature = CType(m_pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.FeatureSelection
+            Do Until pSel.Next() Is Nothing
+            Loop
             Task("Create Area Event - Entire Waterbody", "HEMArea")
             SelectAt(40, 30)
             Task("Copy Event", "HEMArea")

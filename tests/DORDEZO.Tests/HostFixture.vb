@@ -29,26 +29,23 @@ Public Module HostFixture
     End Function
 
     ''' <summary>
-    ''' A new ArcMap application whose focus map has one feature layer (named after the class) per
-    ''' feature class of ws, in the order the workspace lists them; it becomes mdlShared.Application.
+    ''' A new ArcMap application whose focus map has the layers and tables of ws as the host program
+    ''' adds them; it becomes mdlShared.Application.
     ''' </summary>
     Public Function NewArcMap(Optional ByVal ws As IWorkspace = Nothing) As ESRI.ArcGIS.ArcMap.Application
         Dim pApp As New ESRI.ArcGIS.ArcMap.Application
-        Dim pMap As IMap = CType(pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
-        If ws IsNot Nothing Then
-            Dim pEnum As IEnumDataset = ws.Datasets(esriDatasetType.esriDTFeatureClass)
-            pEnum.Reset()
-            Dim pDataset As IDataset = pEnum.Next()
-            Do Until pDataset Is Nothing
-                Dim pLayer As New FeatureLayer
-                pLayer.FeatureClass = CType(pDataset, IFeatureClass)
-                pLayer.Name = pDataset.Name
-                pMap.AddLayer(pLayer)
-                pDataset = pEnum.Next()
-            Loop
-        End If
+        If ws IsNot Nothing Then ArcMapHost.Program.AddLayers(pApp, ws)
         DORDEZO.mdlShared.Application = pApp
         Return pApp
+    End Function
+
+    ''' <summary>The host program's ArcMap window over app and ws, not shown: its table of contents
+    ''' ("Layers"), and its idle work, which brings back forms a hidden dialog left disabled.</summary>
+    Public Function HostWindow(ByVal app As ESRI.ArcGIS.ArcMap.Application, ByVal ws As IWorkspace) As ArcMapHost.MainForm
+        Dim pRegistry As New ArcMapHost.AddInRegistry(GetType(ArcMapHost.MainForm).Assembly)
+        Dim pForm As New ArcMapHost.MainForm(app, New ArcMapHost.CommandBarBuilder(app, pRegistry), False, ws, Nothing)
+        app.MainWindowHandle = pForm.Handle.ToInt32()
+        Return pForm
     End Function
 
 #Region "ArcMap: layers, commands, the toolbar's combos and the editor"

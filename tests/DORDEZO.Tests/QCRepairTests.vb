@@ -108,9 +108,12 @@ Public Class QCRepairTests
     Public Sub CheckContinuous_FromArcMapExportsTheSelectedRoutes()
         Dim sOutDir As String = NewTempFolder()
         Dim pApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap(m_pWS)
-        pApp.MainWindowHandle = m_pMainWindow.Handle.ToInt32()
         Dim pDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument = CType(pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument)
-        CType(pDoc, ESRI.ArcGIS.ArcMapUI.MxDocument).SelectedItem = m_pWS
+        ' The workspace's entry in the host's table of contents.
+        Using pHost As ArcMapHost.MainForm = HostWindow(pApp, m_pWS)
+            Ctl(Of ListBox)(pHost, "Layers").SelectedItem = m_pWS
+            pHost.Close()
+        End Using
         Dim pLayers As IEnumLayer = pDoc.FocusMap.Layers(Nothing, False)
         Dim pRoutes As IFeatureSelection = CType(pLayers.Next, IFeatureSelection)
         Do Until CType(pRoutes, ILayer).Name = "NHDFlowline"

@@ -206,25 +206,45 @@ Public Class SmallJobTests
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", sHome)
         Try
             Dim pCmd As New clsOptionsTab
-            pCmd.OnCreate(NewArcMap())
+            Dim pApp As ESRI.ArcGIS.ArcMap.Application = NewArcMap()
+            pCmd.OnCreate(pApp)
             Dim bShownValidate As Boolean, sShownOpt As String = ""
-            Using d As New DialogAnswerer()
+            Using d As New DialogAnswerer(DialogResult.Cancel), pHost As ArcMapHost.MainForm = HostWindow(pApp, NewWorkspace())
                 d.Answer(Later(Sub(f)
                                    Dim chk As CheckBox = Ctl(Of CheckBox)(f, "chkAreaEventsValidate")
                                    bShownValidate = chk.Checked
                                    sShownOpt = CStr(Ctl(Of ComboBox)(f, "cboCandidateOpt").SelectedItem)
                                    chk.Checked = False
                                    Ctl(Of ComboBox)(f, "cboCandidateOpt").SelectedItem = "NEAREST"
-                                   Ctl(Of Button)(f, "cmdOK").PerformClick()
+                                   Ctl(Of TabControl)(f, "tabOptions").SelectedTab = Ctl(Of TabPage)(f, "tabMetadata")
+                                   Ctl(Of Button)(f, "cmdDefContInfo").PerformClick()
                                End Sub))
+                ' Default Contact Information over Options: Save as Default hides it.
+                d.Answer(Function(f)
+                             Dim frmCont As frmMetaDefContInfo = OpenForm(Of frmMetaDefContInfo)()
+                             Ctl(Of TextBox)(frmCont, "txtCity").Text = "Albany"
+                             Ctl(Of Button)(frmCont, "cmdSaveDef").PerformClick()
+                             Return DialogResult.None
+                         End Function)
+                ' Options' OK, once the host has brought Options back.
+                d.Answer(Function(f)
+                             Dim tEnd As Date = Now.AddSeconds(5)
+                             Do Until f.Enabled OrElse Now > tEnd
+                                 System.Windows.Forms.Application.DoEvents()
+                             Loop
+                             Ctl(Of Button)(f, "cmdOK").PerformClick()
+                             Return DialogResult.None
+                         End Function)
                 pCmd.OnClick()
-                Assert.Single(d.Seen)
+                pHost.Close()
+                Assert.Equal(3, d.Seen.Count)
             End Using
             ' Shown: the defaults; saved: the user's copy of HEMConfig.xml and the module settings.
             Assert.True(bShownValidate)
             Assert.Equal("EXPLICIT", sShownOpt)
             Assert.Equal(IO.Path.Combine(sHome, "HEM", "HEMConfig.xml"), HEMConfigFile.Replace("\", "/"))
             Assert.Equal("False", GetHEMConfigByKey(HEMConfig.AreaEventsValidate))
+            Assert.Equal("Albany", GetHEMConfigByKey(HEMConfig.ContInfoCity))
             Assert.Equal("NEAREST", GetHEMConfigByKey(HEMConfig.RouteLocationCandidateOpt))
             Assert.False(ValidateAreaEvents)
             Assert.Equal("NEAREST", RouteLocationCandidateOpt)
