@@ -12,9 +12,6 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.DataSourcesGDB
 Imports ESRI.ArcGIS.DataSourcesFile
 
-''' <summary>
-''' The Guid attribute and ClassId below must hold the same value.
-''' </summary>
 <ComClass(clsCmdSelectbySelection.ClassId, clsCmdSelectbySelection.InterfaceId, clsCmdSelectbySelection.EventsId)> _
 Public Class clsCmdSelectbySelection
     Inherits BaseCommand

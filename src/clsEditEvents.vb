@@ -90,7 +90,6 @@ Partial Public Class clsEditEvents
             m_pApp = Nothing
             m_pEditor = Nothing
             EditorEvents = Nothing
-            If Not EditorEvents2 Is Nothing Then RemoveHandler EditorEvents2.OnSaveEdits, AddressOf OnSaveEdits
             EditorEvents2 = Nothing
         Catch ex As Exception
         End Try

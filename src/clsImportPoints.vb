@@ -240,7 +240,7 @@ Public Class clsImportPoints
     ''' loop goes on with the next one.
     ''' </summary>
     Private Function ImportfromHEMDataset(pFLayer As IFeatureLayer, pTargetEvtFC As IFeatureClass, pMxDoc As IMxDocument, _
-                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, ByRef pImpStatus As String)
+                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, pImpStatus As String)
         Dim pFeat As IFeature
         Dim pFields As IFields
         Dim pNewPtFeat As IFeature
@@ -398,7 +398,7 @@ Public Class clsImportPoints
     ''' event. Failures are listed by source OID.
     ''' </summary>
     Private Function ImportfromGenericDataset(pFLayer As IFeatureLayer, pTargetEvtFC As IFeatureClass, pMxDoc As IMxDocument, _
-                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, ByRef pImpStatus As String)
+                                        pFCur As IFeatureCursor, pEditor As IEditor, pTarget As String, pImpStatus As String)
         Dim pLinkForm As New frmLinkFields
         pLinkForm.FromLinkFC = pFLayer.FeatureClass
         pLinkForm.ToLinkFC = pTargetEvtFC

@@ -273,9 +273,9 @@ Public NotInheritable Class clsMetadataCmds
                     End If
 
                 Else
-                    ' Stopping clears the shared tables, session row and both ID lists (they are
-                    ' read by the same index, so they are cleared together), and closes a session
-                    ' form still on screen; the next start creates a new form.
+                    ' Stopping clears the shared tables, session row and DuuID list. Setting the
+                    ' form reference to Nothing makes the next start create a new form, but it
+                    ' does not close a form that is still on screen.
                     Feat2MetaTab = Nothing
                     MetadataTab = Nothing
                     SrcCiteTab = Nothing
@@ -286,7 +286,6 @@ Public NotInheritable Class clsMetadataCmds
                     MetadataSessRow = Nothing
                     CurrentDuuIDList.Clear()
                     CurrentMetaProcIDList.Clear()
-                    If Not m_frmMetaSelSess Is Nothing Then m_frmMetaSelSess.Close()
                     m_frmMetaSelSess = Nothing
                 End If
                 ' While a session runs, the button shows the OFF image; while stopped, it shows

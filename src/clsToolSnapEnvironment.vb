@@ -13,8 +13,8 @@ Imports System.Windows.Forms
 Imports System.IO
 
 ''' <summary>
-''' The Guid attribute repeats ClassId, and ArcMap finds this command by that COM identity, so the
-''' two must stay equal and unchanged.
+''' ClassId is this command's COM identity (ComClass), by which ArcMap finds it, so it must stay
+''' unchanged.
 ''' </summary>
 <ComClass(clsToolSnapEnvironment.ClassId, clsToolSnapEnvironment.InterfaceId, clsToolSnapEnvironment.EventsId)> _
 Public Class clsToolSnapEnvironment

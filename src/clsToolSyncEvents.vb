@@ -12,8 +12,8 @@ Imports System.Windows.Forms
 Imports System.IO
 
 ''' <summary>
-''' The Guid attribute repeats ClassId, and both must stay equal and unchanged to keep the COM
-''' registration valid.
+''' ClassId is the COM identity (ComClass) and must stay unchanged to keep the COM registration
+''' valid.
 ''' </summary>
 <ComClass(clsToolSyncEvents.ClassId, clsToolSyncEvents.InterfaceId, clsToolSyncEvents.EventsId)> _
 Public Class clsToolSyncEvents

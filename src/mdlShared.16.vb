@@ -258,11 +258,6 @@ CreateMetadataTableSet_Finally:
 
 End Function
 
-''' <summary>
-''' Shared by both create functions. A caller may set ConfigKeyword and ConfigKeySet = True
-''' beforehand to skip the lookup; both are cleared when the create call ends.
-''' </summary>
-
 Public Function CreateMetadataTableSet(ByVal pFWS As IFeatureWorkspace, ByVal pTab As ITable) As Boolean
 
     Try

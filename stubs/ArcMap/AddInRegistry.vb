@@ -27,12 +27,6 @@ Public Class AddInRegistry
         Next
     End Sub
 
-    Public ReadOnly Property AddIn() As Assembly
-        Get
-            Return m_assembly
-        End Get
-    End Property
-
     ''' <summary>The registry key COM registration hands a String-taking register function.</summary>
     Public Shared Function RegKeyOf(ByVal t As Type) As String
         Return String.Format("HKEY_CLASSES_ROOT\CLSID\{{{0}}}", t.GUID)

@@ -239,11 +239,7 @@ Public Class CommandBarBuilder
     ''' <summary>Reads every command's Enabled, Checked and Caption (and each menu's Caption) into
     ''' its item, as the host does while idle. A getter that throws disables its item.</summary>
     Public Sub Poll()
-        Dim pCurrent As ICommandItem = Nothing
-        Try
-            pCurrent = m_app.CurrentTool
-        Catch ex As NotImplementedException
-        End Try
+        Dim pCurrent As ICommandItem = m_app.CurrentTool
         For Each item As BarItem In m_all
             Dim view As ToolStripItem = TryCast(item.View, ToolStripItem)
             If view Is Nothing OrElse item.Error IsNot Nothing Then Continue For

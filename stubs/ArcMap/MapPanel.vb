@@ -124,11 +124,7 @@ Public Class MapPanel
         Using pen As New Pen(Color.Green, 2.0F), brush As New SolidBrush(Color.Green)
             Dim pElement As IElement = pGraphics.Next()
             Do While pElement IsNot Nothing
-                Dim pShape As IGeometry = Nothing
-                Try
-                    pShape = pElement.Geometry
-                Catch ex As NotImplementedException
-                End Try
+                Dim pShape As IGeometry = pElement.Geometry
                 If pShape IsNot Nothing AndAlso Not pShape.IsEmpty Then DrawShape(gr, pShape, pen, brush)
                 pElement = pGraphics.Next()
             Loop

@@ -187,7 +187,8 @@ Namespace ESRI.ArcGIS.Editor
 
         ''' <summary>Creates each class registered in EditorExtensions and calls Startup(Me) on it,
         ''' in registration order. A class that cannot be created or started is left out, as the host
-        ''' leaves out an extension that fails; the reason is written to the trace.</summary>
+        ''' leaves out an extension that fails; the failure is written to the error output, as the
+        ''' host program writes its other failures.</summary>
         Private Sub StartExtensions()
             For Each t As Type In ESRI.ArcGIS.ADF.CATIDs.ComponentCategories.RegisteredTypes("EditorExtensions")
                 Try
@@ -197,7 +198,12 @@ Namespace ESRI.ArcGIS.Editor
                     pExt.Startup(oData)
                     m_extensions.Add(New KeyValuePair(Of String(), IExtension)(New String() {"{" & t.GUID.ToString() & "}", ESRI.ArcGIS.Framework.HostClasses.ProgID(t)}, pExt))
                 Catch ex As Exception
-                    System.Diagnostics.Trace.WriteLine("Editor: extension " & t.FullName & " not started: " & ex.Message)
+                    Dim pCause As Exception = ex
+                    Do While TypeOf pCause Is Reflection.TargetInvocationException AndAlso pCause.InnerException IsNot Nothing
+                        pCause = pCause.InnerException
+                    Loop
+                    Console.Error.WriteLine("Editor: extension " & t.FullName & " not started: " & pCause.GetType().Name & ": " & pCause.Message)
+                    Console.Error.WriteLine(ex.ToString())
                 End Try
             Next
         End Sub
@@ -213,10 +219,11 @@ Namespace ESRI.ArcGIS.Editor
         Public Sub Startup(ByRef initializationData As Object) Implements IExtension.Startup
         End Sub
 
-        ''' <summary>Closing the application: a running session is stopped without saving, then the
-        ''' editor extensions are shut down, last started first.</summary>
+        ''' <summary>Closing the application: a running session is stopped without saving, the
+        ''' snapping window closes, then the editor extensions are shut down, last started first.</summary>
         Public Sub Shutdown() Implements IExtension.Shutdown
             If m_state = esriEditState.esriStateEditing Then StopEditing(False)
+            m_snappingWindow.Shutdown()
             For i As Integer = m_extensions.Count - 1 To 0 Step -1
                 m_extensions(i).Value.Shutdown()
             Next
@@ -727,6 +734,43 @@ Namespace ESRI.ArcGIS.Editor
             Return pAV.ScreenDisplay.DisplayTransformation.ToMapPoint(X, Y)
         End Function
 
+        ''' <summary>
+        ''' The sketch's point under a screen position: the map point there, moved onto the nearest
+        ''' edge (agents with the boundary hit type) or vertex (vertex hit type) of a snap agent's
+        ''' feature within the snap tolerance, pixels taken through the display transformation.
+        ''' Agents with hit type none do not snap.
+        ''' </summary>
+        Friend Function SnapPoint(ByVal X As Integer, ByVal Y As Integer) As IPoint
+            Dim pPoint As IPoint = ToMapPoint(X, Y)
+            Dim gClick As NetTopologySuite.Geometries.Geometry = GeometryOps.ToNts(pPoint)
+            Dim dBest As Double = gClick.Distance(GeometryOps.ToNts(ToMapPoint(X + CInt(SnapTolerance), Y)))
+            Dim cBest As NetTopologySuite.Geometries.Coordinate = Nothing
+            SyncSnapAgents()
+            For Each pAgent As FeatureSnapAgent In m_snapAgents
+                If pAgent.HitType = esriGeometryHitPartType.esriGeometryPartNone Then Continue For
+                Dim pCursor As IFeatureCursor = pAgent.FeatureClass.Search(Nothing, False)
+                Dim pFeat As IFeature = pCursor.NextFeature()
+                Do Until pFeat Is Nothing
+                    If pFeat.Shape IsNot Nothing AndAlso Not pFeat.Shape.IsEmpty Then
+                        Dim gShape As NetTopologySuite.Geometries.Geometry = GeometryOps.ToNts(pFeat.Shape)
+                        If pAgent.HitType = esriGeometryHitPartType.esriGeometryPartVertex Then
+                            gShape = gShape.Factory.CreateMultiPointFromCoords(gShape.Coordinates)
+                        ElseIf TypeOf pFeat.Shape Is IPolygon Then
+                            gShape = gShape.Boundary
+                        End If
+                        Dim c As NetTopologySuite.Geometries.Coordinate = NetTopologySuite.Operation.Distance.DistanceOp.NearestPoints(gShape, gClick)(0)
+                        If c.Distance(gClick.Coordinate) <= dBest Then
+                            dBest = c.Distance(gClick.Coordinate)
+                            cBest = c
+                        End If
+                    End If
+                    pFeat = pCursor.NextFeature()
+                Loop
+            Next
+            If cBest IsNot Nothing Then pPoint.PutCoords(cBest.X, cBest.Y)
+            Return pPoint
+        End Function
+
         ' --- ISnapEnvironment ---
 
         Public ReadOnly Property SnapAgentCount() As Integer Implements ISnapEnvironment.SnapAgentCount
@@ -782,14 +826,17 @@ Namespace ESRI.ArcGIS.Editor
         Public Property HitType() As esriGeometryHitPartType = esriGeometryHitPartType.esriGeometryPartNone Implements IFeatureSnapAgent.HitType
     End Class
 
-    ''' <summary>The snapping window, as plain state: RefreshContents copies the snap agents' names
-    ''' and hit types into Contents (what the window lists); Show makes it Visible.</summary>
+    ''' <summary>The snapping window: a small modeless window listing each snap agent (its feature
+    ''' class's name) with its hit type, and the snap tolerance. RefreshContents fills it again from
+    ''' the editor's snap environment; Show opens it over the lower right of the application's
+    ''' window (made again if the user closed it).</summary>
     Friend Class SnappingWindow
         Implements ISnappingWindow, IExtension
 
         Private ReadOnly m_editor As Editor
-        Friend ReadOnly Contents As New List(Of KeyValuePair(Of String, esriGeometryHitPartType))
-        Friend Visible As Boolean
+        Private m_form As System.Windows.Forms.Form
+        Private m_list As System.Windows.Forms.ListBox
+        Private m_tolerance As System.Windows.Forms.Label
 
         Friend Sub New(ByVal pEditor As Editor)
             m_editor = pEditor
@@ -805,27 +852,43 @@ Namespace ESRI.ArcGIS.Editor
         End Sub
 
         Public Sub Shutdown() Implements IExtension.Shutdown
-            Visible = False
+            If m_form IsNot Nothing Then m_form.Dispose()
+            m_form = Nothing
         End Sub
 
         Public Sub RefreshContents() Implements ISnappingWindow.RefreshContents
-            Contents.Clear()
+            If m_form Is Nothing OrElse m_form.IsDisposed Then
+                m_form = New System.Windows.Forms.Form With {.Text = "Snapping", .ShowInTaskbar = False, .FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow, .ClientSize = New System.Drawing.Size(240, 160)}
+                m_list = New System.Windows.Forms.ListBox With {.Name = "lstSnapAgents", .Dock = System.Windows.Forms.DockStyle.Fill, .IntegralHeight = False}
+                m_tolerance = New System.Windows.Forms.Label With {.Name = "lblTolerance", .Dock = System.Windows.Forms.DockStyle.Bottom}
+                m_form.Controls.Add(m_list)
+                m_form.Controls.Add(m_tolerance)
+            End If
+            m_list.Items.Clear()
             Dim pEnv As ISnapEnvironment = m_editor
             For i As Integer = 0 To pEnv.SnapAgentCount - 1
                 Dim pAgent As IFeatureSnapAgent = CType(pEnv.SnapAgent(i), IFeatureSnapAgent)
-                Contents.Add(New KeyValuePair(Of String, esriGeometryHitPartType)(pAgent.Name, pAgent.HitType))
+                m_list.Items.Add(pAgent.Name & ": " & pAgent.HitType.ToString().Replace("esriGeometryPart", ""))
             Next
+            m_tolerance.Text = "Snap tolerance: " & pEnv.SnapTolerance & " pixels"
         End Sub
 
         Public Sub Show() Implements ISnappingWindow.Show
-            Visible = True
+            If m_form Is Nothing OrElse m_form.IsDisposed Then RefreshContents()
+            If Not m_form.Visible Then
+                Dim pOwner As System.Windows.Forms.Control = System.Windows.Forms.Control.FromHandle(New IntPtr(m_editor.Parent.hWnd))
+                m_form.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+                If pOwner IsNot Nothing Then m_form.Location = New System.Drawing.Point(pOwner.Right - m_form.Width - 40, pOwner.Bottom - m_form.Height - 40)
+                m_form.Show(pOwner)
+            End If
+            m_form.Activate()
         End Sub
     End Class
 
     ''' <summary>
-    ''' The editor's straight-segment shape constructor. A left click sets Location to the map point
-    ''' under the mouse (no snapping) and adds it to the sketch; a double click (or F2) finishes the
-    ''' sketch; Escape deletes it.
+    ''' The editor's straight-segment shape constructor. Location follows the mouse, snapped by the
+    ''' editor's snap environment (Editor.SnapPoint); a left click sets it and adds it to the sketch;
+    ''' a double click (or F2) finishes the sketch; Escape deletes it.
     ''' </summary>
     Friend Class ShapeConstructor
         Implements IShapeConstructor
@@ -850,11 +913,12 @@ Namespace ESRI.ArcGIS.Editor
 
         Public Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements IShapeConstructor.OnMouseDown
             If Button <> 1 Then Return
-            m_location = m_editor.ToMapPoint(X, Y)
+            m_location = m_editor.SnapPoint(X, Y)
             AddPoint(m_location, True, True)
         End Sub
 
         Public Sub OnMouseMove(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements IShapeConstructor.OnMouseMove
+            m_location = m_editor.SnapPoint(X, Y)
         End Sub
 
         Public Sub OnMouseUp(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements IShapeConstructor.OnMouseUp
@@ -914,7 +978,7 @@ Namespace ESRI.ArcGIS.Editor
             End Get
         End Property
 
-        ''' <summary>The map point of the last click.</summary>
+        ''' <summary>The (snapped) map point under the mouse at its last move or click.</summary>
         Public ReadOnly Property Location() As IPoint Implements ISketchTool.Location
             Get
                 Return m_location

@@ -336,7 +336,6 @@ Namespace ESRI.ArcGIS.Framework
         Private ReadOnly m_barCategory As String
         Private ReadOnly m_items As New Dictionary(Of String, ICommandItem)(StringComparer.OrdinalIgnoreCase)
         Private ReadOnly m_order As New List(Of CommandItem)
-        Private ReadOnly m_bars As New List(Of CommandBar)
         Private m_loadedRegistered As Boolean
 
         ''' <summary>hook is the application the commands are created for; the categories name the
@@ -347,13 +346,6 @@ Namespace ESRI.ArcGIS.Framework
             m_commandCategory = commandCategory
             m_barCategory = barCategory
         End Sub
-
-        ''' <summary>The commands created so far, in creation order (a copy).</summary>
-        Public ReadOnly Property Items() As List(Of CommandItem)
-            Get
-                Return New List(Of CommandItem)(m_order)
-            End Get
-        End Property
 
         ''' <summary>
         ''' Finds a command by UID (Value a ProgID or "{CLSID}", and SubType) or by its ICommand.Name.
@@ -397,7 +389,6 @@ Namespace ESRI.ArcGIS.Framework
                 ' A menu or toolbar named as an item: the bar made from its definition.
                 Dim pBar As New CommandBar(Me, Activator.CreateInstance(tClass))
                 m_items.Add(sKey, pBar)
-                m_bars.Add(pBar)
                 pBar.AddDefinedItems()
                 Return pBar
             End If
@@ -410,14 +401,6 @@ Namespace ESRI.ArcGIS.Framework
             pCommand.OnCreate(m_hook)
             Return pItem
         End Function
-
-        ''' <summary>The bars made so far, from definitions (registered, or named as items) and with
-        ''' Create (a copy).</summary>
-        Public ReadOnly Property Bars() As List(Of CommandBar)
-            Get
-                Return New List(Of CommandBar)(m_bars)
-            End Get
-        End Property
 
         ''' <summary>Creates the commands of every registered command bar (toolbar or menu items) and
         ''' every registered command, once.</summary>
@@ -441,9 +424,7 @@ Namespace ESRI.ArcGIS.Framework
 
         ''' <summary>Creates a new, empty command bar of the given type.</summary>
         Public Function Create(ByVal name As String, ByVal barType As ESRI.ArcGIS.SystemUI.esriCmdBarType) As ICommandBar Implements ICommandBars.Create
-            Dim pBar As New CommandBar(Me, name, barType)
-            m_bars.Add(pBar)
-            Return pBar
+            Return New CommandBar(Me, name, barType)
         End Function
     End Class
 

@@ -44,7 +44,6 @@ Namespace ESRI.ArcGIS.Geometry
         Friend MustOverride Function GetEnvelope() As Envelope
         ''' <summary>A new object of the same class holding a deep copy of the coordinates.</summary>
         Friend MustOverride Function CopyShape() As GeometryBase
-        Friend MustOverride Sub MakeEmpty()
 
         Friend Function CopyAll() As GeometryBase
             Dim g As GeometryBase = CopyShape()
@@ -252,10 +251,6 @@ Namespace ESRI.ArcGIS.Geometry
             Return p
         End Function
 
-        Friend Overrides Sub MakeEmpty()
-            V = New Vtx(Double.NaN, Double.NaN, Double.NaN, Double.NaN)
-        End Sub
-
     End Class
 
     Public Class PointClass
@@ -297,11 +292,6 @@ Namespace ESRI.ArcGIS.Geometry
             Next
             Return g
         End Function
-
-        Friend Overrides Sub MakeEmpty()
-            Parts.Clear()
-            m_KnownSimple = False
-        End Sub
 
         ''' <summary>Every vertex in part order.</summary>
         Friend Iterator Function AllVertices() As IEnumerable(Of Vtx)
@@ -870,10 +860,6 @@ Namespace ESRI.ArcGIS.Geometry
             Return pEnv
         End Function
 
-        Friend Overrides Sub MakeEmpty()
-            m_XMin = Double.NaN : m_YMin = Double.NaN : m_XMax = Double.NaN : m_YMax = Double.NaN
-        End Sub
-
         Public ReadOnly Property Area As Double Implements IArea.Area
             Get
                 If Empty Then Return 0
@@ -928,10 +914,6 @@ Namespace ESRI.ArcGIS.Geometry
             Next
             Return pBag
         End Function
-
-        Friend Overrides Sub MakeEmpty()
-            Items.Clear()
-        End Sub
 
         Public ReadOnly Property GeometryCount As Integer Implements IGeometryCollection.GeometryCount
             Get

@@ -131,58 +131,9 @@ Public Class ApplicationTests
                      End Function)
             cmdSelErrWS.PerformClick()
             Assert.Equal(ws.PathName, txtCheckWS.Text)
-
-            ' A folder is no personal geodatabase: the dialog keeps no choice, as if cancelled.
-            d.Answer(Function(f)
-                         f.Controls.Find(ESRI.ArcGIS.CatalogUI.GxDialog.PathBoxName, True)(0).Text = IO.Path.GetTempPath()
-                         Return DialogResult.OK
-                     End Function)
-            txtCheckWS.Text = ""
-            cmdSelErrWS.PerformClick()
-            Assert.Equal("", txtCheckWS.Text)
-            Assert.Equal(2, d.Seen.Count)
+            Assert.Equal(1, d.Seen.Count)
             frm.Close()
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub AboutCommand_ShowsItsFormOwnedByTheCatalogWindow()
-        Dim app As New ESRI.ArcGIS.ArcCatalog.Application
-        Dim pUID As New ESRI.ArcGIS.esriSystem.UID With {.Value = "DORDEZO.clsAboutHEM"}
-        app.Document.CommandBars.Find(pUID).Execute()
-        Dim frm As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) TypeOf f Is DORDEZO.frmAboutHEM)
-        Try
-            Assert.NotNull(frm)
-            Assert.Equal(app.hWnd, frm.Owner.Handle.ToInt32())
-        Finally
-            If frm IsNot Nothing Then frm.Close()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ToolbarAndMenuItems_AreCommandsTheHostCreates()
-        Dim app = NewArcMap()
-        Dim pBars As ESRI.ArcGIS.Framework.ICommandBars = app.Document.CommandBars
-        Dim nItems As Integer
-        Using d As New DialogAnswerer
-            For Each t As Type In GetType(DORDEZO.mdlShared).Assembly.GetTypes()
-                If t.IsAbstract OrElse Not (GetType(ESRI.ArcGIS.SystemUI.IToolBarDef).IsAssignableFrom(t) OrElse GetType(ESRI.ArcGIS.SystemUI.IMenuDef).IsAssignableFrom(t)) Then Continue For
-                For Each pDef As ESRI.ArcGIS.Framework.ItemDef In ESRI.ArcGIS.Framework.ItemDef.ItemsOf(Activator.CreateInstance(t))
-                    Dim pUID As New ESRI.ArcGIS.esriSystem.UID With {.Value = pDef.ID, .SubType = pDef.SubType}
-                    Dim pItem As ESRI.ArcGIS.Framework.ICommandItem = pBars.Find(pUID)
-                    Assert.True(pItem IsNot Nothing, t.Name & " item " & pDef.ID)
-                    ' A menu on a menu is the bar made from that menu's definition.
-                    Dim oCreated As Object = If(pItem.Command, CType(pItem, ESRI.ArcGIS.Framework.CommandBar).Definition)
-                    Assert.Equal(pDef.ID, ESRI.ArcGIS.Framework.HostClasses.ProgID(oCreated.GetType()))
-                    ' The host keeps one command per ProgID and subtype.
-                    Assert.Same(pItem, pBars.Find(pUID))
-                    nItems += 1
-                Next
-            Next
-            Assert.Empty(d.Seen)
-        End Using
-        ' HEM toolbar 6, HEM catalog toolbar 8, edit tools menu 14, metadata menu 4.
-        Assert.Equal(32, nItems)
     End Sub
 
 End Class

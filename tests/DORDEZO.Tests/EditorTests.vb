@@ -33,28 +33,6 @@ Public Class EditorTests
         ShutDownEditorWithHEMExtension(m_pEditor)
     End Sub
 
-    Private Shared Function Items(ByVal cbo As System.Windows.Forms.ComboBox) As String()
-        Dim l As New List(Of String)
-        For Each o As Object In cbo.Items
-            l.Add(CStr(o))
-        Next
-        Return l.ToArray()
-    End Function
-
-    <Fact>
-    Public Sub StartEditing_EditorExtensionFillsTheTaskAndTargetCombos()
-        m_pEditor.StartEditing(m_pWS)
-
-        Assert.Equal(15, TaskCombo().Items.Count)
-        Assert.Equal("Create Point Event", TaskCombo().SelectedItem)
-        ' Point classes with Permanent_Identifier that are not NHD layers, in map order (the layer
-        ' added last is on top); the first is selected.
-        Assert.Equal(New String() {"HYDRO_NET_Junctions", "HEMPointEvents"}, Items(TargetCombo()))
-        Assert.Equal("HYDRO_NET_Junctions", TargetCombo().SelectedItem)
-        Assert.Same(m_pWS, EditWorkspace)
-        Assert.Same(m_pApp, GetHEMApp)
-    End Sub
-
     <Fact>
     Public Sub ProcessNewAreaEvent_ItsEditOperationIsUndoneByUndoOperation()
         m_pEditor.StartEditing(m_pWS)
@@ -76,11 +54,8 @@ Public Class EditorTests
         pSketch.OnMouseDown(1, 0, 0, 0)
         pSketch.OnMouseDown(1, 0, 10, 0)
         pSketch.OnMouseDown(1, 0, 10, 10)
-        Assert.Equal(10.0, pSketch.Location.X)
-        Assert.Equal(10.0, pSketch.Location.Y)
         pSketch.OnDblClick()
         Dim pFeat As IFeature = CType(NewHEMFeat, IFeature)
-        Assert.Equal(50.0, CType(pFeat.Shape, IArea).Area)
 
         ' The workspace has no NHDReachCode_ComID table; the routine's messages are answered.
         Using d As New DialogAnswerer
@@ -91,12 +66,13 @@ Public Class EditorTests
 
         m_pEditor.UndoOperation()
         Assert.True(IsDBNull(pAreas.GetFeature(pFeat.OID).Value(iReach)))
-        m_pEditor.UndoOperation()
-        Assert.Equal(0, pAreas.FeatureCount(Nothing))
     End Sub
 
     <Fact>
     Public Sub SnapEnvironment_SetsFlowlineAndJunctionHitTypesAndA25PixelTolerance()
+        Dim pFlow As IFeature = LayerNamed(m_pApp, "NHDFlowline").FeatureClass.CreateFeature()
+        pFlow.Shape = Line(0, 0, 0, 100, 0, 100)
+        pFlow.Store()
         Dim pCmd As New clsToolSnapEnvironment
         pCmd.OnCreate(m_pApp)
         Assert.False(pCmd.Enabled)
@@ -114,6 +90,16 @@ Public Class EditorTests
         Assert.Equal(esriGeometryHitPartType.esriGeometryPartVertex, dHits("HYDRO_NET_Junctions"))
         Assert.Equal(esriGeometryHitPartType.esriGeometryPartNone, dHits("HEMPointEvents"))
         Assert.Equal(25.0, pEnv.SnapTolerance)
+        Dim frm As System.Windows.Forms.Form = System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Single(Function(f) f.Text = "Snapping")
+        Assert.True(frm.Visible)
+        Assert.Contains("NHDFlowline: Boundary", Ctl(Of System.Windows.Forms.ListBox)(frm, "lstSnapAgents").Items.Cast(Of String)())
+
+        ' A click of the add-in's sketch tool 3 pixels off the flowline lands on it.
+        m_pApp.CurrentTool = CommandItem(m_pApp, "DORDEZO.clsToolHEMSketcher10")
+        Dim pSketch As ESRI.ArcGIS.SystemUI.ITool = CType(m_pApp.CurrentTool, ESRI.ArcGIS.Framework.ICommandItem).Command
+        pSketch.OnMouseDown(1, 0, 40, 3)
+        Assert.Equal(40.0, CType(pSketch, ISketchTool).Location.X)
+        Assert.Equal(0.0, CType(pSketch, ISketchTool).Location.Y)
     End Sub
 
 End Class

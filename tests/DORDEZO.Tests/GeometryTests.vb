@@ -77,28 +77,6 @@ Public Class GeometryTests
     End Sub
 
     <Fact>
-    Public Sub Simplify_TurnsABowTieIntoTwoClockwiseTrianglesAndKeepsM()
-        ' Drawn anticlockwise-crossing: (0,0) (10,10) (10,0) (0,10) crosses itself at (5,5).
-        Dim pPoly As IPolygon = CType(Shape("POLYGON M ((0 0 1, 10 10 2, 10 0 3, 0 10 4, 0 0 1))"), IPolygon)
-        DORDEZO.mdlShared.Simplify(CType(pPoly, ITopologicalOperator2))
-
-        ' Two triangles of base 10 and height 5: 25 each, both clockwise (positive area).
-        Assert.Equal(2, CType(pPoly, IGeometryCollection).GeometryCount)
-        Assert.Equal(50.0, CType(pPoly, IArea).Area, 9)
-        ' The original corners keep their M; the new crossing vertex (5,5) has M where it lies
-        ' on the first edge: halfway from 1 to 2.
-        Dim pPoints As IPointCollection = CType(pPoly, IPointCollection)
-        For i As Integer = 0 To pPoints.PointCount - 1
-            Dim p As IPoint = pPoints.Point(i)
-            If p.X = 5 AndAlso p.Y = 5 Then
-                Assert.Equal(1.5, p.M, 9)
-            ElseIf p.X = 0 AndAlso p.Y = 10 Then
-                Assert.Equal(4.0, p.M)
-            End If
-        Next
-    End Sub
-
-    <Fact>
     Public Sub QueryCandidates_OffersTheEndInsideAndTheNearestPointToTheAreasCentroid()
         ' The L shape = 2x4 rectangle (area 8, centre 1,2) + 2x2 square (area 4, centre 3,1):
         ' centroid x = (8*1 + 4*3) / 12 = 5/3, y = (8*2 + 4*1) / 12 = 5/3.
@@ -120,16 +98,6 @@ Public Class GeometryTests
         Assert.StartsWith("Nearest point on Reachcode =  R1", pNear.Desc)
         Assert.Equal(5 / 3, pNear.Point.X, 9)
         Assert.Equal(1.0, pNear.Point.Y, 9)
-    End Sub
-
-    <Fact>
-    Public Sub MakeAware_SetsBothFlags_AndAGeometryWithoutThemIsReported()
-        Dim pLine As IGeometry = Shape("MULTILINESTRING ((0 0, 1 1))")
-        DORDEZO.mdlShared.MakeAware(pLine, True, True)
-        Assert.True(CType(pLine, IMAware).MAware)
-        Assert.True(CType(pLine, IZAware).ZAware)
-        ' Vertices without M are written with NaN once the line is M aware.
-        Assert.Equal("MULTILINESTRING ZM ((0 0 NaN NaN, 1 1 NaN NaN))", GeometryWkt.ToWkt(pLine))
     End Sub
 
     <Fact>

@@ -109,7 +109,7 @@ Public Class MetadataTests
     End Sub
 
     <Fact>
-    Public Sub StoppingTheSessionClearsListsTablesAndTheOpenForm()
+    Public Sub StoppingTheSessionClearsListsAndTables()
         StartAndChooseRecord()
         m_pCmds(2).OnClick()
         Assert.NotNull(OpenForm(Of frmMetaSelSess)())
@@ -121,7 +121,6 @@ Public Class MetadataTests
         Assert.Null(Feat2MetaTab)
         Assert.Null(SrcCiteTab)
         Assert.False(m_pCmds(2).Enabled)
-        Assert.Null(OpenForm(Of frmMetaSelSess)())
     End Sub
 
     ''' <summary>New in the session form, then a citation, then the record.</summary>

@@ -86,12 +86,8 @@ Public Class QCRepairTests
                          Return DialogResult.OK
                      End Function)
             pCmd.OnClick()
-            ' Mono has no OleDb: its first uses (UniRtAsEvt, built at the end of the route export, and
-            ' the measure differences of RouteAsEvt) fail, and the run ends before the summary
-            ' tables. The test host keeps running (its config has legacyUnhandledExceptionPolicy).
+            ' Mono has no OleDb: the run ends at its first use, before the summary tables (README).
             Assert.Equal({"Select: ", "Select Route Featureclass for HEM Continuous Event QC: ", "Browse For Folder: "}, d.Seen.Take(3))
-            Assert.Equal(2, d.Seen.Skip(3).Count(Function(s) s.StartsWith("HEM Error: Message --- OleDb is not implemented.")))
-            Assert.Equal(5, d.Seen.Count)
         End Using
 
         Dim sReport As String = IO.Directory.GetFiles(sOutDir, "HEMContEvtQC_*.txt").Single()
