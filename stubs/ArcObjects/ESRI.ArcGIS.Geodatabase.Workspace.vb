@@ -56,6 +56,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                                 Try
                                     pWS.Save()
                                 Catch ex As Exception
+                                    Console.Error.WriteLine("The workspace " & pWS.m_sPath & " could not be saved: " & ex.GetType().Name & ": " & ex.Message)
                                 End Try
                             End If
                         Next
@@ -379,6 +380,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function CreateFeatureDataset(ByVal Name As String, ByVal SpatialReference As ISpatialReference) As IFeatureDataset
             If NameTaken(Name) Then Throw New Global.System.Runtime.InteropServices.COMException("The workspace already has a dataset named " & Name & ".")
             Dim f As New FeatureDataset(Me, Name)
+            f.SpatialReference = SpatialReference
             FeatureDatasets.Add(f)
             Return f
         End Function
@@ -610,6 +612,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private ReadOnly m_pWS As Geodatabase.Workspace
         Private m_sName As String
         Private m_sBrowseName As String
+        Friend SpatialReference As ISpatialReference
 
         Friend Sub New(ByVal pWS As Geodatabase.Workspace, ByVal sName As String)
             m_pWS = pWS
@@ -833,9 +836,9 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim ds As New DataSet("Workspace")
             Dim dtWS As DataTable = MetaTable(ds, "GDB_Workspace", "NextClassID:i")
             dtWS.Rows.Add(pWS.NextClassID)
-            Dim dtFDS As DataTable = MetaTable(ds, "GDB_FeatureDatasets", "Name")
+            Dim dtFDS As DataTable = MetaTable(ds, "GDB_FeatureDatasets", "Name", "SpatialReference:i")
             For Each f As FeatureDataset In pWS.FeatureDatasets
-                dtFDS.Rows.Add(f.Name)
+                dtFDS.Rows.Add(f.Name, SRCode(f.SpatialReference))
             Next
             Dim dtDom As DataTable = MetaTable(ds, "GDB_Domains", "Name", "Description", "FieldType:i", "MergePolicy:i", "SplitPolicy:i")
             Dim dtCode As DataTable = MetaTable(ds, "GDB_Codes", "Domain", "Position:i", "Value", "CodeName")
@@ -849,7 +852,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 End If
             Next
             Dim dtCls As DataTable = MetaTable(ds, "GDB_Classes", "Name", "ClassID:i", "NextOID:i", "AliasName", "BrowseName", "FeatureDataset", "IsFeatureClass:b", "CLSID", "EXTCLSID")
-            Dim dtFld As DataTable = MetaTable(ds, "GDB_Fields", "ClassID:i", "Position:i", "Name", "AliasName", "Type:i", "Length:i", "IsNullable:b", "Editable:b", "DefaultValue", "Domain", "GeometryType:i")
+            Dim dtFld As DataTable = MetaTable(ds, "GDB_Fields", "ClassID:i", "Position:i", "Name", "AliasName", "Type:i", "Length:i", "IsNullable:b", "Editable:b", "DefaultValue", "Domain", "GeometryType:i", "SpatialReference:i")
             Dim dtIdx As DataTable = MetaTable(ds, "GDB_Indexes", "ClassID:i", "Name", "Fields", "IsUnique:b", "IsAscending:b")
             For Each t As Table In pWS.Classes
                 Dim pInfo As ClassInfo = t.Info
@@ -859,7 +862,8 @@ Namespace ESRI.ArcGIS.Geodatabase
                 For i As Integer = 0 To pInfo.Fields.FieldCount - 1
                     Dim f As IField = pInfo.Fields.Field(i)
                     dtFld.Rows.Add(pInfo.ClassID, i, f.Name, If(f.AliasName = f.Name, Nothing, f.AliasName), CInt(f.Type), f.Length, f.IsNullable, f.Editable,
-                                   ValueText(f.DefaultValue), If(f.Domain Is Nothing, Nothing, f.Domain.Name), If(f.GeometryDef Is Nothing, -1, CInt(f.GeometryDef.GeometryType)))
+                                   ValueText(f.DefaultValue), If(f.Domain Is Nothing, Nothing, f.Domain.Name), If(f.GeometryDef Is Nothing, -1, CInt(f.GeometryDef.GeometryType)),
+                                   If(f.GeometryDef Is Nothing, DBNull.Value, SRCode(f.GeometryDef.SpatialReference)))
                     Dim tCol As Global.System.Type = Table.ColumnType(f.Type)
                     If f.Type = esriFieldType.esriFieldTypeGeometry OrElse tCol Is GetType(Object) Then tCol = GetType(String)
                     dtData.Columns.Add("F" & i, tCol)
@@ -891,6 +895,17 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return ds
         End Function
 
+        ''' <summary>A spatial reference as the file keeps it: its factory code (none for a system without one).</summary>
+        Private Function SRCode(ByVal sr As ISpatialReference) As Object
+            If sr Is Nothing OrElse sr.FactoryCode = 0 Then Return DBNull.Value
+            Return sr.FactoryCode
+        End Function
+
+        Private Function SRFromCode(ByVal o As Object) As ISpatialReference
+            If ValueOrder.IsNull(o) Then Return Nothing
+            Return SpatialReferences.FromFactoryCode(CInt(o))
+        End Function
+
         Private Function Str(ByVal o As Object) As String
             If ValueOrder.IsNull(o) Then Return Nothing
             Return CStr(o)
@@ -903,7 +918,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             If ds.Tables.Contains("GDB_Workspace") AndAlso ds.Tables("GDB_Workspace").Rows.Count > 0 Then pWS.NextClassID = CInt(ds.Tables("GDB_Workspace").Rows(0)("NextClassID"))
             If ds.Tables.Contains("GDB_FeatureDatasets") Then
                 For Each dr As DataRow In ds.Tables("GDB_FeatureDatasets").Rows
-                    pWS.FeatureDatasets.Add(New FeatureDataset(pWS, CStr(dr("Name"))))
+                    pWS.FeatureDatasets.Add(New FeatureDataset(pWS, CStr(dr("Name"))) With {.SpatialReference = SRFromCode(dr("SpatialReference"))})
                 Next
             End If
             If ds.Tables.Contains("GDB_Domains") Then
@@ -947,6 +962,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     If CInt(df("GeometryType")) >= 0 Then
                         Dim g As New GeometryDef
                         g.GeometryType = CType(CInt(df("GeometryType")), esriGeometryType)
+                        g.SpatialReference = SRFromCode(df("SpatialReference"))
                         f.GeometryDef = g
                     End If
                     pInfo.Fields.AddField(f)

@@ -136,6 +136,12 @@ Namespace ESRI.ArcGIS.Geometry
         ''' <summary>Mean earth radius of the GRS 1980 ellipsoid (2a+b)/3, metres: the sphere the azimuthal projection uses.</summary>
         Friend Const EarthRadius As Double = 6371008.7714
 
+        ''' <summary>The system of a factory code (as the workspace file keeps it): geographic for the codes of esriSRGeoCSType, projected for the others.</summary>
+        Friend Function FromFactoryCode(ByVal iCode As Integer) As ISpatialReference
+            If [Enum].IsDefined(GetType(esriSRGeoCSType), iCode) Then Return New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(iCode)
+            Return New ProjectedCoordinateSystem With {.m_Code = iCode}
+        End Function
+
         Friend Function CodeName(ByVal tEnum As Type, ByVal iCode As Integer) As String
             Dim s As String = [Enum].GetName(tEnum, iCode)
             If s Is Nothing Then Return "Code " & iCode

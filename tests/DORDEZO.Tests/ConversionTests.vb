@@ -15,8 +15,8 @@ Public Class ConversionTests
 
     Private ReadOnly m_pApp As New ESRI.ArcGIS.ArcCatalog.Application
     Private ReadOnly m_pMainWindow As New Form
-    Private ReadOnly m_pWS As IWorkspace
-    Private ReadOnly m_pFWS As IFeatureWorkspace
+    Private m_pWS As IWorkspace
+    Private m_pFWS As IFeatureWorkspace
 
     Public Sub New()
         m_pApp.MainWindowHandle = m_pMainWindow.Handle.ToInt32()
@@ -26,10 +26,10 @@ Public Class ConversionTests
         CType(m_pApp.Selection, GxSelection).SetSelection(Nothing, New GxDatabase(m_pWS))
     End Sub
 
-    ''' <summary>Makes the NHD checkout: P1 (ComID 1, measure 10) and P2 (ComID 2, measure 20) on
-    ''' NHDPointEventFC, empty line and area classes.</summary>
+    ''' <summary>Makes the NHD checkout (NAD83): P1 (ComID 1, measure 10) and P2 (ComID 2, measure 20)
+    ''' on NHDPointEventFC, empty line and area classes.</summary>
     Private Sub MakeNHDCheckout(ByVal sSchemaVersion As String)
-        Dim pSR As ISpatialReference = New ProjectedCoordinateSystem
+        Dim pSR As ISpatialReference = New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_NAD1983)
         Dim pFDS As IFeatureDataset = CType(m_pWS, ESRI.ArcGIS.Geodatabase.Workspace).CreateFeatureDataset("Hydrography", pSR)
         CreateEventObjects(m_pApp, m_pWS, "NHDPointEventFC", "POINT", False, False, pSR, pFDS)
         CreateEventObjects(m_pApp, m_pWS, "NHDLineEventFC", "LINE", False, False, pSR, pFDS)
@@ -52,6 +52,16 @@ Public Class ConversionTests
             Next
             m_pFWS.CreateTable("NHD" & sName, pFields, Nothing, Nothing, "")
         Next
+    End Sub
+
+    ''' <summary>The catalog's geodatabase becomes a copy of its file, read anew.</summary>
+    Private Sub ReadBackFromFile()
+        CType(m_pWS, ESRI.ArcGIS.Geodatabase.Workspace).Save()
+        Dim sCopy As String = IO.Path.Combine(NewTempFolder(), "Checkout.mdb")
+        IO.File.Copy(m_pWS.PathName, sCopy)
+        m_pWS = New ESRI.ArcGIS.DataSourcesGDB.AccessWorkspaceFactory().OpenFromFile(sCopy, 0)
+        m_pFWS = CType(m_pWS, IFeatureWorkspace)
+        CType(m_pApp.Selection, GxSelection).SetSelection(Nothing, New GxDatabase(m_pWS))
     End Sub
 
     ''' <summary>A new table; each field is "name:S" (text) or "name:I" (integer), all nullable.</summary>
@@ -101,8 +111,8 @@ Public Class ConversionTests
     ''' <summary>Job 22, then the HEM events edited (P1 moved to 15, P2 deleted, P3 added with a
     ''' metadata record M1) as an editing session would leave them.</summary>
     Private Sub ConvertToHEMAndEdit()
-        Dim seen As List(Of String) = Click(New clsCmdConvertNHDtoHEM)
-        Assert.Equal("DORDEZO: Convert NHD to HEM complete!", seen.Last())
+        ' After the confirmation no spatial reference is asked for: the HEM classes take the NHD classes' one.
+        Assert.Equal({"DORDEZO: Convert NHD to HEM complete!"}, Click(New clsCmdConvertNHDtoHEM).Skip(1))
         Dim pHEM As IFeatureClass = m_pFWS.OpenFeatureClass("HEMPointEventFC")
         Dim pCursor As IFeatureCursor = pHEM.Update(Nothing, False)
         Dim pFeat As IFeature = pCursor.NextFeature
@@ -122,9 +132,11 @@ Public Class ConversionTests
     <Fact>
     Public Sub NHDtoHEM_BacksUpTheNHDClassesAndCopiesThemToTrackedHEMClasses()
         MakeNHDCheckout("2.0")
+        ReadBackFromFile()
         ConvertToHEMAndEdit()
         For Each sName As String In {"NHDPointEventFC_Backup", "NHDLineEventFC_Backup", "NHDAreaEventFC_Backup", "HEMLineEventFC", "HEMAreaEventFC"}
             Assert.True(CType(m_pWS, IWorkspace2).NameExists(esriDatasetType.esriDTFeatureClass, sName), sName)
+            Assert.Equal(4269, CType(m_pFWS.OpenFeatureClass(sName), IGeoDataset).SpatialReference.FactoryCode)
         Next
         Assert.Equal("P1,1,10|P2,2,20", Rows("NHDPointEventFC_Backup", "Permanent_Identifier", "ComID", "Measure"))
         Assert.Equal("P1,1,15|P3,3,30", Rows("HEMPointEventFC", "Permanent_Identifier", "ComID", "Measure"))
