@@ -743,7 +743,7 @@ Namespace ESRI.ArcGIS.Editor
         Friend Function SnapPoint(ByVal X As Integer, ByVal Y As Integer) As IPoint
             Dim pPoint As IPoint = ToMapPoint(X, Y)
             Dim gClick As NetTopologySuite.Geometries.Geometry = GeometryOps.ToNts(pPoint)
-            Dim dBest As Double = gClick.Distance(GeometryOps.ToNts(ToMapPoint(X + CInt(SnapTolerance), Y)))
+            Dim dBest As Double = CType(Map, IActiveView).ScreenDisplay.DisplayTransformation.FromPoints(SnapTolerance)
             Dim cBest As NetTopologySuite.Geometries.Coordinate = Nothing
             SyncSnapAgents()
             For Each pAgent As FeatureSnapAgent In m_snapAgents
