@@ -156,10 +156,13 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     'The functions that follow the display of the HEM summary text box
                     'require that the user put in the processing organization code
                     m_sProcessOrg = InputBox("Enter Processing Organization Code", "HEM: HEM to NHD")
+                    If m_sProcessOrg = "" Then
+                        Exit Sub
+                    End If
                     'Begin writing text to summary text
                     m_sSummaryText = "SUMMARY OF HEM TO NHD CONVERSION"
-                    ' Cancelling the processing organization prompt does not stop the run.
-                    ' Whatever text InputBox returns is written to NHDProcessingParameters later.
+                    ' Cancelling the processing organization prompt stops the run.
+                    ' The text InputBox returns is written to NHDProcessingParameters later.
                     m_sSummaryText = m_sSummaryText & vbNewLine & "---------------------------------------------------"
                     m_sSummaryText = m_sSummaryText & vbNewLine & "HEM to NHD conversion started at " _
                     & Now()
@@ -268,9 +271,10 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
             pWsEdit.StartEditOperation()
             'First, Check to see features exist in HEM point, line, area and if so do point, line ,area conversion
             'CONVERT POINTS
-            Dim bPointFCExists As Boolean = pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDPointEventFC")
-            ' Only the NHD event class's existence is tested. The HEM class of the same geometry
-            ' is then fetched by name.
+            Dim bPointFCExists As Boolean = pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDPointEventFC") _
+                AndAlso pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "HEMPointEventFC")
+            ' Both the NHD and the HEM event class of the same geometry must exist before they
+            ' are fetched by name.
             If bPointFCExists Then
                 'Get HEM and NHD point feature classes
                 pPointHEMFC = GetFCByName("HEMPointEventFC", pFeatWorkspace)
@@ -311,10 +315,11 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     Return False
                 End If
             Else
-                m_sSummaryText = m_sSummaryText & vbNewLine & "There was not a HEM point feature class to convert."
+                m_sSummaryText = m_sSummaryText & vbNewLine & "There was not a HEM and NHD point feature class pair to convert."
             End If 'bPointFCExists
             'CONVERT LINES
-            Dim bLineFCExists As Boolean = pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDLineEventFC")
+            Dim bLineFCExists As Boolean = pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDLineEventFC") _
+                AndAlso pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "HEMLineEventFC")
             If bLineFCExists Then
                 'Get HEM and NHD line feature classes
                 pLineHEMFC = GetFCByName("HEMLineEventFC", pFeatWorkspace)
@@ -347,10 +352,11 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     Return False
                 End If
             Else
-                m_sSummaryText = m_sSummaryText & vbNewLine & "There was not a HEM line feature class to convert."
+                m_sSummaryText = m_sSummaryText & vbNewLine & "There was not a HEM and NHD line feature class pair to convert."
             End If 'bLineFCExists
             'CONVERT AREAS
-            Dim bAreaFCExists As Boolean = pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDAreaEventFC")
+            Dim bAreaFCExists As Boolean = pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "NHDAreaEventFC") _
+                AndAlso pWS2.NameExists(esriDatasetType.esriDTFeatureClass, "HEMAreaEventFC")
             If bAreaFCExists Then
                 'Get HEM and NHD area feature classes
                 pAreaHEMFC = GetFCByName("HEMAreaEventFC", pFeatWorkspace)
@@ -383,7 +389,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     Return False
                 End If
             Else
-                m_sSummaryText = m_sSummaryText & vbNewLine & "There was not a HEM area feature class to convert."
+                m_sSummaryText = m_sSummaryText & vbNewLine & "There was not a HEM and NHD area feature class pair to convert."
             End If ' bAreaFCExists
             ' Stopping with True saves every edit made in all geometry passes.
             pWsEdit.StopEditOperation()
@@ -484,7 +490,7 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     Dim pFeatBuff As IFeatureBuffer = pNHDFC.CreateFeatureBuffer()
                     Dim pAddFeatCur As IFeatureCursor = pNHDFC.Insert(False)
                     CopyFeature(pAddFeature, pFeatBuff, False)
-                    Dim pFC2 As IFeatureCursor = pNHDFC.Insert(False)
+                    Dim pFC2 As IFeatureCursor = pAddFeatCur
                     ' Metadata copy and the status update happen only after the feature has been
                     ' inserted and flushed.
                     pFC2.InsertFeature(pFeatBuff)
