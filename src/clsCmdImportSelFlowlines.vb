@@ -665,15 +665,15 @@ Public NotInheritable Class clsCmdImportSelFlowlines
             Return True
 
         Catch ex1 As System.Runtime.InteropServices.COMException
-            m_pEditor.StopOperation("Import Flowline")
+            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
             mdlShared.showErrorMessage(True, ex1, "COM Error.")
             Return False
         Catch ex2 As System.Exception
-            m_pEditor.StopOperation("Import Flowline")
+            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
             mdlShared.showErrorMessage(True, ex2, "HEM Error")
             Return False
         Finally
-            m_pEditor.StopOperation("HEM: Update Line Event")
+            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.StopOperation("HEM: Update Line Event")
         End Try
 
     End Function
@@ -790,11 +790,11 @@ Public NotInheritable Class clsCmdImportSelFlowlines
             Return True
 
         Catch ex1 As System.Runtime.InteropServices.COMException
-            m_pEditor.StopOperation("Import Flowline")
+            m_pEditor.AbortOperation()
             mdlShared.showErrorMessage(True, ex1, "COM Error.")
             Return False
         Catch ex2 As System.Exception
-            m_pEditor.StopOperation("Import Flowline")
+            m_pEditor.AbortOperation()
             mdlShared.showErrorMessage(True, ex2, "HEM Error")
             Return False
         Finally
