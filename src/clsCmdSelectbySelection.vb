@@ -161,7 +161,7 @@ Public Class clsCmdSelectbySelection
             End If
 
         Catch ex As Exception
-
+            showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 
