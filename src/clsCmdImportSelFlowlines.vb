@@ -260,6 +260,7 @@ Public NotInheritable Class clsCmdImportSelFlowlines
 
                     Dim fFrm As New frmGetSrcFeatIDTab
                     fFrm.ShowDialog()
+                    fFrm.Dispose()
 
                 End If
             End If

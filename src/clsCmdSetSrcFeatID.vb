@@ -131,13 +131,13 @@ Public NotInheritable Class clsCmdSetSrcFeatID
             Else
                 ' When entry is off but SrcFeatIdIsSet is still True, the click does nothing.
                 If Not SrcFeatIdIsSet Then
-                    Dim frmGetSrcFeatID As New frmGetSrcFeatIDTab
+                    Using frmGetSrcFeatID As New frmGetSrcFeatIDTab
 
-                    ' The form is modal and decides whether CalcSrcFeatID becomes True. The
-                    ' checked state is read only after it closes.
-                    frmGetSrcFeatID.ShowDialog()
-                    m_bChecked = CalcSrcFeatID
-                    frmGetSrcFeatID = Nothing
+                        ' The form is modal and decides whether CalcSrcFeatID becomes True. The
+                        ' checked state is read only after it closes.
+                        frmGetSrcFeatID.ShowDialog()
+                        m_bChecked = CalcSrcFeatID
+                    End Using
                 End If
             End If
 

@@ -242,6 +242,7 @@ Public NotInheritable Class clsImportAreas
                 If Not SrcFeatIdIsSet Then
                     frmGetSrcFeatIDTab = New frmGetSrcFeatIDTab
                     frmGetSrcFeatIDTab.ShowDialog()
+                    frmGetSrcFeatIDTab.Dispose()
                 End If
             End If
 

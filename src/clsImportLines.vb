@@ -275,6 +275,7 @@ Public NotInheritable Class clsImportLines
 				If SrcFeatIdIsSet = False Then
 					pSrcIDtabFrm = New frmGetSrcFeatIDTab
 					pSrcIDtabFrm.ShowDialog()
+					pSrcIDtabFrm.Dispose()
 				End If
 			End If
 
