@@ -113,6 +113,7 @@ Public NotInheritable Class clsConvPtToFlag
 
 
     Public Overrides Sub OnClick()
+        Dim pFeatCursor As IFeatureCursor = Nothing
         Try
 
             '  Get the document, the active view and the selected layer
@@ -183,7 +184,6 @@ Public NotInheritable Class clsConvPtToFlag
             Dim pGeometry As IGeometry
             Dim pInFID As Long
             Dim propertyValue As Double
-            Dim pFeatCursor As IFeatureCursor
             ' With no selection, every feature in the layer is converted. Otherwise only the
             ' selected features are.
             If pFeatSel.SelectionSet.Count = 0 Then
@@ -285,6 +285,7 @@ Public NotInheritable Class clsConvPtToFlag
 
             'Clean up
             frmI = Nothing
+            If Marshal.IsComObject(pFeatCursor) Then Marshal.ReleaseComObject(pFeatCursor)
             pFeatCursor = Nothing
             pFeatSel = Nothing
             pActiveView = Nothing
@@ -301,6 +302,7 @@ Public NotInheritable Class clsConvPtToFlag
         Catch exc As Exception
             showErrorMessage(True, exc, "HEM Error")
         Finally
+            If pFeatCursor IsNot Nothing AndAlso Marshal.IsComObject(pFeatCursor) Then Marshal.ReleaseComObject(pFeatCursor)
 
         End Try
     End Sub
