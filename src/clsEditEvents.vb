@@ -159,7 +159,8 @@ Partial Public Class clsEditEvents
                     End If
                 End If
             End If
-        Catch
+        Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 
