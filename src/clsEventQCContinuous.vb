@@ -208,13 +208,19 @@ Public Class clsEventQCContinuous
                         pFeatLayer = CType(pLayers.Next, IFeatureLayer)
                     Loop
 
-                    pSQLSyntax = CType(pDataset.Workspace, ISQLSyntax)
-                    sTableName = pDataset.Name
-                    sDbName = ""
-                    sFCName = ""
-                    ' ParseTableName splits a qualified name into database, owner and table parts;
-                    ' only the owner is used.
-                    pSQLSyntax.ParseTableName(sTableName, sDbName, sOwner, sFCName)
+                    If pFeatLayer Is Nothing Then
+                        ' no layer in this workspace, so use the connected user as the owner
+                        pDBCInfo = CType(pWS, IDatabaseConnectionInfo)
+                        sOwner = pDBCInfo.ConnectedUser
+                    Else
+                        pSQLSyntax = CType(pDataset.Workspace, ISQLSyntax)
+                        sTableName = pDataset.Name
+                        sDbName = ""
+                        sFCName = ""
+                        ' ParseTableName splits a qualified name into database, owner and table parts;
+                        ' only the owner is used.
+                        pSQLSyntax.ParseTableName(sTableName, sDbName, sOwner, sFCName)
+                    End If
                 Else
                     sOwner = ""
                 End If
@@ -245,9 +251,10 @@ Public Class clsEventQCContinuous
                         pLayers = pMap.Layers(pUID, True)
                         pLayers.Reset()
                         pFeatLayer = CType(pLayers.Next, IFeatureLayer)
-                        If pFeatLayer.Valid Then
+                        If Not pFeatLayer Is Nothing Then
                             Do Until pFeatLayer Is Nothing
-                                If IsMultiEvent(pFeatLayer.FeatureClass) Then
+                                If Not pFeatLayer.Valid Then
+                                ElseIf IsMultiEvent(pFeatLayer.FeatureClass) Then
                                     pDS = CType(pFeatLayer.FeatureClass, IDataset)
                                     pStdAloneTable = GetSATByName(pDS.BrowseName & "_M", pMap)
                                     If Not pStdAloneTable Is Nothing Then
@@ -332,9 +339,9 @@ Public Class clsEventQCContinuous
             End If
 
             'create all the output tables
-            strDateTime = Format(Now(), "yyMMddhhmmss")
+            strDateTime = Format(Now(), "yyMMddHHmmss")
             ' The timestamp makes the names unique per second and shared between the database and
-            ' the text file, HEMContEvtQC_<yyMMddhhmmss>.mdb and .txt.
+            ' the text file, HEMContEvtQC_<yyMMddHHmmss>.mdb and .txt.
             sCreFCname = "HEMContEvtQC_" & strDateTime
 
             pFWS = CType(CreateScratchWS(sWSPath, sCreFCname), IFeatureWorkspace)
@@ -810,7 +817,7 @@ Public Class clsEventQCContinuous
 #Region "Sub: FindContErrors"
     Private Sub FindContErrors(ByVal pMDBPath As String, ByVal pEvtTabName As String)
         Dim pOleDbConn As OleDb.OleDbConnection, pCmd As OleDb.OleDbCommand
-        Dim pOleDBRead As Global.System.Data.OleDb.OleDbDataReader
+        Dim pOleDBRead As Global.System.Data.OleDb.OleDbDataReader = Nothing
         Dim sGapMeas As String, sRoute As String, dOutDiff As Double
         Dim dMaxEvtDiff As Double, dMaxRtDiff As Double, sComExp As String, sBaseEvtTab As String
 
@@ -921,6 +928,9 @@ Public Class clsEventQCContinuous
             showErrorMessage(True, pCOMEx, "COM Error.")
         Catch pEx As Exception
             showErrorMessage(True, pEx, "HEM Error")
+        Finally
+            If pOleDBRead IsNot Nothing Then pOleDBRead.Close()
+            If pOleDbConn IsNot Nothing Then pOleDbConn.Close()
         End Try
     End Sub
 
@@ -1109,6 +1119,8 @@ Public Class clsEventQCContinuous
         Catch pEx As Exception
             showErrorMessage(True, pEx, "HEM Error")
             Return Nothing
+        Finally
+            If pOleDbConn IsNot Nothing Then pOleDbConn.Close()
         End Try
     End Function
 
@@ -1149,6 +1161,8 @@ Public Class clsEventQCContinuous
             showErrorMessage(True, pCOMEx, "COM Error.")
         Catch pEx As Exception
             showErrorMessage(True, pEx, "HEM Error")
+        Finally
+            If pOleDbConn IsNot Nothing Then pOleDbConn.Close()
         End Try
     End Sub
 
@@ -1303,6 +1317,7 @@ Public Class clsEventQCContinuous
 
                     pFeat = pFeatCursor.NextFeature
                 Loop
+                pRowCursor.Flush()
 
             ElseIf pType = "EVENT" Then
                 ' A name ending in "_M" marks the stand-alone measure table of a multi-event. Its
@@ -1320,7 +1335,7 @@ Public Class clsEventQCContinuous
                     Try
                         ' If the feature class cannot be opened, pEvtLyrFC stays Nothing and every
                         ' exported row gets an empty SrcFeatIDs.
-                        pEvtLyrFC = pFWS6.OpenFeatureClass(pDS4.BrowseName.TrimEnd("_M".ToCharArray))
+                        pEvtLyrFC = pFWS6.OpenFeatureClass(Left(pDS4.BrowseName, Len(pDS4.BrowseName) - 2))
                     Catch pEX As Exception
 
                     End Try
@@ -1414,6 +1429,7 @@ Public Class clsEventQCContinuous
 
                     pRow = pCursor.NextRow
                 Loop
+                pRowCursor.Flush()
             End If
 
             pProgDlg.HideDialog()
@@ -1537,6 +1553,7 @@ Public Class clsEventQCContinuous
             GC.Collect()
 
         Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 
@@ -1562,7 +1579,7 @@ Public Class clsEventQCContinuous
                 If IsDBNull(pRow.Value(pRow.Fields.FindField("SrcFeatIDs"))) = False Then
                     sSrcFtID = pRow.Value(pRow.Fields.FindField("SrcFeatIDs"))
                     If sSrcFtID.Trim <> "" Then
-                        If sOutSrcFtID.Contains(" " & sSrcFtID & ", ") = False Then
+                        If (" " & sOutSrcFtID).Contains(" " & sSrcFtID & ", ") = False Then
                             sOutSrcFtID = sOutSrcFtID & sSrcFtID & ", "
                         End If
                     End If
@@ -1789,6 +1806,8 @@ Public Class clsEventQCContinuous
             showErrorMessage(True, pCOMEx, "COM Error.")
         Catch pEx As Exception
             showErrorMessage(True, pEx, "HEM Error")
+        Finally
+            If pOleDbConn IsNot Nothing Then pOleDbConn.Close()
         End Try
     End Sub
 
@@ -2001,10 +2020,11 @@ Public Class clsEventQCContinuous
                 pClassSchema = CType(pOClass, IClassSchemaEdit)
                 schemaLock = CType(pOClass, ISchemaLock)
                 schemaLock.ChangeSchemaLock(esriSchemaLock.esriExclusiveSchemaLock)
-
-                pClassSchema.RegisterAsObjectClass("ObjectID", "defaults")
-
-                schemaLock.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
+                Try
+                    pClassSchema.RegisterAsObjectClass("ObjectID", "defaults")
+                Finally
+                    schemaLock.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
+                End Try
 
                 Return pTable
             Else
