@@ -81,7 +81,6 @@ Public Class clsFeedback
         Dim pSimpleFill As ISimpleFillSymbol
         Dim pSimpleOutline As ISimpleLineSymbol
         Dim pSym As ISymbol
-        Dim pFillSym As Object
 
         pSimpleFill = New SimpleFillSymbol
         pSimpleFill.Style = ESRI.ArcGIS.Display.esriSimpleFillStyle.esriSFSNull
@@ -97,7 +96,7 @@ Public Class clsFeedback
         pSym = pSimpleFill
         pSym.ROP2 = ESRI.ArcGIS.Display.esriRasterOpCode.esriROPNotXOrPen
 
-        pFillSym = pSym
+        m_Sym = pSym
 
     End Sub
 
