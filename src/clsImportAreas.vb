@@ -201,10 +201,12 @@ Public NotInheritable Class clsImportAreas
             TargetFC = GetFCFromTOC("EVENT", outFCName, Nothing)
             If TargetFC Is Nothing Then
                 MsgBox("No target event featureclass found in map document.", MsgBoxStyle.Information, "HEM Error")
+                If Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
                 Exit Sub
             End If
             If TargetFC.ShapeType <> esriGeometryType.esriGeometryPolygon Then
                 MsgBox("Target event featureclass must be a Polygon featureclass.", MsgBoxStyle.Information, "HEM: Import Areas")
+                If Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
                 Exit Sub
             End If
             pOutDS = CType(TargetFC, IDataset)
@@ -228,6 +230,7 @@ Public NotInheritable Class clsImportAreas
             End If
             If frmLinkFields.StopImport Then
                 frmLinkFields = Nothing
+                If Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
                 Exit Sub
             End If
             frmLinkFields = Nothing
@@ -270,7 +273,7 @@ Public NotInheritable Class clsImportAreas
 
                 ' Empty shapes are skipped without being counted, so Imported plus Failed can be
                 ' less than Feature Count.
-                If pFeature.Shape.IsEmpty = False Then
+                If Not pFeature.Shape Is Nothing AndAlso pFeature.Shape.IsEmpty = False Then
 
                     'Zoom to feature on map
                     Call ZoomToGeom(pFeature.ShapeCopy)
@@ -475,10 +478,10 @@ Public NotInheritable Class clsImportAreas
         Catch ex As Runtime.InteropServices.COMException
             ' Features stored before the failure remain, since each was committed in its own
             ' operation.
-            m_pEditor.StopOperation("HEM: Import Area")
+            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
             Call ShowErrorMessage(True, ex, "COM Error.")
         Catch ex As Exception
-            m_pEditor.StopOperation("HEM: Import Area")
+            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
             Call ShowErrorMessage(True, ex, "HEM Error")
         Finally
             Call SetHourglass(False)
