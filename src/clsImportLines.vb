@@ -113,6 +113,7 @@ Public NotInheritable Class clsImportLines
 	''' its own edit operation, so each line can be undone separately.
 	''' </summary>
 	Public Overrides Sub OnClick()
+		Dim pFtCur As IFeatureCursor = Nothing
 		Try
 			' Without a metadata ID table in the edit workspace, the command exits without a
 			' message.
@@ -120,7 +121,6 @@ Public NotInheritable Class clsImportLines
 
 			Dim pUID As New UID
 			Dim pFt As IFeature
-			Dim pFtCur As IFeatureCursor
 			Dim pEventFC As IFeatureClass
 			Dim pSrcDs As IDataset
 			Dim pRtDs As IDataset
@@ -296,7 +296,7 @@ Public NotInheritable Class clsImportLines
 			pFt = pFtCur.NextFeature
 			Do Until pFt Is Nothing
 
-				If pFt.Shape.IsEmpty = False Then
+				If Not pFt.Shape Is Nothing AndAlso pFt.Shape.IsEmpty = False Then
 
 					ZoomToGeom(pFt.ShapeCopy)
 					SetHourglass(True)
@@ -500,17 +500,23 @@ Public NotInheritable Class clsImportLines
 			GC.Collect()
 
 		Catch ex As COMException
-			' Closes any open edit operation after a failure. Lines already stored in earlier
+			' Aborts any open edit operation after a failure. Lines already stored in earlier
 			' operations remain in the target.
-			m_pEditor.StopOperation("HEM: Import Line")
+			AbortOpenOperation()
 			showErrorMessage(True, ex, "COM Error.")
 		Catch ex As Exception
-			m_pEditor.StopOperation("HEM: Import Line")
+			AbortOpenOperation()
 			showErrorMessage(True, ex, "HEM Error")
 		Finally
-
+			If Not pFtCur Is Nothing AndAlso Marshal.IsComObject(pFtCur) Then Marshal.ReleaseComObject(pFtCur)
 		End Try
 
+	End Sub
+
+	Private Sub AbortOpenOperation()
+		Dim pWsEdit As IWorkspaceEdit2
+		pWsEdit = TryCast(m_pEditor.EditWorkspace, IWorkspaceEdit2)
+		If Not pWsEdit Is Nothing AndAlso pWsEdit.IsInEditOperation Then m_pEditor.AbortOperation()
 	End Sub
 
 End Class
