@@ -271,7 +271,7 @@ Public Class clsImportPoints
             pFeat = pFCur.NextFeature
             Do Until pFeat Is Nothing
                 'Skip feature if no geom.
-                If Not pFeat.Shape.IsEmpty Then
+                If Not pFeat.Shape Is Nothing AndAlso Not pFeat.Shape.IsEmpty Then
                     Try
 
                         pEditor.StartOperation()
@@ -339,7 +339,7 @@ Public Class clsImportPoints
                     Catch ex As Exception
                         lErrCounter = lErrCounter + 1
                         'Pass if exception: Just skip.
-                        pEditor.StopOperation("HEM: Import Point")
+                        pEditor.AbortOperation()
                         logError(ex)
                     End Try
                 Else
@@ -457,7 +457,7 @@ Public Class clsImportPoints
         Dim pPointPart As IPoint
         Do Until pFeat Is Nothing
             'Skip feature if no geom.
-            If Not pFeat.Shape.IsEmpty Then
+            If Not pFeat.Shape Is Nothing AndAlso Not pFeat.Shape.IsEmpty Then
                 ' Every vertex is counted on its own. For example, a multipoint with 3
                 ' vertices adds 3 to the totals, and each failed vertex lists the same source
                 ' OID again.
@@ -634,6 +634,7 @@ Public Class clsImportPoints
             Dim pFeatCur As IFeatureCursor = pTargetEvtFC.Search(pQFilt, False)
             Dim pImportFeat As IFeature
             pImportFeat = pFeatCur.NextFeature
+            If Marshal.IsComObject(pFeatCur) Then Marshal.ReleaseComObject(pFeatCur)
             Return pImportFeat
 
         Catch COMExc As COMException

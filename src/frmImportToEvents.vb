@@ -198,7 +198,7 @@ Public Class frmImportToEvents
             SetHourglass(True)
             pFeat = pFCur.NextFeature
             Do Until pFeat Is Nothing
-                If Not pFeat.Shape.IsEmpty Then
+                If Not pFeat.Shape Is Nothing AndAlso Not pFeat.Shape.IsEmpty Then
                     lblStatus.Text = "Importing OID: " & CStr(pFeat.OID)
                     lblStatus.Refresh()
                     If ImportFeature(pFeat, pQCFC, pMTab, pMxDoc.SearchTolerance) Then
