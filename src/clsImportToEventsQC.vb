@@ -92,6 +92,7 @@ Imports ESRI.ArcGIS.CatalogUI
             ' ArcMap's hWnd is wrapped so the form can use the application window as its owner.
             frmIE.Show(New clsModelessDialog(m_application.hWnd))
         Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 
