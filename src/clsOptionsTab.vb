@@ -87,9 +87,10 @@ Imports System.Drawing
     ''' Each click creates a new options form.
     ''' </summary>
     Public Overrides Sub OnClick()
-        Dim frm As New frmOptionsTab
-        ' ShowDialog is modal, so it blocks input to ArcMap until the form closes.
-        frm.ShowDialog()
+        Using frm As New frmOptionsTab
+            ' ShowDialog is modal, so it blocks input to ArcMap until the form closes.
+            frm.ShowDialog()
+        End Using
     End Sub
 
 End Class
