@@ -302,6 +302,7 @@ Public Class clsSyncPoint
             m_dClosestDist = 99999999999.9
             m_iClosestSeg = 0
             m_iClosestIndex = 0
+            m_pClosestPoint = Nothing
 
             'Test for Forced Measures - if so run the test on the original Route
             If ForceEndMeasures = True Then
@@ -442,6 +443,7 @@ Public Class clsSyncPoint
             m_dClosestDist = 99999999999.9
             m_iClosestSeg = 0
             m_iClosestIndex = 0
+            m_pClosestPoint = Nothing
 
 
             'Loop through every input feature until a hit is found
@@ -685,7 +687,7 @@ Public Class clsSyncPoint
         parCol(0) = pSpatRefFact.CreateParameter(esriSRParameterType.esriSRParameter_CentralMeridian)
         parCol(0).Value = x
 
-        parCol(1) = pSpatRefFact.CreateParameter(100020)
+        parCol(1) = pSpatRefFact.CreateParameter(esriSRParameterType.esriSRParameter_LatitudeOfOrigin)
         parCol(1).Value = y
 
 
