@@ -190,8 +190,10 @@ Public Class clsToolEventTableManager
 
             End If
 
+        Catch ex As System.Runtime.InteropServices.COMException
+            showErrorMessage(True, ex, "COM Error.")
         Catch ex As Exception
-
+            showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 
