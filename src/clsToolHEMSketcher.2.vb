@@ -195,6 +195,7 @@ Public Class clsToolHEMSketcher
 
 
         Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 
@@ -317,7 +318,7 @@ Public Class clsToolHEMSketcher
             End Select
 
         Catch ex As Exception
-
+            showErrorMessage(True, ex, "HEM Error")
         Finally
 
         End Try
@@ -518,7 +519,7 @@ Public Class clsToolHEMSketcher
                                     dblDistToEndPt = proximityOp.ReturnDistance(toPt)
 
                                     'is close point to the end point
-                                    If dblDistToEndPt < dblDistToStartPt And dblDistToEndPt > 0 Then
+                                    If dblDistToEndPt < dblDistToStartPt Then
                                         bolDefaultStart = False
                                         dblFindPoint = toPt
                                         strWhichPoint = "end"
@@ -568,6 +569,7 @@ Public Class clsToolHEMSketcher
                                 updateFrm.ShowDialog()
                                 strWhichPoint = updateFrm.UpdatePoint
                                 updateFrm.Close()
+                                updateFrm.Dispose()
 
                             End If
 
