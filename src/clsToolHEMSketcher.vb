@@ -185,6 +185,7 @@ Public Class clsToolHEMSketcher
             EditorEvents = m_pEditor
 
         Catch ex As Exception
+            Call showErrorMessage(True, ex, "HEM Error")
         End Try
     End Sub
 
@@ -301,6 +302,7 @@ Public Class clsToolHEMSketcher
 
                 End Select
             Catch ex As Exception
+                Call showErrorMessage(True, ex, "HEM Error")
             Finally
 
             End Try
@@ -548,9 +550,8 @@ Public Class clsToolHEMSketcher
                                     dStartPtDist = pPointProxOp.ReturnDistance(pRouteStartPoint)
                                     dEndPtDist = pPointProxOp.ReturnDistance(pRouteEndPoint)
                                     ' The end point is chosen only when the click is strictly
-                                    ' nearer the end and not exactly on it. A tie, or a distance
-                                    ' of 0 to the end, falls to "start".
-                                    If (dEndPtDist < dStartPtDist) And (dEndPtDist > 0) Then
+                                    ' nearer the end. A tie falls to "start".
+                                    If (dEndPtDist < dStartPtDist) Then
                                         bStartPoint = False
                                         sUpdPoint = "end"
                                         pNearPt = pRouteEndPoint
@@ -605,6 +606,7 @@ Public Class clsToolHEMSketcher
                                 NewTermini.ShowDialog()
                                 sUpdPoint = NewTermini.UpdatePoint
                                 NewTermini.Close()
+                                NewTermini.Dispose()
                             End If
                             ' Mode 1 is always called before mode 2. For "start" the click
                             ' replaces the start and the existing end is kept. For "end" the
