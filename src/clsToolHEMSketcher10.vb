@@ -234,7 +234,7 @@ Public NotInheritable Class clsToolHEMSketcher10
             End Select
 
         Catch exc As Exception
-
+            showErrorMessage(True, exc, "HEM Error")
 
         Finally
         End Try
@@ -436,11 +436,10 @@ Public NotInheritable Class clsToolHEMSketcher10
                                     dFromPtToClickPt = pProx.ReturnDistance(pOldFromPoint)
                                     dToPtToClickPt = pProx.ReturnDistance(pOldToPoint)
                                     ' The end point is chosen only when it is strictly nearer than
-                                    ' the start and its distance is above zero. For example,
-                                    ' from-distance 5 and to-distance 3 picks "end". Ties, or a
-                                    ' click exactly on the end point (distance 0), fall back to
+                                    ' the start. For example,
+                                    ' from-distance 5 and to-distance 3 picks "end". Ties fall back to
                                     ' "start".
-                                    If dToPtToClickPt < dFromPtToClickPt And dToPtToClickPt > 0 Then
+                                    If dToPtToClickPt < dFromPtToClickPt Then
                                         bDefaultStartPoint = False
                                         UpdatePt = "end"
 
@@ -495,6 +494,7 @@ Public NotInheritable Class clsToolHEMSketcher10
                                 UpdatePt = pfrmUpEP.UpdatePoint
 
                                 pfrmUpEP.Close()
+                                pfrmUpEP.Dispose()
                             End If
                             ' Both ends are always re-sent, start (code 1) before end (code 2).
                             ' The unchanged end is taken from the old geometry read above. Any
