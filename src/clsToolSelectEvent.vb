@@ -122,8 +122,12 @@ Public Class clsToolSelectEvent
         Get
             Try
                 ' Falls back to the arrow cursor if the embedded cursor resource cannot be loaded.
-                Dim mCursor As New Cursor(GetType(clsToolSelectEvent).Assembly.GetManifestResourceStream("DORDEZO.imgHEMSelectIcon.cur"))
-                Cursor = mCursor.Handle.ToInt64
+                If m_Cursor Is Nothing Then
+                    Using pStream As System.IO.Stream = GetType(clsToolSelectEvent).Assembly.GetManifestResourceStream("DORDEZO.imgHEMSelectIcon.cur")
+                        m_Cursor = New System.Windows.Forms.Cursor(pStream)
+                    End Using
+                End If
+                Cursor = m_Cursor.Handle.ToInt64
             Catch ex As ArgumentException
 
                 Dim mCursor As Cursor = Cursors.Arrow
@@ -187,7 +191,7 @@ Public Class clsToolSelectEvent
             ' selectable before.
             If currTOCName = "Split Event" And CurrTargetShapeType = esriGeometryType.esriGeometryPolygon Then
                 pWBLayer = GetLayerFromTOC("NHDWATERBODY", "", Nothing)
-                bWBLayerSelectable = pWBLayer.Selectable
+                If Not pWBLayer Is Nothing Then bWBLayerSelectable = pWBLayer.Selectable
                 If bWBLayerSelectable Then pWBLayer.Selectable = False
 
             End If
@@ -374,7 +378,7 @@ Public Class clsToolSelectEvent
                 pSet = New ESRI.ArcGIS.esriSystem.Set
                 Dim pFLyr As IFeatureLayer = GetLayerFromTOC("ROUTE", "", Nothing)
 
-                If pFLyr.Valid Then
+                If Not pFLyr Is Nothing AndAlso pFLyr.Valid Then
                     Dim pFSel As IFeatureSelection
                     pFSel = pFLyr
                     Dim pSelSet As ESRI.ArcGIS.Geodatabase.ISelectionSet
@@ -431,6 +435,8 @@ Public Class clsToolSelectEvent
         Catch ex As Exception
             showErrorMessage(True, ex, "HEM Error")
         Finally
+            m_pFeedbackEnv = Nothing
+            m_bIsMouseDown = False
         End Try
     End Sub
 
