@@ -626,6 +626,7 @@ Public Class frmCandidates
                     If k = 1 Then
                         pUnionedGeom = pCand.Feature.ShapeCopy
                         pTopoOp = pUnionedGeom
+                        pGeom = pUnionedGeom
                     Else
                         Try
                             pGeom = pTopoOp.Union(pCand.Feature.ShapeCopy)
