@@ -76,8 +76,8 @@ Public Class frmLinkField
             Next lPointer
             If Me.cmbLinkField.Items.Count > 0 Then
                 ' Setting the index raises SelectedIndexChanged, so LinkField holds the first
-                ' match right away. Closing from the title bar skips cmdClose_Click and keeps that
-                ' value.
+                ' match right away. Closing from the title bar skips cmdClose_Click, so
+                ' frmLinkField_FormClosing clears that value.
                 Me.cmbLinkField.SelectedIndex = 0
             End If
 
@@ -121,6 +121,15 @@ Public Class frmLinkField
         Me.Hide()
         Me.Dispose()
 
+
+    End Sub
+
+    Private Sub frmLinkField_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+
+        ' Closing a visible form from the title bar counts as Cancel and leaves LinkField empty.
+        If e.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
+            Me.LinkField = ""
+        End If
 
     End Sub
 
