@@ -135,15 +135,15 @@ Public Class frmLinkFields
 
             For i = 0 To m_pToFC.Fields.FieldCount - 1
                 pField = m_pToFC.Fields.Field(i)
-                ' Integer matches Integer or SmallInteger, SmallInteger matches only SmallInteger,
+                ' Integer matches only Integer, SmallInteger matches SmallInteger or Integer,
                 ' and String matches only String. Any other source type leaves the list empty.
                 Select Case pFromField.Type
                     Case esriFieldType.esriFieldTypeInteger
-                        If (pField.Type = (esriFieldType.esriFieldTypeInteger) Or (pField.Type = (esriFieldType.esriFieldTypeSmallInteger))) Then
+                        If (pField.Type = (esriFieldType.esriFieldTypeInteger)) Then
                             cmbToField.Items.Add(pField.Name)
                         End If
                     Case esriFieldType.esriFieldTypeSmallInteger
-                        If (pField.Type = (esriFieldType.esriFieldTypeSmallInteger)) Then
+                        If (pField.Type = (esriFieldType.esriFieldTypeSmallInteger) Or (pField.Type = (esriFieldType.esriFieldTypeInteger))) Then
                             cmbToField.Items.Add(pField.Name)
                         End If
                     Case esriFieldType.esriFieldTypeString
