@@ -250,6 +250,7 @@ Public Class frmMetaCreateSess
         Try
             Dim pMetaRow As IRow
             Dim aMeta() As Object
+            Dim bOpen As Boolean = False
             Try
                 'validate form
                 If Not VerifyInputs() Then Exit Sub
@@ -260,6 +261,7 @@ Public Class frmMetaCreateSess
 
                 'open edit operation
                 Editor.StartOperation()
+                bOpen = True
 
                 ' In edit mode the row is read again by OID and the calling form's first selected
                 ' grid row is overwritten. That selected row must be the record being edited.
@@ -295,6 +297,7 @@ Public Class frmMetaCreateSess
                 pMetaRow.Store()
                 'close edit operation
                 Editor.StopOperation("Create Metadata")
+                bOpen = False
                 m_bSaved = True
                 'get sMetaProcID for source citation
                 sSrcCiteID = aMeta(2)
@@ -318,12 +321,12 @@ Public Class frmMetaCreateSess
                 m_pCallingForm.Show()
             Catch ex As COMException
                 showErrorMessage(True, ex, "COM Error.")
-                ' The operation started for this save is stopped here as well, so a failed write
+                ' The operation started for this save is aborted here, so a failed write
                 ' does not leave it open.
-                Editor.StopOperation("Create Metadata")
+                If bOpen Then Editor.AbortOperation()
             Catch exp As Exception
                 showErrorMessage(True, exp, "HEM Error")
-                Editor.StopOperation("Create Metadata")
+                If bOpen Then Editor.AbortOperation()
             Finally
 
             End Try
@@ -437,8 +440,8 @@ Public Class frmMetaCreateSess
                 ' Focus returns to the blank box, but the Validating event is not cancelled.
                 pBox.Focus()
             Else
-                ' ErrorProvider.Clear removes the error from every control, not only this box.
-                errProv.Clear()
+                ' Only this box's error is removed; errors on other controls remain.
+                errProv.SetError(pBox, "")
 
             End If
 
@@ -455,7 +458,7 @@ Public Class frmMetaCreateSess
                 errProv.SetError(pBox, "Metadata field can not be blank.")
                 pBox.Focus()
             Else
-                errProv.Clear()
+                errProv.SetError(pBox, "")
 
             End If
 
@@ -531,6 +534,7 @@ Public Class frmMetaCreateSess
 
     ''' <summary>Remove record of associated source citation</summary>
     Private Sub RemoveSrcCite(ByVal lDuuID As Long)
+        Dim bOpen As Boolean = False
         Try
 
             Dim pQueryFilter As IQueryFilter
@@ -540,6 +544,7 @@ Public Class frmMetaCreateSess
             ' including rows the user created here.
             pQueryFilter.WhereClause = "DUUID = " & lDuuID
             Editor.StartOperation()
+            bOpen = True
 
             'delete the rows
             SourceCitationTable.DeleteSearchedRows(pQueryFilter)
@@ -547,8 +552,10 @@ Public Class frmMetaCreateSess
 
         Catch ex As COMException
             showErrorMessage(True, ex, "COM Error.")
+            If bOpen Then Editor.AbortOperation()
         Catch exp As Exception
             showErrorMessage(True, exp, "HEM Error")
+            If bOpen Then Editor.AbortOperation()
         Finally
 
         End Try
@@ -764,7 +771,7 @@ Public Class frmMetaCreateSess
         Try
             sValArr = Nothing
             ReDim sValArr(14)
-            ' One edit operation wraps all copies. Any error stops it in the handlers below.
+            ' One edit operation wraps all copies. Any error aborts it in the handlers below.
             Editor.StartOperation()
 
             'iterate thru source citation records related to the metadata
@@ -848,10 +855,10 @@ Public Class frmMetaCreateSess
 
         Catch ex As COMException
             showErrorMessage(True, ex, "COM Error.")
-            Editor.StopOperation("Update SourceCitation")
+            Editor.AbortOperation()
         Catch exp As Exception
             showErrorMessage(True, exp, "HEM Error")
-            Editor.StopOperation("Update SourceCitation")
+            Editor.AbortOperation()
         Finally
 
         End Try
@@ -966,6 +973,7 @@ Public Class frmMetaCreateSess
             End If
 
             'release form
+            pfrmText.Dispose()
             pfrmText = Nothing
 
             'send data back to txtBox

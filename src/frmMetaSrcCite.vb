@@ -168,10 +168,10 @@ Public Class frmMetaSrcCite
 
         Catch ex As COMException
             showErrorMessage(True, ex, "COM Error.")
-            If bOpen Then Editor.StopOperation("Source Citation")
+            If bOpen Then Editor.AbortOperation()
         Catch ex As Exception
             showErrorMessage(True, ex, "HEM Error")
-            If bOpen Then Editor.StopOperation("Source Citation")
+            If bOpen Then Editor.AbortOperation()
         Finally
             pRow = Nothing
         End Try
