@@ -211,6 +211,7 @@ Public Class frmMetaDefContInfo
             Else
                 strEditText = txtBox.Text
             End If
+            frmEditInput.Dispose()
             frmEditInput = Nothing
 
             Return strEditText
