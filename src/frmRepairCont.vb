@@ -130,6 +130,7 @@ Public Class frmRepairCont
                 Exit Sub
             End If
 
+            m_pErrTab = Nothing
             m_pCurrEvtFlay = pLay
 
             m_pEditFC = m_pCurrEvtFlay.FeatureClass
@@ -381,7 +382,7 @@ Public Class frmRepairCont
                     End If
                     Erase sSubString
                 Next i
-                If bFillBlank = True Then RemoveErrFromGrid()
+                If bGapsFilled = True Then RemoveErrFromGrid()
                 Erase sGaps
             ElseIf m_sErrType = "NOEVENTS" Then
 
@@ -480,7 +481,8 @@ Public Class frmRepairCont
                 cmdRepGaps.Enabled = False
             End If
 
-            If m_bSelQCIsMulti And Trim(m_sErrType = "OVERLAPS") Then
+            cmdDrawOverlaps.Enabled = True
+            If m_bSelQCIsMulti And Trim(m_sErrType) = "OVERLAPS" Then
                 cmdRepGaps.Enabled = False
                 cmdDrawOverlaps.Enabled = False
             End If
@@ -860,6 +862,7 @@ Public Class frmRepairCont
 
         Dim sRID As String
         Dim sRchSMDate As Date
+        Dim bOpStarted As Boolean = False
 
         Try
             pGeoDS = m_pCurrEvtFlay.FeatureClass
@@ -879,6 +882,7 @@ Public Class frmRepairCont
             ' The new event and, for a multi-event class, its M-table row sit in one edit
             ' operation, so one undo of "Repair Event" removes both.
             m_pEditor.StartOperation()
+            bOpStarted = True
 
             pFeat = m_pCurrEvtFlay.FeatureClass.CreateFeature()
             pFeat.Shape = pPline
@@ -938,11 +942,11 @@ Public Class frmRepairCont
 
             Return True
         Catch ex As COMException
-            m_pEditor.StopOperation("Repair Event")
+            If bOpStarted Then m_pEditor.AbortOperation()
             showErrorMessage(True, ex, "COM Error.")
             Return False
         Catch ex As Exception
-            m_pEditor.StopOperation("Repair Event")
+            If bOpStarted Then m_pEditor.AbortOperation()
             showErrorMessage(True, ex, "HEM Error")
             Return False
         Finally
@@ -1025,6 +1029,7 @@ Public Class frmRepairCont
         Catch ex As Exception
             showErrorMessage(True, ex, "HEM Error")
         Finally
+            If Not pCursor Is Nothing AndAlso Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
         End Try
     End Sub
     ''' <summary>
@@ -1123,9 +1128,11 @@ Public Class frmRepairCont
             pRow.Store()
 
         Catch ex As COMException
-
+            showErrorMessage(True, ex, "COM Error.")
+            Throw
         Catch ex As Exception
-
+            showErrorMessage(True, ex, "HEM Error")
+            Throw
         Finally
 
         End Try
