@@ -79,6 +79,9 @@ Public Class frmSrcFeatID
         Catch ex As Exception
             showErrorMessage(True, ex, "HEM Error")
         Finally
+            If icur IsNot Nothing AndAlso Marshal.IsComObject(icur) Then
+                Marshal.ReleaseComObject(icur)
+            End If
         End Try
     End Sub
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
