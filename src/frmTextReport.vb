@@ -66,7 +66,7 @@ Public Class frmTextReport
 
             For Each m As System.Text.RegularExpressions.Match In mc
                 If m.Index = 0 Then
-                    pRTB.Select(m.Index, m.Length + 1)
+                    pRTB.Select(m.Index, m.Length)
                 Else
                     pRTB.Select(m.Index, m.Length)
                 End If
