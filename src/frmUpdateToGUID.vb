@@ -61,7 +61,10 @@ Public Class frmUpdateToGUID
             pSQLsyntax.ParseTableName(strName, strDBName, strOwner, strUserName)
 
             'upgrade all of the metadata tables
-            Call UpgradeMetaTables(m_pTrackTab)
+            If UpgradeMetaTables(m_pTrackTab) = False Then
+                Me.UpdateReport(vbCr & " Event tables were not updated." & vbCr)
+                GoTo ShowReport
+            End If
 
             'Process each table listed in the table list box
             For i = 0 To Me.lstTables.CheckedItems.Count - 1
@@ -100,6 +103,7 @@ Public Class frmUpdateToGUID
                             Call UpdateID(pEvtTab, bMulti)
                         End If
                     Catch ex As Exception
+                        Me.UpdateReport("   Error: " & ex.Message & vbCr)
                     End Try
                 GetOut:
                 End If
@@ -107,6 +111,7 @@ Public Class frmUpdateToGUID
 
             Me.UpdateReport("  Finish   " & Format(Date.Now, "T") & "   Table: " & sName & vbCr)
 
+ShowReport:
             'show popup report window
             pMsgBox = New frmTextReport
             pMsgBox.Application = m_pApp
@@ -426,20 +431,23 @@ Public Class frmUpdateToGUID
 
             'at this point the offset needs to allow null values
             'this is a problem in lineHEM V1X
-            If pEvtTab.Fields.FindField("OFFSET") > 1 Then
+            If pEvtTab.Fields.FindField("OFFSET") > -1 Then
                 ' Rebuild order matters: values go into OFFSETTEMP before OFFSET is dropped, then
                 ' a nullable Offset is added, values are copied back and the temp field is
                 ' dropped. Dropping OFFSET before the first copy would lose the values.
                 pFld = pEvtTab.Fields.Field(pEvtTab.Fields.FindField("OFFSET"))
                 If Not pFld Is Nothing Then
                     If Not pFld.IsNullable Then
-                        AddOffsetField("OFFSETTEMP", pEvtTab)
-                        CalcTempOffset(pEvtTab)
-                        DeleteField("OFFSET", pEvtTab)
-                        AddOffsetField("Offset", pEvtTab)
-                        CalcOffset(pEvtTab)
-                        DeleteField("OFFSETTEMP", pEvtTab)
-                        Me.UpdateReport("   Updated Offset field to allow null values." & vbCr)
+                        If AddOffsetField("OFFSETTEMP", pEvtTab) AndAlso CalcTempOffset(pEvtTab) AndAlso DeleteField("OFFSET", pEvtTab) Then
+                            If AddOffsetField("Offset", pEvtTab) AndAlso CalcOffset(pEvtTab) Then
+                                DeleteField("OFFSETTEMP", pEvtTab)
+                                Me.UpdateReport("   Updated Offset field to allow null values." & vbCr)
+                            Else
+                                Me.UpdateReport("   Error: Could not rebuild Offset field; values kept in OFFSETTEMP." & vbCr)
+                            End If
+                        Else
+                            Me.UpdateReport("   Error: Could not update Offset field to allow null values." & vbCr)
+                        End If
                     End If
                 End If
             End If
@@ -611,6 +619,12 @@ Public Class frmUpdateToGUID
         Catch ex As Exception
             Return False
         Finally
+            If Not pSchemaLock Is Nothing Then
+                Try
+                    pSchemaLock.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
+                Catch
+                End Try
+            End If
         End Try
 
     End Function
@@ -1047,6 +1061,7 @@ Public Class frmUpdateToGUID
             Me.UpdateReport("     Deleted '_TEMP' metadata tables." & vbCr)
 
             Me.UpdateReport(vbCr & " Updated HEM Metadata Tables. " & vbCr)
+            Return True
 
         Catch exCOM As COMException
             mdlShared.logError(exCOM)
