@@ -204,7 +204,7 @@ Partial Module mdlShared
             pTime.ConstructUnion(pGeomBag)
             ' Clearing IsKnownSimple makes Simplify actually run on the union result rather than
             ' trusting it as already simple.
-            pTime.IsKnownSimple = False
+            pTime.IsKnownSimple_2 = False
             pTime.Simplify()
             pTmpLine = pTime
 
