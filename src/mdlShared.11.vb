@@ -162,7 +162,7 @@ Partial Module mdlShared
                     pSelEvents.Add(pCandidate)
                 ElseIf pFeature.Shape.GeometryType = esriGeometryType.esriGeometryPolygon Then
                     ' Waterbodies are added only when ReachCode, FType and FCode all exist. Other
-                    ' polygons are always added, with no field check.
+                    ' polygons are always added, with missing fields shown blank.
                     If UCase(Right(pDS.BrowseName, 9)) = "WATERBODY" Then
                         If pFeature.Fields.FindField("ReachCode") = -1 _
                         Or pFeature.Fields.FindField("FType") = -1 _
@@ -177,10 +177,10 @@ Partial Module mdlShared
                         End If
                     Else
                         pCandidate.Desc = "FC: " & pFC.AliasName & strDisplayFieldValue _
-                        & "  |  ReachCode: " & pFeature.Value(pFeature.Fields.FindField("ReachCode")) _
+                        & "  |  ReachCode: " & If(pFeature.Fields.FindField("ReachCode") > -1, pFeature.Value(pFeature.Fields.FindField("ReachCode")), "") _
                         & strComID _
                         & sSourceFID _
-                        & "  |  PermID: " & pFeature.Value(pFeature.Fields.FindField("Permanent_Identifier"))
+                        & "  |  PermID: " & If(pFeature.Fields.FindField("Permanent_Identifier") > -1, pFeature.Value(pFeature.Fields.FindField("Permanent_Identifier")), "")
 
                         pSelEvents.Add(pCandidate)
                     End If
