@@ -234,15 +234,21 @@ Partial Module mdlShared
                 Application.CurrentTool = pItem
             End If
 
+            Return True
         Catch eComEx As COMException
-            ' An empty description closes whatever operation may still be open when the error
-            ' happened.
-            pEditor.StopOperation("")
+            ' Abandons whatever operation may still be open when the error happened.
+            Try
+                pEditor.AbortOperation()
+            Catch
+            End Try
             SelEventComplete = False
             showErrorMessage(True, eComEx, "COM Error.")
             Return False
         Catch ex As Exception
-            pEditor.StopOperation("")
+            Try
+                pEditor.AbortOperation()
+            Catch
+            End Try
             showErrorMessage(True, ex, "HEM Error")
             SelEventComplete = False
 
@@ -548,8 +554,16 @@ Partial Module mdlShared
 
             MsgBox(sIDs, MsgBoxStyle.Information, "HEM: Split Event")
         Catch eComEx As COMException
+            Try
+                pEditor.AbortOperation()
+            Catch
+            End Try
             showErrorMessage(True, eComEx, "COM Error.")
         Catch ex As Exception
+            Try
+                pEditor.AbortOperation()
+            Catch
+            End Try
             showErrorMessage(True, ex, "HEM Error")
         Finally
             pFeatureCursor = Nothing
