@@ -222,9 +222,11 @@ Partial Module mdlShared
                     ' to x + 0.00125 degrees, a box 0.0025 degrees wide.
                     qEnv.Expand(0.00125, 0.00125, False)
                 Else
-                    ' In projected map units the box becomes 2 units wide, one unit either side of
+                    ' In projected map units 100 feet, converted to map units, is added either side of
                     ' the point.
-                    qEnv.Expand(1, 1, False)
+                    Dim pUnitConverter As IUnitConverter = New UnitConverter
+                    Dim dRadius As Double = pUnitConverter.ConvertUnits(100, esriUnits.esriFeet, pMxDoc.FocusMap.MapUnits)
+                    qEnv.Expand(dRadius, dRadius, False)
                 End If
             End If
             pMxDoc.ActiveView.Extent = qEnv
