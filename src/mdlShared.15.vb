@@ -390,16 +390,23 @@ Partial Module mdlShared
                         pFLayer = CType(pEnumLayer.Next, IFeatureLayer)
                     Loop
 
-                    Dim pSQLSyntax As ISQLSyntax
-                    pSQLSyntax = pDataset.Workspace
-                    Dim strTableName As String
-                    Dim strDBO As String
-                    Dim strTable As String
+                    If pFLayer Is Nothing Then
+                        ' no layer in this workspace, so use the connected user as the owner
+                        Dim pDBConInfo As IDatabaseConnectionInfo
+                        pDBConInfo = pWS
+                        pConKywrd = pDBConInfo.ConnectedUser
+                    Else
+                        Dim pSQLSyntax As ISQLSyntax
+                        pSQLSyntax = pDataset.Workspace
+                        Dim strTableName As String
+                        Dim strDBO As String
+                        Dim strTable As String
 
-                    strTableName = pDataset.Name
+                        strTableName = pDataset.Name
 
-                    ' parse the table name and extract the owner name
-                    pSQLSyntax.ParseTableName(strTableName, strDBO, pConKywrd, strTable)
+                        ' parse the table name and extract the owner name
+                        pSQLSyntax.ParseTableName(strTableName, strDBO, pConKywrd, strTable)
+                    End If
 
                 Else
                     ' for a file GDB, we won't be asking for the keyword
@@ -593,10 +600,12 @@ Partial Module mdlShared
                         ' Surrounding spaces typed or selected in the dialog are removed before
                         ' the keyword is used.
                         strKeyword = Trim(pForm.Keyword)
+                        pForm.Dispose()
                         GetConfigKeyword = strKeyword
                         Exit Function
                     End If
                 End If
+                pForm.Dispose()
                 pForm = Nothing
             End If
 
