@@ -311,6 +311,8 @@ Partial Public Module mdlShared
 
 #End Region
 
+    Private m_bLoggingTempDirError As Boolean
+
     ' Check/Make temp directory
     Public Sub verifyTempDir()
         Dim Path As String
@@ -329,7 +331,11 @@ Partial Public Module mdlShared
             outDir = Nothing
 
         Catch ex As Exception
-            logError(ex)
+            If Not m_bLoggingTempDirError Then
+                m_bLoggingTempDirError = True
+                logError(ex)
+                m_bLoggingTempDirError = False
+            End If
         Finally
             outDir = Nothing
         End Try
@@ -425,11 +431,11 @@ Partial Public Module mdlShared
     End Function
 
     Public Function VerifyResolution(ByVal pEvtFC As IFeatureClass, ByVal pFlowlineFSel As IFeatureSelection) As Boolean
+        Dim pFtrcur As IFeatureCursor = Nothing
         Try
             Dim pFtr As IFeature
             Dim pFCResolutionValue As String = ""
             Dim pFlowResolutionValue As String = ""
-            Dim pFtrcur As IFeatureCursor = Nothing
 
             Try
                 ' Field(-1) throws when the field is missing, and so can converting a null default
@@ -454,7 +460,9 @@ Partial Public Module mdlShared
             End If
 
             ' Only the first selected flowline's Resolution is compared. An empty selection leaves
-            ' pFtr Nothing, and the outer catch returns False with no message.
+            ' pFtr Nothing, and the outer catch reports the error and returns False.
+            If Not pFtrcur Is Nothing AndAlso Marshal.IsComObject(pFtrcur) Then Marshal.ReleaseComObject(pFtrcur)
+            pFtrcur = Nothing
             pFlowlineFSel.SelectionSet.Search(Nothing, False, pFtrcur)
             pFtr = pFtrcur.NextFeature
             If pFtr.Fields.FindField("Resolution") > -1 Then
@@ -472,14 +480,19 @@ Partial Public Module mdlShared
             End If
 
             pFtr = Nothing
+            If Not pFtrcur Is Nothing AndAlso Marshal.IsComObject(pFtrcur) Then Marshal.ReleaseComObject(pFtrcur)
             pFtrcur = Nothing
 
             Return True
 
         Catch ex As COMException
+            showErrorMessage(True, ex, "COM Error.")
             Return False
         Catch ex As Exception
+            showErrorMessage(True, ex, "HEM Error")
             Return False
+        Finally
+            If Not pFtrcur Is Nothing AndAlso Marshal.IsComObject(pFtrcur) Then Marshal.ReleaseComObject(pFtrcur)
         End Try
     End Function
 
