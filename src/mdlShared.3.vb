@@ -67,14 +67,16 @@ Partial Public Module mdlShared
                         End If
                         pFeatLayer = pFeatLayers.Next
                     Loop
-                    sql = pDS.Workspace
-                    Dim sTable As String = pDS.Name
-                    Dim sCat As String = ""
-                    Dim sSchem As String = ""
-                    ' This splits a qualified name into database, owner and table. For example
-                    ' "gis.HYDRO.NHDFlowline" gives sCat "gis", sSchema "HYDRO", sSchem
-                    ' "NHDFlowline".
-                    sql.ParseTableName(sTable, sCat, sSchema, sSchem)
+                    If Not pFeatLayer Is Nothing Then
+                        sql = pDS.Workspace
+                        Dim sTable As String = pDS.Name
+                        Dim sCat As String = ""
+                        Dim sSchem As String = ""
+                        ' This splits a qualified name into database, owner and table. For example
+                        ' "gis.HYDRO.NHDFlowline" gives sCat "gis", sSchema "HYDRO", sSchem
+                        ' "NHDFlowline".
+                        sql.ParseTableName(sTable, sCat, sSchema, sSchem)
+                    End If
                 Else
                     sSchema = ""
                 End If
@@ -380,7 +382,7 @@ Partial Public Module mdlShared
             Dim pFC As IFeatureClass = GetFCFromTOC("ROUTE", "", Application)
             If pFC Is Nothing Then
                 pFC = GetFCFromTOC("NHDWATERBODY", "", Application) 'cannot not put nothing here - must return a date
-                If pFC Is Nothing Then Return ""
+                If pFC Is Nothing Then Return Nothing
                 pDSet = pFC
             Else
                 pDSet = pFC
