@@ -418,11 +418,11 @@ Partial Module mdlShared
         Dim pFeatDict As Collection
         Try
 
-            Dim pOIDArr() As Long
+            Dim pOIDArr() As Integer
 
 
-            'GROVEL THROUGH THE COLLECTION CREATING AN ARRAY OF LONGS OF OIDS
-            pOIDArr = Coll2Array(c)
+            'GROVEL THROUGH THE COLLECTION CREATING AN ARRAY OF INTEGERS OF OIDS
+            pOIDArr = System.Array.ConvertAll(Of Long, Integer)(Coll2Array(c), Function(v As Long) CInt(v))
 
             'CALL GETFEATURES PASSING IN THE ARRAY OF OIDS AND A FALSE CREATE ARG
             pFeatCur = pFC.GetFeatures(pOIDArr, False)
