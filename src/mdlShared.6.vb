@@ -205,13 +205,13 @@ Partial Module mdlShared
             End If
 
             pEnvInput = pInGeom.Envelope
-            ' Each bound moves by 0.0001 times its own value, and then Expand scales the width and
+            ' Each bound moves outward by 0.0001 times its own size, and then Expand scales the width and
             ' height by 1.5 about the centre. Example: XMin 200000 and XMax 200100 become 199980
             ' and about 200120, and that span of about 140 then grows to about 210.
-            pEnvInput.XMin = pEnvInput.XMin - (pEnvInput.XMin * 0.0001)
-            pEnvInput.YMin = pEnvInput.YMin - (pEnvInput.YMin * 0.0001)
-            pEnvInput.XMax = pEnvInput.XMax + (pEnvInput.XMax * 0.0001)
-            pEnvInput.YMax = pEnvInput.YMax + (pEnvInput.YMax * 0.0001)
+            pEnvInput.XMin = pEnvInput.XMin - (Math.Abs(pEnvInput.XMin) * 0.0001)
+            pEnvInput.YMin = pEnvInput.YMin - (Math.Abs(pEnvInput.YMin) * 0.0001)
+            pEnvInput.XMax = pEnvInput.XMax + (Math.Abs(pEnvInput.XMax) * 0.0001)
+            pEnvInput.YMax = pEnvInput.YMax + (Math.Abs(pEnvInput.YMax) * 0.0001)
             pEnvInput.Expand(1.5, 1.5, True)
 
             pActiveView = GetAV()
@@ -229,6 +229,7 @@ Partial Module mdlShared
             Dim pPropertySet As IPropertySet
 
             ' The extension check reads the class of the last feature created above.
+            If pFeature Is Nothing Then Return strTemp
             pTable = CType(pFeature.Class, IFeatureClass)
             pPropertySet = pTable.ExtensionProperties
             If Not pPropertySet Is Nothing Then
@@ -255,17 +256,17 @@ Partial Module mdlShared
             Return strTemp   'return the Permanent_Identifier of feature.
 
         Catch ex As COMException
-            ' Only this error code deletes the feature before the open operation is stopped.
+            ' Only this error code deletes the feature before the open operation is aborted.
             If ex.ErrorCode = -2147220936 Then
                 pFeature.Delete()
             End If
             Call ClearElements()
-            pEditor.StopOperation("")
+            If IsInEditOp(pWS) Then pEditor.AbortOperation()
             showErrorMessage(True, ex, "COM Error.")
             Return Nothing
         Catch ex As Exception
             Call ClearElements()
-            pEditor.StopOperation("")
+            If IsInEditOp(pWS) Then pEditor.AbortOperation()
             ' On this exact message no error is shown and no Return runs, so the function still
             ' ends with Nothing, the same as the other failure paths.
             If ex.Message.ToString.ToUpper = "OBJECT REFERENCE NOT SET TO AN INSTANCE OF AN OBJECT." Then
@@ -380,6 +381,7 @@ Partial Module mdlShared
         Dim pApp As IApplication
         Dim strSelMult As String
         Dim pEnv As IEnvelope
+        Dim bOpStarted As Boolean = False
 
         Try
             oUID = New UIDClass
@@ -411,6 +413,7 @@ Partial Module mdlShared
             ' One edit operation covers every feature and row created in the loop, so they undo as
             ' a single step.
             pEditor.StartOperation()
+            bOpStarted = True
 
             For lIdx = 1 To pReachColl.Count
                 pReach = pReachColl.Item(lIdx)
@@ -466,6 +469,7 @@ Partial Module mdlShared
             Next
 
             pEditor.StopOperation("Create HEM Events")
+            bOpStarted = False
             SetHourglass(False)
             ' This drops the trailing comma, so "'a','b'," becomes "'a','b'" inside the IN list.
             strWhere = "Permanent_Identifier in (" & Left(strSelMult, strSelMult.Length - 1) & ")"
@@ -493,6 +497,8 @@ Partial Module mdlShared
             showErrorMessage(True, ex, "HEM Error")
             Return 0
         Finally
+            If bOpStarted Then pEditor.AbortOperation()
+            SetHourglass(False)
         End Try
     End Function
 #End Region
