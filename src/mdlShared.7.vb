@@ -241,6 +241,11 @@ Partial Module mdlShared
                     End If
 
                     'set approved as yes so it will not be reprocessed
+                    If m_frmSyncQC IsNot Nothing Then
+                        If pFeatureUpdate.Fields.FindField("SyncApproved") > 0 Then
+                            pFeatureUpdate.Value(pFeatureUpdate.Fields.FindField("SyncApproved")) = 1
+                        End If
+                    End If
                     If m_frmImportQC IsNot Nothing Then
                         If pFeatureUpdate.Fields.FindField("HEMImpApproved") > 0 Then
                             pFeatureUpdate.Value(pFeatureUpdate.Fields.FindField("HEMImpApproved")) = 1
@@ -256,6 +261,9 @@ Partial Module mdlShared
 
                     ' Here the OID is only queued. The grid refresh and clearing happen once below
                     ' for both line branches.
+                    If m_frmSyncQC IsNot Nothing Then
+                        m_frmSyncQC.NewOIDs.Add(pFeatureUpdate.OID)
+                    End If
                     If m_frmImportQC IsNot Nothing Then
                         m_frmImportQC.NewOIDs.Add(pFeatureUpdate.OID)
                     End If
@@ -476,15 +484,15 @@ Partial Module mdlShared
 
 
         Catch COMErr As COMException
-            pEditor.StopOperation("")
+            If pEditor IsNot Nothing AndAlso IsInEditOp(pWorkspace) Then pEditor.AbortOperation()
             If COMErr.ErrorCode = -2147220936 Then
                 ClearElements()
             End If
             showErrorMessage(True, COMErr, "COM Error.")
-            pEditor.StopOperation("")
             Exit Function
 
         Catch err As Exception
+            If pEditor IsNot Nothing AndAlso IsInEditOp(pWorkspace) Then pEditor.AbortOperation()
             showErrorMessage(True, err, "HEM Error")
             Exit Function
         Finally
@@ -497,6 +505,11 @@ Partial Module mdlShared
             GC.Collect()
         End Try
 
+    End Function
+
+    Private Function IsInEditOp(ByVal pWorkspace As IWorkspace) As Boolean
+        Dim pWSEdit2 As IWorkspaceEdit2 = TryCast(pWorkspace, IWorkspaceEdit2)
+        Return pWSEdit2 IsNot Nothing AndAlso pWSEdit2.IsInEditOperation
     End Function
 
     ''' <summary>
@@ -596,12 +609,11 @@ Partial Module mdlShared
             Dim pQFilter As IQueryFilter
             pQFilter = New QueryFilter
             pQFilter.WhereClause = "Permanent_Identifier = '" & Replace(sEvtID, "'", "''") & "'"
+            ' One edit operation covers the delete and the rows created below.
+            pEditor.StartOperation()
             If pMTable.Fields.FindField("Permanent_Identifier") > -1 Then
-                ' An edit operation is opened only when there are rows to delete.
                 If pMTable.RowCount(pQFilter) > 0 Then
-                    pEditor.StartOperation()
                     pMTable.DeleteSearchedRows(pQFilter)
-                    pEditor.StopOperation("Delete Existing M Rows")
                     pActiveView.PartialRefresh(esriViewDrawPhase.esriViewGeoSelection, Nothing, Nothing)
                 End If
             End If
@@ -636,6 +648,7 @@ Partial Module mdlShared
 
             Next
 
+            pEditor.StopOperation("Delete Existing M Rows")
             Try
 
             Catch err As Exception
@@ -645,12 +658,14 @@ Partial Module mdlShared
             Exit Function
 
         Catch COMErr As COMException
-            ' Failures return False with no message. Rows removed by the delete step above were
-            ' already committed by its StopOperation.
+            ' Failures return False with no message. Rows removed by the delete step above are
+            ' restored when the operation is aborted.
+            If pEditor IsNot Nothing AndAlso IsInEditOp(pWs) Then pEditor.AbortOperation()
             UpdateMultiRouteEvtTab = False
             Exit Function
 
         Catch err As Exception
+            If pEditor IsNot Nothing AndAlso IsInEditOp(pWs) Then pEditor.AbortOperation()
             UpdateMultiRouteEvtTab = False
             Exit Function
         Finally
