@@ -83,7 +83,7 @@ Partial Module mdlShared
                 ' The measure is a percentage of the route, so 25 becomes 0.25, a quarter of the
                 ' way along pRtGeom.
                 pLine.QueryPoint(esriSegmentExtension.esriNoExtension, pInMeas / 100, True, pOutPoint)
-                pLine = pCEF.GeometryForEID(lEID)
+                If TypeOf pNF Is IComplexNetworkFeature Then pLine = pCEF.GeometryForEID(lEID) Else pLine = pEF.GeometryForEdgeElement(lSubID)
                 pLine.QueryPointAndDistance(esriSegmentExtension.esriNoExtension, pOutPoint, True, pClosestPt, dPercent, dDist, pRight)
 
             End If
@@ -225,6 +225,7 @@ Partial Module mdlShared
             End If
 
             ' Reached on cancel or when ptype matches none of the branches.
+            frmC.Dispose()
             frmC = Nothing
             ChooseCandidates = Nothing
 
@@ -237,6 +238,7 @@ Partial Module mdlShared
             ChooseCandidates = Nothing
             Exit Function
         Finally
+            If frmC IsNot Nothing Then frmC.Dispose()
 
         End Try
 
@@ -414,6 +416,7 @@ Partial Module mdlShared
 
             ' Reached on cancel or when pType matches none of the branches. The function then
             ' returns Nothing.
+            frmC.Dispose()
             frmC = Nothing
 
         Catch ex As System.Runtime.InteropServices.COMException
@@ -425,6 +428,7 @@ Partial Module mdlShared
             ChooseCandidate = Nothing
             Exit Function
         Finally
+            If frmC IsNot Nothing Then frmC.Dispose()
 
         End Try
     End Function
