@@ -688,6 +688,7 @@ Partial Public Module mdlShared
             If Directory.Exists(sUserPath & "\HEM") Then
                 If Not System.IO.File.Exists(sUserPath & "\HEM\HEMConfig.xml") Then
                     'copy file here.
+                    UseDefaultConfig = False
                     If CopyHEMConfigFile() Then
                         UseDefaultConfig = False
                         Dim fi As New System.IO.FileInfo(sUserPath & "\HEM\HEMConfig.xml")
