@@ -403,6 +403,7 @@ Public Module mdlSharedNew
                                 Optional ByVal pFDSInput As IFeatureDataset = Nothing) As IFeatureClass
 
         Dim pHEMTrackICur As ICursor
+        Dim pTakeOperations As ITransactions = Nothing
         Try
 
             If Not pApp Is Nothing Then
@@ -429,7 +430,7 @@ Public Module mdlSharedNew
                             MsgBox("Failure occurred trying to upgrade input " & _
                                     "spatial reference from low to high precision." & vbNewLine & _
                                     "Please select a high precision spatial reference for this workspace.", MsgBoxStyle.Information, "Create New Event Featureclass")
-                            Exit Try
+                            Return Nothing
                         End Try
                     End If
 
@@ -592,7 +593,6 @@ Public Module mdlSharedNew
                     ' The feature class and the _M table exist before the transaction starts. A
                     ' failure while writing the tracking row leaves them in place, and the
                     ' function returns Nothing.
-                    Dim pTakeOperations As ITransactions
                     pTakeOperations = pWksp
                     pTakeOperations.StartTransaction()
                     Dim pHEMTrack As ITable = GetHEMTrackTable(pWksp, Nothing, True)
@@ -614,6 +614,7 @@ Public Module mdlSharedNew
                         pRowBuff.Value(pHEMTrackICur.FindField("CONTINUOUS_YN")) = "N"
                     End If
                     pHEMTrackICur.InsertRow(pRowBuff)
+                    pHEMTrackICur.Flush()
                     pTakeOperations.CommitTransaction()
                     Return pFC
                 End If
@@ -629,6 +630,9 @@ Public Module mdlSharedNew
         Finally
             pHEMTrackICur = Nothing
             System.GC.Collect()
+            If pTakeOperations IsNot Nothing AndAlso pTakeOperations.InTransaction Then
+                pTakeOperations.AbortTransaction()
+            End If
             ' Restores the default mouse cursor on every exit path.
             System.Windows.Forms.Cursor.Current = Cursors.Default
         End Try
@@ -801,7 +805,9 @@ Public Module mdlSharedNew
                         'add to nhd tables
                         Dim pMetaRowBuffer As IRowBuffer
                         pMetaRowBuffer = pNNNHDMETADATA.CreateRowBuffer
-                        CopyHEMMetadataRow(pRowMetaRow, pMetaRowBuffer)
+                        If Not CopyHEMMetadataRow(pRowMetaRow, pMetaRowBuffer) Then
+                            Return False
+                        End If
                         pNHDMetaICur.InsertRow(pMetaRowBuffer)
                     End If
                     Dim pFMetaQF As IQueryFilter
@@ -843,7 +849,9 @@ Public Module mdlSharedNew
                             'add source citation row
                             Dim pSrcRowBuffer As IRowBuffer
                             pSrcRowBuffer = pNHDSrcCiteTable.CreateRowBuffer
-                            CopyHEMMetadataSourceCitationRow(pRowSrcCRow, pSrcRowBuffer)
+                            If Not CopyHEMMetadataSourceCitationRow(pRowSrcCRow, pSrcRowBuffer) Then
+                                Return False
+                            End If
                             pNHDSrcCiteICur.InsertRow(pSrcRowBuffer)
                         End If
                         pRowSrcCRow = pHemSrcCiteICur.NextRow
@@ -857,11 +865,11 @@ Public Module mdlSharedNew
                         If Not UpdateNHDStatus(pWksp, iDuuID, sMetaProcessID, 7) Then
                             Return False
                         End If
-                        ' When the link row already existed, lMetaID is 0, so this records ID 0
-                        ' with Permanent_Identifier "0". RemoveHEMMetadataToNHD finds status 16
+                        ' When the link row already existed, lMetaID is 0 and no status 16 row
+                        ' is added here. RemoveHEMMetadataToNHD finds status 16
                         ' rows by ID equal to a link row's OBJECTID, so this ID must stay that
                         ' ObjectID.
-                        If Not UpdateNHDStatus(pWksp, lMetaID, lMetaID.ToString, 16) Then
+                        If lMetaID <> 0 AndAlso Not UpdateNHDStatus(pWksp, lMetaID, lMetaID.ToString, 16) Then
                             Return False
                         End If
                     End If
