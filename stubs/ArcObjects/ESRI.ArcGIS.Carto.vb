@@ -591,7 +591,7 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
 #End Region
 
-        ''' <summary>The map's spatial reference; a geographic one makes the map units decimal degrees.</summary>
+        ''' <summary>The map's spatial reference; a geographic one makes the map units decimal degrees, a projected one (the stand-in's are in metres) metres.</summary>
         Public Property SpatialReference() As ISpatialReference Implements IMap.SpatialReference
             Get
                 Return m_spatialReference
@@ -599,6 +599,7 @@ Namespace ESRI.ArcGIS.Carto
             Set(ByVal value As ISpatialReference)
                 m_spatialReference = value
                 If TypeOf value Is IGeographicCoordinateSystem Then MapUnits = esriUnits.esriDecimalDegrees
+                If TypeOf value Is IProjectedCoordinateSystem Then MapUnits = esriUnits.esriMeters
             End Set
         End Property
 

@@ -19,7 +19,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     ''' WKT). The same object is handed back for the same file every time.
     ''' </summary>
     Public Class Workspace
-        Implements IWorkspace, IWorkspace2, IFeatureWorkspace, IWorkspaceEdit, IWorkspaceDomains, ISQLSyntax, IDataset,
+        Implements IWorkspace, IWorkspace2, IFeatureWorkspace, IWorkspaceEdit2, IWorkspaceDomains, ISQLSyntax, IDataset,
             ITransactions, IDatabaseCompact, IDatabaseConnectionInfo, IGeodatabaseRelease2, IWorkspaceProperties, IWorkspaceConfiguration
 
         Private Shared ReadOnly s_pOpen As New Dictionary(Of String, Workspace)(StringComparer.OrdinalIgnoreCase)
@@ -33,6 +33,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Friend Kind As esriWorkspaceType = esriWorkspaceType.esriLocalDatabaseWorkspace
 
         Private m_bEditing As Boolean
+        Private m_bInTransaction As Boolean
         Private m_pEditStart As WorkspaceState
         Private m_pOperationStart As WorkspaceState
         Private ReadOnly m_pUndo As New Stack(Of WorkspaceState)
@@ -452,6 +453,12 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_pOperationStart = Nothing
         End Sub
 
+        Public ReadOnly Property IsInEditOperation() As Boolean Implements IWorkspaceEdit2.IsInEditOperation
+            Get
+                Return m_pOperationStart IsNot Nothing
+            End Get
+        End Property
+
         ''' <summary>Puts back the state before the last stopped operation.</summary>
         Friend Sub UndoEditOperation()
             If m_pUndo.Count = 0 Then Throw New InvalidOperationException("There is no edit operation to undo.")
@@ -540,12 +547,22 @@ Namespace ESRI.ArcGIS.Geodatabase
             End SyncLock
         End Sub
 
-        ''' <summary>Changes are applied as they are made: a transaction has nothing to hold back.</summary>
+        ''' <summary>Changes are applied as they are made: a transaction has nothing to hold back, only its start to mark.</summary>
         Public Sub StartTransaction() Implements ITransactions.StartTransaction
+            m_bInTransaction = True
         End Sub
 
         Public Sub CommitTransaction() Implements ITransactions.CommitTransaction
+            m_bInTransaction = False
         End Sub
+
+        Public Sub AbortTransaction() Implements ITransactions.AbortTransaction
+            m_bInTransaction = False
+        End Sub
+
+        Public Function InTransaction() As Boolean Implements ITransactions.InTransaction
+            Return m_bInTransaction
+        End Function
 
         ''' <summary>Compacting rewrites the file.</summary>
         Public Sub Compact() Implements IDatabaseCompact.Compact

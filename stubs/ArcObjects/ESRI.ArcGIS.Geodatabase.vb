@@ -329,6 +329,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub StopEditOperation()
     End Interface
 
+    Public Interface IWorkspaceEdit2
+        Inherits IWorkspaceEdit
+        ReadOnly Property IsInEditOperation() As Boolean
+    End Interface
+
     Public Interface IWorkspaceDomains
         Function AddDomain(ByVal Domain As IDomain) As Integer
         ReadOnly Property DomainByName(ByVal DomainName As String) As IDomain
@@ -342,6 +347,8 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface ITransactions
         Sub StartTransaction()
         Sub CommitTransaction()
+        Sub AbortTransaction()
+        Function InTransaction() As Boolean
     End Interface
 
     Public Interface IDatabaseCompact

@@ -170,10 +170,13 @@ Namespace ESRI.ArcGIS.Geometry
             m_KnownSimple = True
         End Sub
 
-        Public Property IsKnownSimple As Boolean Implements ITopologicalOperator2.IsKnownSimple
+        Public ReadOnly Property IsKnownSimple As Boolean Implements ITopologicalOperator.IsKnownSimple
             Get
                 Return m_KnownSimple
             End Get
+        End Property
+
+        Public WriteOnly Property IsKnownSimple_2 As Boolean Implements ITopologicalOperator2.IsKnownSimple_2
             Set(value As Boolean)
                 m_KnownSimple = value
             End Set

@@ -189,13 +189,7 @@ Namespace ESRI.ArcGIS.Geometry
                Code(pcs.m_Projection) = esriSRProjectionType.esriSRProjection_AzimuthalEquidistant AndAlso _
                SameSystem(g.m_SR, pcs.m_GCS) Then
                 Dim lon0 As Double = pcs.ParameterValue(esriSRParameterType.esriSRParameter_CentralMeridian, 0)
-                Dim lat0 As Double = 0
-                For Each p As IParameter In pcs.m_Parameters
-                    If TypeOf p Is Parameter AndAlso DirectCast(p, Parameter).m_Code <> esriSRParameterType.esriSRParameter_CentralMeridian Then
-                        lat0 = p.Value
-                        Exit For
-                    End If
-                Next
+                Dim lat0 As Double = pcs.ParameterValue(esriSRParameterType.esriSRParameter_LatitudeOfOrigin, 0)
                 Transform(g, Function(v As Vtx) AzimuthalEquidistant(v, lon0, lat0))
                 g.m_SR = target
                 Return

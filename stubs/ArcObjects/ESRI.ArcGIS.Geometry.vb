@@ -117,11 +117,12 @@ Namespace ESRI.ArcGIS.Geometry
         Function Union(ByVal other As IGeometry) As IGeometry
         Sub ConstructUnion(ByVal geometries As IEnumGeometry)
         Sub Simplify()
+        ReadOnly Property IsKnownSimple As Boolean
     End Interface
 
     Public Interface ITopologicalOperator2
         Inherits ITopologicalOperator
-        Property IsKnownSimple As Boolean
+        WriteOnly Property IsKnownSimple_2 As Boolean
     End Interface
 
     Public Interface IRelationalOperator
@@ -219,7 +220,8 @@ Namespace ESRI.ArcGIS.Geometry
     End Enum
 
     Public Enum esriSRParameterType
-        esriSRParameter_CentralMeridian = 0
+        esriSRParameter_CentralMeridian = 100010
+        esriSRParameter_LatitudeOfOrigin = 100021
     End Enum
 
     Public Enum esriSRProjectionType
@@ -234,6 +236,7 @@ Namespace ESRI.ArcGIS.Geometry
         esriUnknownUnits = 0
         esriFeet = 1
         esriDecimalDegrees = 2
+        esriMeters = 3
     End Enum
 
 End Namespace

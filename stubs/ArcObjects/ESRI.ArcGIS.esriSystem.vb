@@ -52,6 +52,28 @@ Namespace ESRI.ArcGIS.esriSystem
         Sub [Step]()
     End Interface
 
+    Public Interface IUnitConverter
+        Function ConvertUnits(ByVal dValue As Double, ByVal inUnits As ESRI.ArcGIS.Geometry.esriUnits, ByVal outUnits As ESRI.ArcGIS.Geometry.esriUnits) As Double
+    End Interface
+
+    ''' <summary>Converts lengths between feet and metres; a value in unknown units stays as it is.</summary>
+    Public Class UnitConverter
+        Implements IUnitConverter
+
+        Public Function ConvertUnits(ByVal dValue As Double, ByVal inUnits As ESRI.ArcGIS.Geometry.esriUnits, ByVal outUnits As ESRI.ArcGIS.Geometry.esriUnits) As Double Implements IUnitConverter.ConvertUnits
+            If inUnits = outUnits OrElse inUnits = ESRI.ArcGIS.Geometry.esriUnits.esriUnknownUnits OrElse outUnits = ESRI.ArcGIS.Geometry.esriUnits.esriUnknownUnits Then Return dValue
+            Return dValue * Metres(inUnits) / Metres(outUnits)
+        End Function
+
+        Private Shared Function Metres(ByVal units As ESRI.ArcGIS.Geometry.esriUnits) As Double
+            Select Case units
+                Case ESRI.ArcGIS.Geometry.esriUnits.esriFeet : Return 0.3048
+                Case ESRI.ArcGIS.Geometry.esriUnits.esriMeters : Return 1
+            End Select
+            Throw New NotSupportedException("UnitConverter: the stand-in converts feet and metres only, not " & units.ToString() & ".")
+        End Function
+    End Class
+
     ''' <summary>An ordered list of objects.</summary>
     Public Class Array
         Implements IArray
