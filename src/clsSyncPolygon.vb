@@ -114,12 +114,12 @@ Public Class clsSyncPolygon
                 pGeometryTopoOp = CType(pWBPoly, ITopologicalOperator2)
                 ' Setting IsKnownSimple to False makes Simplify run for real. Intersect needs
                 ' simple geometries. ShapeCopy keeps the stored feature shape unchanged.
-                pGeometryTopoOp.IsKnownSimple = False
+                pGeometryTopoOp.IsKnownSimple_2 = False
                 pGeometryTopoOp.Simplify()
                 pGeometryTopoOp = CType(Me.InPolygon, ITopologicalOperator2)
                 ' Simplify acts on InPolygon itself, so the caller's polygon is altered on
                 ' every pass.
-                pGeometryTopoOp.IsKnownSimple = False
+                pGeometryTopoOp.IsKnownSimple_2 = False
                 pGeometryTopoOp.Simplify()
                 pIntPoly = CType(pGeometryTopoOp.Intersect(pWBPoly, esriGeometryDimension.esriGeometry2Dimension), IPolygon)
                 If Not pIntPoly Is Nothing Then
@@ -177,10 +177,10 @@ Public Class clsSyncPolygon
                 pNewPoly = CType(pWBFeat.ShapeCopy, IPolygon)
                 pNewPoly = CType(pWBFeat.ShapeCopy, IPolygon)
                 pGeometryTopoOp = CType(pNewPoly, ITopologicalOperator2)
-                pGeometryTopoOp.IsKnownSimple = False
+                pGeometryTopoOp.IsKnownSimple_2 = False
                 pGeometryTopoOp.Simplify()
                 pGeometryTopoOp = CType(Me.InPolygon, ITopologicalOperator2)
-                pGeometryTopoOp.IsKnownSimple = False
+                pGeometryTopoOp.IsKnownSimple_2 = False
                 pGeometryTopoOp.Simplify()
                 pIntPoly = CType(pGeometryTopoOp.Intersect(pNewPoly, esriGeometryDimension.esriGeometry2Dimension), IPolygon)
                 If Not pIntPoly Is Nothing Then

@@ -539,7 +539,7 @@ Public Class clsSyncPolyline
             pNewShp = pClipTopoOp.Union(pNewPL)
             pClipTopoOp = pNewShp
             ' Clearing IsKnownSimple makes Simplify actually run on the merged shape.
-            pClipTopoOp.IsKnownSimple = False
+            pClipTopoOp.IsKnownSimple_2 = False
             pClipTopoOp.Simplify()
             Return pClipTopoOp
         Catch exc As COMException

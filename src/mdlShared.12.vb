@@ -431,7 +431,7 @@ Partial Module mdlShared
             If i > 1 Then
                 pGeoOp.ConstructUnion(CType(pGeoBag, IEnumGeometry))
                 ' Clearing IsKnownSimple makes Simplify actually run on the union result.
-                pGeoOp.IsKnownSimple = False
+                pGeoOp.IsKnownSimple_2 = False
                 pGeoOp.Simplify()
                 tGeo = pGeoOp
             End If

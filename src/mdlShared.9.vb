@@ -582,7 +582,7 @@ Partial Module mdlShared
         Try
             ' Clearing the flag makes Simplify do the work even on geometry already marked simple,
             ' which it could otherwise skip.
-            pTopoOp2.IsKnownSimple = False
+            pTopoOp2.IsKnownSimple_2 = False
             pTopoOp2.Simplify()
             Exit Sub
 
