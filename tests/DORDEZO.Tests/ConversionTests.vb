@@ -157,6 +157,10 @@ Public Class ConversionTests
     Public Sub HEMtoNHD_DeletesUpdatesAndAddsByPermanentIdentifierAndRecordsStatusAndMetadata()
         MakeNHDCheckout("2.0")
         ConvertToHEMAndEdit()
+        ' Cancel on the processing organization prompt converts nothing.
+        Click(New clsCmdConvertHEMtoNHD, Function(f) DialogResult.OK, Function(f) DialogResult.Cancel)
+        Assert.Equal("P1,1,10|P2,2,20", Rows("NHDPointEventFC", "Permanent_Identifier", "ComID", "Measure"))
+        Assert.Equal("||", Rows("HEM_EVENT_TABLES", "HEMtoNHDDate"))
         Dim seen As List(Of String) = Click(New clsCmdConvertHEMtoNHD, Function(f) DialogResult.OK, AddressOf TypeOrg)
         Assert.Equal("HEM: Convert HEM to NHD: HEM to NHD conversion was successful.", seen(2))
         Assert.StartsWith("HEM: Convert HEM to NHD Summary", seen(3))

@@ -160,6 +160,8 @@ Public Class ImportTests
         Dim pLines As IFeatureLayer = SourceLayer("SrcLines", esriGeometryType.esriGeometryPolyline, "ReachCode:S", "FMeasure:F", "TMeasure:F", "SITE_ID:S")
         AddFeature(pLines.FeatureClass, Line(0, 5, Double.NaN, 9, 5, Double.NaN), "ReachCode", "R2", "FMeasure", 20.0, "TMeasure", 60.0, "SITE_ID", "L-1")
         AddFeature(pLines.FeatureClass, Line(0, 5, Double.NaN, 9, 5, Double.NaN), "ReachCode", "R3", "FMeasure", 0.0, "TMeasure", 50.0, "SITE_ID", "L-2")
+        ' A line without a shape is passed over.
+        AddFeature(pLines.FeatureClass, Nothing, "ReachCode", "R1", "FMeasure", 0.0, "TMeasure", 10.0, "SITE_ID", "L-3")
         Dim pAreas As IFeatureLayer = SourceLayer("SrcAreas", esriGeometryType.esriGeometryPolygon, "ReachCode:S", "SITE_ID:S")
         AddFeature(pAreas.FeatureClass, Square(10, 20, 20), "ReachCode", "W1", "SITE_ID", "A-1")
 
@@ -256,6 +258,18 @@ Public Class ImportTests
         Dim pEvents As IFeatureClass = CType(m_pWS, IFeatureWorkspace).OpenFeatureClass("HEMLineEvents")
         Assert.Equal("R1,0,100,2020-03-01;R3,0,100,2020-03-03", Rows(pEvents, "ReachCode", "FMeasure", "TMeasure", "ReachSMDate"))
         Assert.Equal(100.0, CType(pEvents.GetFeature(1).Shape, IPolyline).Length, 6)
+
+        ' With Update Whole Reach the candidate event takes the selected reach in place.
+        UpdateWholeReachFeature = True
+        m_CandidateEvtSelect = New clsCandidate With {.Feature = pEvents.GetFeature(1)}
+        CType(pFlow, IFeatureSelection).Clear()
+        CType(pFlow, IFeatureSelection).Add(pFlow.FeatureClass.GetFeature(2))
+        Using d As New DialogAnswerer(DialogResult.OK)
+            CommandItem(m_pApp, "DORDEZO.clsCmdImportSelFlowlines").Command.OnClick()
+            Assert.StartsWith("HEM: Import Flowlines Report", d.Seen.Single())
+        End Using
+        m_CandidateEvtSelect = Nothing
+        Assert.Equal("R2,0,100,2020-03-02;R3,0,100,2020-03-03", Rows(pEvents, "ReachCode", "FMeasure", "TMeasure", "ReachSMDate"))
     End Sub
 
     ''' <summary>The open form of the type (the commands show their forms modeless).</summary>
