@@ -5,7 +5,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' Jobs 22-25 of issue 16 through the catalog toolbar's commands (an ArcCatalog whose selection is
+''' The catalog toolbar's commands (an ArcCatalog whose selection is
 ''' the geodatabase): Convert NHD to HEM, Convert HEM to NHD, Undo HEM to NHD and Update to GUID.
 ''' The geodatabase is an NHD 2.0 checkout made here: NHDStatus, NHDProcessingParameters, the NHD
 ''' event classes in the Hydrography dataset and the HEM and NHD metadata tables.
@@ -108,7 +108,7 @@ Public Class ConversionTests
         Return DialogResult.OK
     End Function
 
-    ''' <summary>Job 22, then the HEM events edited (P1 moved to 15, P2 deleted, P3 added with a
+    ''' <summary>Convert NHD to HEM, then the HEM events edited (P1 moved to 15, P2 deleted, P3 added with a
     ''' metadata record M1) as an editing session would leave them.</summary>
     Private Sub ConvertToHEMAndEdit()
         ' After the confirmation no spatial reference is asked for: the HEM classes take the NHD classes' one.

@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Catalog
 Imports ESRI.ArcGIS.Geodatabase
 
 ''' <summary>
-''' Job 21 through the catalog command clsToolEventTableManager and frmEventTableManager: an
+''' The catalog command clsToolEventTableManager and frmEventTableManager: an
 ''' ArcCatalog whose selection is a geodatabase with the tracking table the add-in makes
 ''' (GetHEMTrackTable) and two entries, HEMPointEvents (POINT) and HEMWaterbodyEvents (AREA).
 ''' </summary>

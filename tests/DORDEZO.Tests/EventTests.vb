@@ -8,7 +8,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.SystemUI
 
 ''' <summary>
-''' Jobs 4-5 (issue 10): the Select Event tool and HEM Event Sketch Tool 10 as the host joins them,
+''' The Select Event tool and HEM Event Sketch Tool 10 as the host joins them,
 ''' in an edit session with the task and target chosen in the toolbar's combos, clicks in map
 ''' coordinates. The flowlines are three reaches along y = 0, digitized west to east (the flow
 ''' direction), each 100 long and measured the NHD way (100 at the from end, 0 at the to end):

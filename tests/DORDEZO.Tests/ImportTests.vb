@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.SystemUI
 
 ''' <summary>
-''' Jobs 14-16 and 26 (issue 15) as the host starts them, in an edit session on a workspace with
+''' The import commands as the host starts them, in an edit session on a workspace with
 ''' event classes made by CreateEventObjects (HEMPointEvents, HEMLineEvents, HEMAreaEvents,
 ''' NHDWaterbody, NHDFlowline). The flowlines run west to east along y = 0, 100 long each, measured
 ''' 100 at the from end: R1 x 0-100, R2 x 100-200, R3 x 200-300; NHDReachCode_ComID dates them
@@ -142,7 +142,7 @@ Public Class ImportTests
     End Function
 
     ''' <summary>
-    ''' Job 26: the three import commands are registered in MxCommands and reached from the host's
+    ''' The three import commands are registered in MxCommands and reached from the host's
     ''' command list; each imports the source layer's features (all, when none is selected) at the
     ''' ReachCode and measures they carry, with the link field chosen copied.
     ''' </summary>
@@ -201,7 +201,7 @@ Public Class ImportTests
     End Sub
 
     ''' <summary>
-    ''' Job 26's rules: with no target chosen nothing is imported; a source without ReachCode and
+    ''' The import commands' rules: with no target chosen nothing is imported; a source without ReachCode and
     ''' measures is located on the flowline network (Utility Network Analyst flags), a cancelled
     ''' link-field dialog imports without linking, and a point far from every flowline is reported
     ''' as failed.
@@ -238,7 +238,7 @@ Public Class ImportTests
         Assert.Equal("R2,70,null", Rows(pEvents, "ReachCode", "Measure", "Source_FeatureID"))
     End Sub
 
-    ''' <summary>Job 16: each selected flowline's reach becomes one line event over the whole reach.</summary>
+    ''' <summary>Each selected flowline's reach becomes one line event over the whole reach.</summary>
     <Fact>
     Public Sub ImportSelectedFlowlines_EachSelectedReachBecomesALineEvent()
         Dim pFlow As IFeatureLayer = LayerNamed(m_pApp, "NHDFlowline")
@@ -281,7 +281,7 @@ Public Class ImportTests
     End Function
 
     ''' <summary>
-    ''' Jobs 14 and 15: Import to Events writes the source points, located on the flowlines, to a QC
+    ''' Import to Events writes the source points, located on the flowlines, to a QC
     ''' featureclass in a QC geodatabase; Import QA/QC approves the one within the distance threshold,
     ''' lists the other for review, and applies the approved one to the target with its link value.
     ''' </summary>

@@ -5,7 +5,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' Job 18 through the Metadata menu's command (clsMetadataCmds subtypes 1-4) and its forms: a
+''' The Metadata menu's command (clsMetadataCmds subtypes 1-4) and its forms: a
 ''' workspace with the tables the add-in makes (GetHEMTrackTable), one metadata record (DuuID -5,
 ''' "{META-1}") with one citation, one point event class (CreateEventObjects) with one event, an
 ''' ArcMap with its layer and an editor editing the workspace.

@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' Jobs 12 and 13 of issue 16: Check Continuous Events from the catalog toolbar and Repair
+''' Check Continuous Events from the catalog toolbar and Repair
 ''' Continuous Events from ArcMap's Edit Tools menu. The event geodatabase has two flowlines, R1
 ''' (x 0-100) and R2 (x 100-200), both measured 0 to 100, and the continuous line event class
 ''' HEMContEvents with events R1 0-20 and R1 40-100.

@@ -8,7 +8,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.SystemUI
 
 ''' <summary>
-''' Jobs 1-3 as the host joins them: the toolbar's Edit Task and Edit Target items created by
+''' The edit session as the host joins it: the toolbar's Edit Task and Edit Target items created by
 ''' ProgID (their hWnd is the combo the toolbar shows), the add-in's editor extension created and
 ''' started by the Editor, then Start Editing, the user's choices in the combos, Save and Stop.
 ''' </summary>
@@ -121,7 +121,7 @@ Public Class SessionTests
         Assert.False(SrcFeatIdIsSet)
     End Sub
 
-    ''' <summary>Job 8 (issue 12) runs in this session: the events selected on the map become the
+    ''' <summary>Select by Selection runs in this session: the events selected on the map become the
     ''' event the update task works on.</summary>
     <Fact>
     Public Sub SelectBySelection_TheSelectedPointEventBecomesTheEventToUpdate()

@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' Jobs 9-11: events made out of date on a sample reach, synchronized interactively
+''' Events made out of date on a sample reach, synchronized interactively
 ''' (frmSyncEvents) and in batch (frmSyncDatabase), then reviewed in QA/QC (frmQAQC).
 ''' The hydrography (feature dataset Hydrography, NAD83 degrees) has flowline R1 digitized east
 ''' from x -75.000 (M 100) to -74.990 (M 0) along y 42.0, flowing into R2 (to -74.980) and R3 (to

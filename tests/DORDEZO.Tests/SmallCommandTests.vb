@@ -4,11 +4,11 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 ''' <summary>
-''' The small jobs and dialogs of issue 12, started where the host starts them: Source Feature ID
-''' (job 17), Options (job 19), About (job 20), Convert Points to Flags (job 27), and the
+''' The small commands and dialogs, started where the host starts them: Source Feature ID,
+''' Options, About, Convert Points to Flags, and the
 ''' area validation dialog.
 ''' </summary>
-Public Class SmallJobTests
+Public Class SmallCommandTests
 
     Private m_sMessage As String = ""
 
@@ -155,7 +155,7 @@ Public Class SmallJobTests
     End Sub
 
     Private Shared Sub UsePrevious()
-        Dim t As New SmallJobTests
+        Dim t As New SmallCommandTests
         Using d As New DialogAnswerer()
             d.Answer(Later(Sub(f) Ctl(Of Button)(f, "cmdPrevious").PerformClick()))
             d.Answer(Function(f) t.CloseMessage())  ' the message over the dialog
