@@ -564,7 +564,7 @@ Namespace ESRI.ArcGIS.Carto
                 pFilter.GeometryField = pLayer.FeatureClass.ShapeFieldName
                 pFilter.SpatialRel = esriSpatialRelEnum.esriSpatialRelIntersects
                 pLayer.SelectFeatures(pFilter, esriSelectionResultEnum.esriSelectionResultNew, justOne)
-                If CType(pLayer, IFeatureSelection).SelectionSet.Count > 0 Then bFound = True
+                If pLayer.SelectionSet.Count > 0 Then bFound = True
             Next
             RaiseEvent SelectionHasChanged(Me, EventArgs.Empty)
         End Sub

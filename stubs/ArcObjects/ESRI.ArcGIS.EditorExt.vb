@@ -396,7 +396,6 @@ Namespace ESRI.ArcGIS.EditorExt
             If Double.IsPositiveInfinity(dBest) Then Return False
             If Not pEdges.Contains(lEdge1) Then pEdges.Add(lEdge1)
             If lEnd <> 0 Then
-                Dim pWay As New List(Of Integer)
                 Dim lJ As Integer = lEnd
                 Do While lJ <> 0
                     If Not pJunctions.Contains(lJ) Then pJunctions.Add(lJ)

@@ -335,13 +335,13 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements INetworkFeature, IEdgeFeature, IComplexEdgeFeature, IComplexNetworkFeature
 
         Private Function NetworkOfFeature() As GeometricNetwork
-            Return GeometricNetwork.ForClass(TryCast(DirectCast(CObj(Me), IFeature).Class, IFeatureClass))
+            Return GeometricNetwork.ForClass(TryCast(Me.Class, IFeatureClass))
         End Function
 
         Private Function EdgeOfFeature(ByRef pNet As GeometricNetwork) As Integer
             pNet = NetworkOfFeature()
             If pNet Is Nothing Then Throw New InvalidOperationException("The feature is not in a geometric network.")
-            Dim lEID As Integer = pNet.EdgeOfOID(DirectCast(CObj(Me), IFeature).OID)
+            Dim lEID As Integer = pNet.EdgeOfOID(Me.OID)
             If lEID = 0 Then Throw New InvalidOperationException("The feature has no edge in the network (its shape has fewer than two vertices).")
             Return lEID
         End Function
@@ -373,7 +373,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Dim pNet As GeometricNetwork = Nothing
                 EdgeOfFeature(pNet)
                 If subID <> 0 Then Throw New ArgumentException("The feature has one edge element, sub ID 0.")
-                Return DirectCast(CObj(Me), IFeature).ShapeCopy
+                Return Me.ShapeCopy
             End Get
         End Property
 
@@ -381,7 +381,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Get
                 Dim pNet As GeometricNetwork = Nothing
                 If EdgeOfFeature(pNet) <> EID Then Throw New ArgumentException("EID " & EID & " is not an edge element of the feature.")
-                Return DirectCast(CObj(Me), IFeature).ShapeCopy
+                Return Me.ShapeCopy
             End Get
         End Property
 

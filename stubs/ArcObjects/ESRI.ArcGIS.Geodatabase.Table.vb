@@ -86,8 +86,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
 
         Friend Shared Function NewColumn(ByVal pField As IField) As DataColumn
-            Dim pCol As New DataColumn(pField.Name, ColumnType(pField.Type))
-            Return pCol
+            Return New DataColumn(pField.Name, ColumnType(pField.Type))
         End Function
 
         Friend Shared Function BuildDataTable(ByVal pInfo As ClassInfo) As DataTable

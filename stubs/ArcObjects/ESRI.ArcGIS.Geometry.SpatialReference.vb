@@ -175,7 +175,7 @@ Namespace ESRI.ArcGIS.Geometry
         ''' Same system (or no system known on either side): the geometry only takes the new reference.
         ''' From a geographic system (degrees) to an azimuthal equidistant system defined on the same
         ''' geographic system: each vertex is projected on a sphere of EarthRadius metres, centred on the
-        ''' central meridian and on the latitude given by the definition's other parameter (0 if none).
+        ''' central meridian and on the definition's latitude of origin (0 if none).
         ''' Other pairs of systems are not part of the stand-in.
         ''' </summary>
         Friend Sub Project(ByVal g As GeometryBase, ByVal target As ISpatialReference)

@@ -181,7 +181,7 @@ Namespace ESRI.ArcGIS.Geometry
                         If bEmpty Then Return g
                         Expect("(")
                         If sType = "LINESTRING" Then
-                            g.Parts.Add(ReadCoordList(bZ, bM, False))
+                            g.Parts.Add(ReadCoordList(bZ, bM))
                             Return g
                         End If
                         Do
@@ -189,7 +189,7 @@ Namespace ESRI.ArcGIS.Geometry
                                 g.Parts.Add(New List(Of Vtx) From {ReadCoord(bZ, bM)})
                             Else
                                 Expect("(")
-                                g.Parts.Add(ReadCoordList(bZ, bM, False))
+                                g.Parts.Add(ReadCoordList(bZ, bM))
                             End If
                             Dim s As String = Take()
                             If s = ")" Then Exit Do
@@ -224,7 +224,7 @@ Namespace ESRI.ArcGIS.Geometry
             End Function
 
             ''' <summary>Coordinates up to and including the closing parenthesis (the opening one already read).</summary>
-            Private Function ReadCoordList(ByVal bZ As Boolean, ByVal bM As Boolean, ByVal dummy As Boolean) As List(Of Vtx)
+            Private Function ReadCoordList(ByVal bZ As Boolean, ByVal bM As Boolean) As List(Of Vtx)
                 Dim l As New List(Of Vtx)
                 If Peek() = ")" Then Take() : Return l
                 Do
