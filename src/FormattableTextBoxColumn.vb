@@ -61,7 +61,7 @@ Public Class FormattableTextBoxColumn
                     g.DrawString(txt2Draw.Substring(0, txtLength), _
                     args.TextFont, foreBrush, bounds.X, bounds.Y + 2)
                 Catch pEx As Exception
-                    Console.WriteLine(pEx.Message.ToString())
+                    Console.WriteLine(pEx.Message)
                 End Try
 
             Catch

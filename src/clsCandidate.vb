@@ -35,7 +35,7 @@ Public Class clsCandidate
         Set(ByVal Value As String)
             ' Len counts characters, so only an empty string or Nothing is replaced by a single
             ' space. A value such as "  " is stored unchanged.
-            If CDbl(Trim(Len(Value))) = 0 Then
+            If Len(Value) = 0 Then
                 Value = " "
             End If
             m_Route = Value

@@ -490,19 +490,17 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     Dim pFeatBuff As IFeatureBuffer = pNHDFC.CreateFeatureBuffer()
                     Dim pAddFeatCur As IFeatureCursor = pNHDFC.Insert(False)
                     CopyFeature(pAddFeature, pFeatBuff, False)
-                    Dim pFC2 As IFeatureCursor = pAddFeatCur
                     ' Metadata copy and the status update happen only after the feature has been
                     ' inserted and flushed.
-                    pFC2.InsertFeature(pFeatBuff)
+                    pAddFeatCur.InsertFeature(pFeatBuff)
                     'flush the insert buffer to the database. 
-                    pFC2.Flush()
+                    pAddFeatCur.Flush()
                     'Copy metadata to NHD and then update NHD status
                     CopyHEMMetadataToNHD(sPermID, m_pWorkspace, True)
                     UpdateNHDStatus(m_pWorkspace, nComID, sPermID, 9)
                     nAddFeatCount += 1
                     pAddFeatCur = Nothing
                     pFeatBuff = Nothing
-                    pFC2 = Nothing
                     System.GC.Collect()
 
                 End If
@@ -694,10 +692,10 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
                     esriSelectionType.esriSelectionTypeHybrid, _
                     esriSelectionOption.esriSelectionOptionNormal, _
                     m_pWorkspace)
-            Dim nOkToConvertRecCount As Integer = pHemEventSS.Count
+            Dim nConvertedRecCount As Integer = pHemEventSS.Count
             ' A single stamped row is enough to block conversion, whichever event class it belongs
             ' to.
-            If nOkToConvertRecCount > 0 Then
+            If nConvertedRecCount > 0 Then
                 Return False
             End If
             pQFHemEvent = Nothing
@@ -772,20 +770,20 @@ Public NotInheritable Class clsCmdConvertHEMtoNHD
             ' Exactly one Processing_Organization row is required. Zero rows or duplicates return
             ' False, which makes OnClick clear the conversion dates.
             Dim pSS As ISelectionSet = pNHDPPTable.Select(pQF, esriSelectionType.esriSelectionTypeHybrid, esriSelectionOption.esriSelectionOptionNormal, m_pWorkspace)
-            Dim pFC As ICursor
+            Dim pCur As ICursor
             Dim pR As IRow
             'Should be only one record.  If not, exit
             If pSS.Count = 1 Then
                 'Search returns a cursor of 1 record
-                pSS.Search(Nothing, False, pFC)
-                pR = pFC.NextRow
+                pSS.Search(Nothing, False, pCur)
+                pR = pCur.NextRow
                 pR.Value(pNHDPPTable.Fields.FindField("ParameterValue")) = m_sProcessOrg
                 pR.Store()
             Else
                 Return False
             End If
             'clean up
-            pFC = Nothing
+            pCur = Nothing
             pR = Nothing
             pQF = Nothing
             System.GC.Collect()

@@ -276,7 +276,7 @@ Public NotInheritable Class clsCmdImportSelFlowlines
             Dim sVal As String
             While pEnumerator.MoveNext
 
-                sVal = CStr(pEnumerator.Current.ToString) & ""
+                sVal = pEnumerator.Current.ToString & ""
                 pReachArray.Add(sVal)
 
             End While

@@ -140,13 +140,13 @@ Public NotInheritable Class clsCmdRepairCont
     Public Overrides ReadOnly Property [Enabled]() As Boolean
         Get
             Try
-                Dim m_pEditor As ESRI.ArcGIS.esriSystem.UID
-                m_pEditor = New ESRI.ArcGIS.esriSystem.UIDClass
-                m_pEditor.Value = "{F8842F20-BB23-11D0-802B-0000F8037368}"
+                Dim pEditorUID As ESRI.ArcGIS.esriSystem.UID
+                pEditorUID = New ESRI.ArcGIS.esriSystem.UIDClass
+                pEditorUID.Value = "{F8842F20-BB23-11D0-802B-0000F8037368}"
                 Dim pEditor As IEditor
                 ' The CLSID lookup must return an extension that implements IEditor, or the
                 ' assignment throws.
-                pEditor = m_pApp.FindExtensionByCLSID(m_pEditor)
+                pEditor = m_pApp.FindExtensionByCLSID(pEditorUID)
 
                 ' Enabled only while an edit session is open. If the lookup or cast throws, the
                 ' empty Catch leaves the Get without a Return, so the property yields False and

@@ -155,10 +155,10 @@ Public NotInheritable Class clsCmdSetSrcFeatID
         Get
             Try
 
-                Dim m_pEditorUID As ESRI.ArcGIS.esriSystem.UID
-                m_pEditorUID = New ESRI.ArcGIS.esriSystem.UID
-                m_pEditorUID.Value = "{F8842F20-BB23-11D0-802B-0000F8037368}"
-                m_pEditor = Application.FindExtensionByCLSID(m_pEditorUID)
+                Dim pEditorUID As ESRI.ArcGIS.esriSystem.UID
+                pEditorUID = New ESRI.ArcGIS.esriSystem.UID
+                pEditorUID.Value = "{F8842F20-BB23-11D0-802B-0000F8037368}"
+                m_pEditor = Application.FindExtensionByCLSID(pEditorUID)
                 ' Enabled only during an edit session. Any exception leaves the Get without a
                 ' Return, so the result is False.
                 If m_pEditor.EditState = esriEditState.esriStateNotEditing Then

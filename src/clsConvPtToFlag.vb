@@ -238,7 +238,7 @@ Public NotInheritable Class clsConvPtToFlag
                     efd = CType(pFlagDisplay, IEdgeFlagDisplay)
                     ' The position along the edge that GetNearestEdge reported, so the flag sits
                     ' at the snapped point rather than mid-edge.
-                    efd.Percentage = CDbl(propertyValue)
+                    efd.Percentage = propertyValue
 
                     ' The check is case-insensitive and trimmed. Any non-blank value other than
                     ' FLAG adds a barrier.

@@ -55,7 +55,6 @@ Public Class clsEMFlag
 
     Dim pFont As stdole.IFontDisp
     pFont = New stdole.StdFont
-    pFont = New stdole.StdFont
     pFont.Name = "Arial"
     pFont.Size = 9
 

@@ -53,7 +53,7 @@ Public Class clsEventQCContinuous
             iStream = assembly.GetManifestResourceStream("DORDEZO.imgEventQCContinuous.bmp")
             m_bitmap = New System.Drawing.Bitmap(iStream)
 
-        Catch tdskEr As System.ArgumentException
+        Catch ex As System.ArgumentException
             m_bitmap = Nothing
         End Try
     End Sub
@@ -1505,13 +1505,13 @@ Public Class clsEventQCContinuous
     ''' table cannot be opened.
     ''' </summary>
     Private Sub PopulateSrcFeatID(ByVal pFWS As IFeatureWorkspace, ByVal sEvtTabName As String)
-        Dim pTable As ITable, pEvtTab As ITable, pCursor As ICursor, pQFilter As IQueryFilter, pRow As IRow
-        Dim sSrcFeatIDs As String, sNewSrcFeatIDlist As String
+        Dim pTable As ITable, pErrTab As ITable, pCursor As ICursor, pQFilter As IQueryFilter, pRow As IRow
+        Dim sReach As String, sNewSrcFeatIDlist As String
 
         Try
             pQFilter = New QueryFilter
             sNewSrcFeatIDlist = ""
-            sSrcFeatIDs = ""
+            sReach = ""
 
             If Right(sEvtTabName, 2).ToUpper = "_M" Then
                 sEvtTabName = sEvtTabName.TrimEnd("_"c)
@@ -1519,7 +1519,7 @@ Public Class clsEventQCContinuous
 
             Try
                 pTable = pFWS.OpenTable(sEvtTabName)
-                pEvtTab = pFWS.OpenTable(sEvtTabName & "_err")
+                pErrTab = pFWS.OpenTable(sEvtTabName & "_err")
             Catch pEx As Exception
                 Exit Sub
             End Try
@@ -1527,20 +1527,20 @@ Public Class clsEventQCContinuous
             ' The update cursor is limited to OVERLAPS rows; NOEVENTS and GAPS rows keep an empty
             ' SrcFeatIds.
             pQFilter.WhereClause = "ERROR_TYPE = 'OVERLAPS'"
-            pCursor = pEvtTab.Update(pQFilter, False)
+            pCursor = pErrTab.Update(pQFilter, False)
             pRow = pCursor.NextRow
 
             Do Until pRow Is Nothing
-                sSrcFeatIDs = pRow.Value(pRow.Fields.FindField("ReachCode"))
+                sReach = pRow.Value(pRow.Fields.FindField("ReachCode"))
 
-                sNewSrcFeatIDlist = GetConcatSrcFeatID(sSrcFeatIDs, pTable)
+                sNewSrcFeatIDlist = GetConcatSrcFeatID(sReach, pTable)
                 pRow.Value(pRow.Fields.FindField("SrcFeatIds")) = sNewSrcFeatIDlist
                 pCursor.UpdateRow(pRow)
 
                 If pTable.Fields.FindField("SOURCE_FEATUREID") <> 0 Then
-                    AddToSummaryTextFile(vbTab & "ReachCode: " & sSrcFeatIDs & "  has OVERLAPS.   Source_FeatureIDs: " & sNewSrcFeatIDlist, m_pSumTxt)
+                    AddToSummaryTextFile(vbTab & "ReachCode: " & sReach & "  has OVERLAPS.   Source_FeatureIDs: " & sNewSrcFeatIDlist, m_pSumTxt)
                 Else
-                    AddToSummaryTextFile(vbTab & "ReachCode: " & sSrcFeatIDs & "  has OVERLAPS.", m_pSumTxt)
+                    AddToSummaryTextFile(vbTab & "ReachCode: " & sReach & "  has OVERLAPS.", m_pSumTxt)
                 End If
                 pRow = pCursor.NextRow
             Loop
@@ -1548,7 +1548,7 @@ Public Class clsEventQCContinuous
             pCursor = Nothing
             pQFilter = Nothing
             pTable = Nothing
-            pEvtTab = Nothing
+            pErrTab = Nothing
             pRow = Nothing
             GC.Collect()
 
@@ -1619,7 +1619,7 @@ Public Class clsEventQCContinuous
     Private Function GetRtSubset(ByVal pRtFC As IFeatureClass) As IFeatureCursor
         Dim pFeatLayer As IFeatureLayer, pEnumLayers As IEnumLayer, pMap As IMap
         Dim pMxDoc As IMxDocument, pQFLt As IQueryFilter, sRteQryExp As String, pFeatSelection As IFeatureSelection
-        Dim pFeatSel As IFeatureCursor = Nothing, pUID As UID
+        Dim pFeatCursor As IFeatureCursor = Nothing, pUID As UID
 
         Try
             pQFLt = New QueryFilter
@@ -1649,8 +1649,8 @@ Public Class clsEventQCContinuous
 
                     'Now return the feature cursor for the selected set
                     Dim pSelSet As ISelectionSet = pFeatSelection.SelectionSet
-                    pSelSet.Search(Nothing, False, pFeatSel)
-                    Return pFeatSel
+                    pSelSet.Search(Nothing, False, pFeatCursor)
+                    Return pFeatCursor
                 End If
                 pFeatLayer = CType(pEnumLayers.Next, IFeatureLayer)
             Loop
