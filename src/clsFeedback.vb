@@ -70,7 +70,7 @@ Public Class clsFeedback
             With pScreenDisplay
                 If (hDC = Nothing) Then .StartDrawing(.hDC, esriScreenCache.esriNoScreenCache) Else .StartDrawing(hDC, esriScreenCache.esriNoScreenCache)
                 .SetSymbol(m_Sym)
-                .DrawPolygon(CType(m_Polygon, ESRI.ArcGIS.Geometry.IGeometry))
+                .DrawPolygon(m_Polygon)
                 .FinishDrawing()
             End With
             pScreenDisplay = Nothing
@@ -86,7 +86,7 @@ Public Class clsFeedback
         pSimpleFill.Style = ESRI.ArcGIS.Display.esriSimpleFillStyle.esriSFSNull
         pSimpleOutline = New SimpleLineSymbol
         pSimpleOutline.Style = ESRI.ArcGIS.Display.esriSimpleLineStyle.esriSLSSolid
-        pSimpleOutline.Color = MakeColor(CInt(System.Drawing.ColorTranslator.ToOle(Drawing.Color.Black)))
+        pSimpleOutline.Color = MakeColor(System.Drawing.ColorTranslator.ToOle(Drawing.Color.Black))
 
         pSym = pSimpleOutline
         ' NotXOrPen on both outline and fill is what lets a second draw erase the first.

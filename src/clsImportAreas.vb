@@ -127,7 +127,7 @@ Public NotInheritable Class clsImportAreas
             Dim outFCName As String
             Dim HasReachcodes As Boolean
             Dim TargetFC As IFeatureClass
-            Dim frmxx As frmTextReport
+            Dim frmReport As frmTextReport
             Dim Msg As String
             Dim ErrMsg As String
             Dim ImportCnt As Long
@@ -142,7 +142,7 @@ Public NotInheritable Class clsImportAreas
             Dim ToLinkField As String
             Dim pLinkField As IField
             Dim frmLinkFields As frmLinkFields
-            Dim FieldToObjID As Integer
+            Dim FieldIndex As Integer
             Dim fldName As String
             Dim UsingLinkField As Boolean
 
@@ -301,7 +301,7 @@ Public NotInheritable Class clsImportAreas
                         Call SetHourglass(True)
 
                         'Get gRCH and Waterbody feature
-                        strStreamID = CStr(pFeature.Value(pFeature.Fields.FindField("ReachCode")) & "")
+                        strStreamID = pFeature.Value(pFeature.Fields.FindField("ReachCode")) & ""
                         WaterbodyFeat = GetWBFeatByReach(strStreamID)
                         If WaterbodyFeat Is Nothing Then
 
@@ -325,8 +325,8 @@ Public NotInheritable Class clsImportAreas
                                 ' whose name also exists in the source. A value the target field
                                 ' cannot take raises an error, and the catch then ends the whole
                                 ' import.
-                                For FieldToObjID = 0 To pFields.FieldCount - 1
-                                    pField = pFields.Field(FieldToObjID)
+                                For FieldIndex = 0 To pFields.FieldCount - 1
+                                    pField = pFields.Field(FieldIndex)
                                     fldName = pField.Name
                                     If (pField.Type <> esriFieldType.esriFieldTypeGeometry) And _
                                        (pField.Type <> esriFieldType.esriFieldTypeGlobalID) And _
@@ -336,7 +336,7 @@ Public NotInheritable Class clsImportAreas
                                             pOutFeat.Value(pOutFeat.Fields.FindField(fldName)) = pFeature.Value(pFeature.Fields.FindField(fldName))
                                         End If
                                     End If
-                                Next FieldToObjID
+                                Next FieldIndex
 
 
                                 'Calc Fields
@@ -382,7 +382,7 @@ Public NotInheritable Class clsImportAreas
                                 ErrMsg = ErrMsg & "  From OID: " & CStr(pFeature.OID) & "  No underlying Waterbody found" & Chr(13)
                             Else
 
-                                strStreamID = CStr(WaterbodyFeat.Value(WaterbodyFeat.Fields.FindField("ReachCode")) & "")
+                                strStreamID = WaterbodyFeat.Value(WaterbodyFeat.Fields.FindField("ReachCode")) & ""
                                 ' A blank reach code fails the feature unless AllowNullBlankReach
                                 ' is set. In that case a single space is written in its place.
                                 If Trim(strStreamID) = "" Then
@@ -454,12 +454,12 @@ Public NotInheritable Class clsImportAreas
             Msg = Msg & "Successfully imported: " & ImportCnt & Chr(13) & Chr(13) & _
                         "Failed to import: " & FailCnt & Chr(13) & ErrMsg
 
-            frmxx = New frmTextReport
-            frmxx.Application = m_pApp
-            frmxx.txtTextReport.Text = Msg
-            frmxx.Text = "HEM: Import Areas"
-            frmxx.ShowDialog()
-            frmxx = Nothing
+            frmReport = New frmTextReport
+            frmReport.Application = m_pApp
+            frmReport.txtTextReport.Text = Msg
+            frmReport.Text = "HEM: Import Areas"
+            frmReport.ShowDialog()
+            frmReport = Nothing
 
             'System cleanup
             pOutFeat = Nothing

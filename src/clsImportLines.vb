@@ -123,7 +123,7 @@ Public NotInheritable Class clsImportLines
 			Dim pFt As IFeature
 			Dim pEventFC As IFeatureClass
 			Dim pSrcDs As IDataset
-			Dim pRtDs As IDataset
+			Dim pEventDs As IDataset
 			Dim pSrcLayer As IFeatureLayer
 			Dim pSrcFSel As IFeatureSelection
 			Dim mxdoc As IMxDocument
@@ -137,7 +137,7 @@ Public NotInheritable Class clsImportLines
 			Dim pFromMeas As Double
 			Dim pToMeas As Double
 			Dim msg As String
-			Dim rtMsg As String
+			Dim sReachCode As String
 			Dim pTextDialog As frmTextReport
 			Dim lineMsg As String
 			Dim lRecCount As Long
@@ -209,9 +209,9 @@ Public NotInheritable Class clsImportLines
 				Exit Sub
 			End If
 
-			' pRtDs holds the target event featureclass. Its BrowseName is passed to CreateEvent
+			' pEventDs holds the target event featureclass. Its BrowseName is passed to CreateEvent
 			' below.
-			pRtDs = pEventFC
+			pEventDs = pEventFC
 			m_pRtFC = GetFCFromTOC("ROUTE", "", Nothing)
 			If m_pRtFC Is Nothing Then
 				MsgBox("No route featureclass (Flowline) found in map document.", MsgBoxStyle.Information, "HEM Error")
@@ -306,7 +306,7 @@ Public NotInheritable Class clsImportLines
 						' Every path inside this block reaches StopOperation, so a line whose
 						' route geometry is Nothing still closes its operation.
 						m_pEditor.StartOperation()
-						rtMsg = pFt.Value(pFt.Fields.FindField("ReachCode")) & ""
+						sReachCode = pFt.Value(pFt.Fields.FindField("ReachCode")) & ""
 						pFromMeas = CDbl(pFt.Value(pFt.Fields.FindField("FMeasure")))
 						pToMeas = CDbl(pFt.Value(pFt.Fields.FindField("TMeasure")))
 
@@ -314,7 +314,7 @@ Public NotInheritable Class clsImportLines
 						pFromMeas = Round(pFromMeas, 5)
 						pToMeas = Round(pToMeas, 5)
 
-						pNewRoute = GetRouteGeom(m_pRtFC, rtMsg, "ReachCode", pFromMeas, pToMeas)
+						pNewRoute = GetRouteGeom(m_pRtFC, sReachCode, "ReachCode", pFromMeas, pToMeas)
 						MakeAware(pNewRoute, False, False)
 
 						If pNewRoute Is Nothing Then
@@ -325,14 +325,14 @@ Public NotInheritable Class clsImportLines
 							pNewFeat.Shape = pNewRoute
 
 							If bMulti = False Then
-								pNewFeat.Value(pNewFeat.Fields.FindField("ReachCode")) = rtMsg
+								pNewFeat.Value(pNewFeat.Fields.FindField("ReachCode")) = sReachCode
 								pNewFeat.Value(pNewFeat.Fields.FindField("FMeasure")) = pFromMeas
 								pNewFeat.Value(pNewFeat.Fields.FindField("TMeasure")) = pToMeas
 							Else
 								' The geometry comes from one reach, so the same reach code is
 								' written as both the from and the to reach code.
-								pNewFeat.Value(pNewFeat.Fields.FindField("FReachCode")) = rtMsg
-								pNewFeat.Value(pNewFeat.Fields.FindField("TReachCode")) = rtMsg
+								pNewFeat.Value(pNewFeat.Fields.FindField("FReachCode")) = sReachCode
+								pNewFeat.Value(pNewFeat.Fields.FindField("TReachCode")) = sReachCode
 								pNewFeat.Value(pNewFeat.Fields.FindField("FMeasure")) = pFromMeas
 								pNewFeat.Value(pNewFeat.Fields.FindField("TMeasure")) = pToMeas
 							End If
@@ -345,7 +345,7 @@ Public NotInheritable Class clsImportLines
 
 							' The result is kept and passed when filling the MTable row, so the
 							' row receives the same calculated attributes.
-							sCalcAttr = CalcAttributes(pNewFeat, rtMsg, "")
+							sCalcAttr = CalcAttributes(pNewFeat, sReachCode, "")
 
 							' Each attribute is copied only when the field exists in both the
 							' source and the target. A missing field is skipped without a message.
@@ -400,10 +400,10 @@ Public NotInheritable Class clsImportLines
 							' rounded measures as the feature.
 							If bMulti And pMTable Is Nothing = False Then
 								pEventRow = pMTable.CreateRow
-								If pEventRow.Fields.FindField("ReachCode") > -1 Then pEventRow.Value(pEventRow.Fields.FindField("ReachCode")) = rtMsg
+								If pEventRow.Fields.FindField("ReachCode") > -1 Then pEventRow.Value(pEventRow.Fields.FindField("ReachCode")) = sReachCode
 								If pEventRow.Fields.FindField("FMeasure") > -1 Then pEventRow.Value(pEventRow.Fields.FindField("FMeasure")) = pFromMeas
 								If pEventRow.Fields.FindField("TMeasure") > -1 Then pEventRow.Value(pEventRow.Fields.FindField("TMeasure")) = pToMeas
-								CalcAttributes(pEventRow, rtMsg, sCalcAttr)
+								CalcAttributes(pEventRow, sReachCode, sCalcAttr)
 								pEventRow.Store()
 							End If
 						End If
@@ -432,9 +432,9 @@ Public NotInheritable Class clsImportLines
 							pFromPt.Project(mxdoc.FocusMap.SpatialReference)
 							pToPt.SpatialReference = pFt.Shape.SpatialReference
 							pToPt.Project(mxdoc.FocusMap.SpatialReference)
-							pEvents.CreateEvent(pFromPt.X, pFromPt.Y, pRtDs.BrowseName, m_pApp, 1, -1)
+							pEvents.CreateEvent(pFromPt.X, pFromPt.Y, pEventDs.BrowseName, m_pApp, 1, -1)
 							Flash(pNewRoute.ToPoint, 3, 175)
-							pEvents.CreateEvent(pToPt.X, pToPt.Y, pRtDs.BrowseName, m_pApp, 2, -1)
+							pEvents.CreateEvent(pToPt.X, pToPt.Y, pEventDs.BrowseName, m_pApp, 2, -1)
 							System.Windows.Forms.Application.DoEvents()
 							If bMulti = False Then
 								' A trace can produce several features. They count as one imported
@@ -486,7 +486,7 @@ Public NotInheritable Class clsImportLines
 
 			pNewFeat = Nothing
 			pSrcDs = Nothing
-			pRtDs = Nothing
+			pEventDs = Nothing
 			pUID = Nothing
 			pFtCur = Nothing
 			pMTable = Nothing

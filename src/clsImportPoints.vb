@@ -71,7 +71,7 @@ Public Class clsImportPoints
                 ' EditState 0 means not editing, so the command is enabled only during an edit
                 ' session. If OnCreate got a hook that is not ArcMap, m_pEditor is Nothing,
                 ' and the exception here also disables the command.
-                If m_pEditor.EditState = 0 Then
+                If m_pEditor.EditState = esriEditState.esriStateNotEditing Then
                     Return False
                 End If
 
@@ -114,8 +114,7 @@ Public Class clsImportPoints
         Try
             ' The command needs a metadata ID table in the edit workspace. Without one it
             ' returns silently, with no message.
-            Dim bUseRTEcoder As Boolean = (GetMetadataIDTable(EditWorkspace) Is Nothing) = False
-            If bUseRTEcoder = False Then Exit Sub
+            If GetMetadataIDTable(EditWorkspace) Is Nothing Then Exit Sub
 
             Dim pUID As New UIDClass
             pUID.Value = "{F8842F20-BB23-11D0-802B-0000F8037368}" ' Editor UID

@@ -288,7 +288,6 @@ Public Class clsSyncPoint
         Dim pPrm As IPolyline
         Dim pNPP As IPoint
         Dim dHitDist As Double
-        Dim dMeas As Double
 
 
         'Runs The HitTest on the input feature to determine if a line element exists within the specified Tolerance. Return False until a hit is found
@@ -347,10 +346,8 @@ Public Class clsSyncPoint
 
             'If the SyncPoint is on the route then clost point will have data
             If Not m_pClosestPoint Is Nothing Then
-                dMeas = 0
                 'Else find the projected distance on the closest polyline
-                dMeas = GetDistMeters(Clone(m_pInPoint), Clone(m_pClosestPoint))
-                m_dClosestDist = dMeas
+                m_dClosestDist = GetDistMeters(Clone(m_pInPoint), Clone(m_pClosestPoint))
                 MakeAware(m_pClosestPoint, False, False)
                 ' The forced result takes no attributes from a feature: GNISID is cleared, while
                 ' ComID, PermID and ClosestRoute keep their earlier values.
@@ -470,10 +467,8 @@ Public Class clsSyncPoint
 
             'If the SyncPoint is on the route then clost point will have data
             If Not m_pClosestPoint Is Nothing Then
-                Dim dClosestValue As Double = 0
                 'Else find the projected distance on the closest polyline
-                dClosestValue = GetDistMeters(Clone(m_pInPoint), Clone(m_pClosestPoint))
-                m_dClosestDist = dClosestValue
+                m_dClosestDist = GetDistMeters(Clone(m_pInPoint), Clone(m_pClosestPoint))
                 MakeAware(m_pClosestPoint, False, False)
 
                 m_sRch = CStr(m_pClosestRoute.Value(m_pClosestRoute.Fields.FindField("ReachCode")))

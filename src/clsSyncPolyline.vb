@@ -278,7 +278,7 @@ Public Class clsSyncPolyline
         Dim lNextPerm As String
         Dim sNewReach As String
         Dim sNextReach As String
-        Dim sLocalReach As String
+        Dim sEndPermID As String
         Dim sGNIS As String
         Dim dOrigSyncLen As Double
         Dim dFinalSyncLen As Double
@@ -311,11 +311,11 @@ Public Class clsSyncPolyline
                 lFromID = FromSyncPoint.ClosestComID
                 lCurID = ToSyncPoint.ClosestComID
                 lLocalPerm = FromSyncPoint.ClosestPermID
-                sLocalReach = ToSyncPoint.ClosestPermID
+                sEndPermID = ToSyncPoint.ClosestPermID
             Else
                 lCurID = FromSyncPoint.ClosestComID
                 lFromID = ToSyncPoint.ClosestComID
-                sLocalReach = FromSyncPoint.ClosestPermID
+                sEndPermID = FromSyncPoint.ClosestPermID
                 lLocalPerm = ToSyncPoint.ClosestPermID
             End If
             ' The starting flowline's GNIS ID is used to prefer the same-named branch where the
@@ -389,16 +389,16 @@ Public Class clsSyncPolyline
                         lNextPerm = pRow.Value(pRow.Fields.FindField("To_Permanent_Identifier"))
                     Else
                         If (lRowCount > 1) Then
-                            lNextPerm = PickDownstreamID(pReachCur, sGNIS, sLocalReach)
+                            lNextPerm = PickDownstreamID(pReachCur, sGNIS, sEndPermID)
                             m_pUsedPermIDColl.Add(lNextPerm)
                         End If
                     End If
                 End If
                 ' Reaching the target's permanent ID closes the trace. The last piece is bounded
                 ' by the target point's new measure and the start measure of the target flowline.
-                If lNextPerm = sLocalReach Then
-                    sNextReach = GetReachForPermID(sLocalReach)
-                    pPLine = GetGeomForPermID(sLocalReach)
+                If lNextPerm = sEndPermID Then
+                    sNextReach = GetReachForPermID(sEndPermID)
+                    pPLine = GetGeomForPermID(sEndPermID)
 
                     ''/// get geometry from last point on new shape
                     Dim pPt As IPoint

@@ -158,7 +158,7 @@ Public Class clsToolHEMSketcher
     End Property
 
     Public Sub OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
-        Dim rmf As ESRI.ArcGIS.ArcMapUI.IMxDocument
+        Dim pMxDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument
         Dim pRouteFields As IField
 
         m_pRouteFC = GetFCFromTOC("ROUTE", "", Application)
@@ -172,10 +172,10 @@ Public Class clsToolHEMSketcher
         End If
 
         Try
-            rmf = Application.Document
+            pMxDoc = Application.Document
             pRouteFields = m_pRouteFC.Fields.Field(m_pRouteFC.FindField(m_pRouteFC.ShapeFieldName))
             ' A mismatch only warns; the tool still activates.
-            If pRouteFields.GeometryDef.SpatialReference.FactoryCode <> rmf.FocusMap.SpatialReference.FactoryCode Then
+            If pRouteFields.GeometryDef.SpatialReference.FactoryCode <> pMxDoc.FocusMap.SpatialReference.FactoryCode Then
                 MsgBox("The spatial reference for the map frame does not match the stream network dataset. " & vbCrLf & _
                 "You will be unable to correctly create events.", vbExclamation, "HEM Error")
             End If
@@ -422,7 +422,7 @@ Public Class clsToolHEMSketcher
 
     Public Sub OnMouseDown(ByVal button As Integer, ByVal shift As Integer, ByVal x As Integer, ByVal y As Integer) Implements ESRI.ArcGIS.SystemUI.ITool.OnMouseDown
 
-        Dim partEvents As PointEvents
+        Dim pPointEvents As PointEvents
         Dim mPoint As IPoint
         Dim sEditObject As String
         Dim pCmdItm As ICommandItem
@@ -444,7 +444,7 @@ Public Class clsToolHEMSketcher
 
         Dim pMap As IMap
         Dim inputDist As INumberDialog
-        Dim pDistPolygon As IGeometry
+        Dim pDisplayPt As IGeometry
         Dim pDistance As Double
 
         Dim pScrDisp As IScreenDisplay
@@ -461,7 +461,7 @@ Public Class clsToolHEMSketcher
 
                 'Obtain the event generation object with respect to the current cursor position
 
-                partEvents = New PointEvents
+                pPointEvents = New PointEvents
                 ' The click position comes from the wrapped sketch tool, not from the x, y screen
                 ' arguments.
                 mPoint = m_pTheSketchTool.Location
@@ -469,10 +469,10 @@ Public Class clsToolHEMSketcher
                 sEditObject = mUCEditTask.cboEditTask.SelectedItem
                 Select Case sEditObject
                     Case "Create Point Event"
-                        partEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 0, -1)
+                        pPointEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 0, -1)
 
                     Case "Update Point Event"
-                        partEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 0)
+                        pPointEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 0)
 
                         'Switch to the original task
                         If Not (mUCEditTask.cboEditTask.SelectedItem = "Create Area Event - Partial Waterbody") Then
@@ -484,16 +484,16 @@ Public Class clsToolHEMSketcher
                         'Handle the creation of point or line event source point for a line event
                         'A shift condition of 2 would be a change in propety even within the reach, but is not supported at this time
                         If (shift = 0) And (button = 1) Then 'Create a line event from scratch
-                            partEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 1, -1)
+                            pPointEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 1, -1)
                         ElseIf shift = 1 And (button = 1) Then 'Append a point to the event endpoint
-                            partEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 2, -1)
+                            pPointEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 2, -1)
                         End If
                         ' A separate If rather than ElseIf, but shift 3 cannot match the branches
                         ' above, so only one CreateEvent path runs per click.
                         If shift = 3 And button = 1 Then 'Add an event the length of the whole reach downstream
                             'Clear the selected event
                             ClearElements()
-                            partEvents.CreateWholeReachLineEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application)
+                            pPointEvents.CreateWholeReachLineEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application)
                         End If
 
                     Case "Update Line Event"
@@ -501,9 +501,9 @@ Public Class clsToolHEMSketcher
                         'along this same reach
                         If shift = 0 And button = 1 Then 'Attempt to extend the endpoint of the selected event if the query point is closer to the stream 
                             'endpoint than the current selected line
-                            partEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 1)
+                            pPointEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 1)
                         ElseIf shift = 1 And button = 1 Then 'Change the selection to the start point of a line event
-                            partEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 2)
+                            pPointEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 2)
 
                             'Return to original selection tool
                             If m_CandidateEvtSelect.SuccessfulEdit Then
@@ -513,7 +513,7 @@ Public Class clsToolHEMSketcher
                         ElseIf shift = 3 And button = 1 Then 'Add an event the length of the whole reach downstream from a selected route event
                             'Clear the selected event
                             ClearElements()
-                            Call partEvents.CreateWholeReachLineEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application)
+                            Call pPointEvents.CreateWholeReachLineEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application)
                             'Return to original selection tool
                             If m_CandidateEvtSelect.SuccessfulEdit Then
                                 pCmdItm = Application.Document.CommandBars.Find("HEM_Event_Select", False, False)
@@ -577,8 +577,8 @@ Public Class clsToolHEMSketcher
                                 'Added 9/18/2012 to handle clone set to true by default as of 10.1
                                 'Note that Shape is already projected
 
-                                pDistPolygon = Clone(pNearPt)
-                                pDistPolygon.Project(pMap.SpatialReference)
+                                pDisplayPt = Clone(pNearPt)
+                                pDisplayPt.Project(pMap.SpatialReference)
 
                                 ' The marker is drawn with an XOR pen, so each draw toggles it:
                                 ' shown, erased, shown again. That makes three 100 ms waits (about
@@ -590,7 +590,7 @@ Public Class clsToolHEMSketcher
                                     pScrDisp.StartDrawing(pScrDisp.hDC, esriScreenCache.esriNoScreenCache)
                                     pScrDisp.SetSymbol(pNearPtSym)
 
-                                    pScrDisp.DrawPoint(pDistPolygon)
+                                    pScrDisp.DrawPoint(pDisplayPt)
                                     pScrDisp.FinishDrawing()
                                     pScrDisp = Nothing
                                 Next i
@@ -613,11 +613,11 @@ Public Class clsToolHEMSketcher
                             ' existing start is kept and the click becomes the end.
                             Select Case sUpdPoint
                                 Case "start"
-                                    partEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 1)
-                                    partEvents.ModifyEvent(pRouteEndPoint.X, pRouteEndPoint.Y, Application, 2)
+                                    pPointEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 1)
+                                    pPointEvents.ModifyEvent(pRouteEndPoint.X, pRouteEndPoint.Y, Application, 2)
                                 Case "end"
-                                    partEvents.ModifyEvent(pRouteStartPoint.X, pRouteStartPoint.Y, Application, 1)
-                                    partEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 2)
+                                    pPointEvents.ModifyEvent(pRouteStartPoint.X, pRouteStartPoint.Y, Application, 1)
+                                    pPointEvents.ModifyEvent(mPoint.X, mPoint.Y, Application, 2)
 
                                 Case Else
                             End Select
@@ -626,7 +626,7 @@ Public Class clsToolHEMSketcher
                             pNearPtSym = Nothing
                             pMap = Nothing
                             pNearPt = Nothing
-                            pDistPolygon = Nothing
+                            pDisplayPt = Nothing
                             pActiveView = Nothing
                             pRouteEndPoint = Nothing
                             pRouteStartPoint = Nothing
@@ -648,10 +648,10 @@ Public Class clsToolHEMSketcher
                         m_pSketchTool.OnMouseDown(button, shift, x, y)
 
                     Case "Create Multiple Events Upstream"
-                        partEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 3, -1)
+                        pPointEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 3, -1)
 
                     Case "Create Multiple Events Downstream"
-                        partEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 4, -1)
+                        pPointEvents.CreateEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 4, -1)
 
                     Case "Copy Event"
                     Case "Delete Event"
@@ -662,9 +662,9 @@ Public Class clsToolHEMSketcher
                             'Not a query - but the first measure from the mpoint
                             MeasureStartX = mPoint.X
                             MeasureStartY = mPoint.Y
-                            partEvents.MeasureEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 1)
+                            pPointEvents.MeasureEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 1)
                         ElseIf shift = 1 And (button = 1) Then 'Perform the measurement of linear distance 
-                            partEvents.MeasureEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 2)
+                            pPointEvents.MeasureEvent(mPoint.X, mPoint.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 2)
                             iMsgBoxAnswer = MsgBox("Convert results to a line event?", vbYesNo, "HEM: Create Event?")
                             If iMsgBoxAnswer = vbYes Then
                                 ' Local copies of the stored start are used for the two
@@ -675,8 +675,8 @@ Public Class clsToolHEMSketcher
                                 Dim dY1 As Double = MeasureStartY
                                 Dim dX3 As Double = mPoint.X
                                 Dim dY3 As Double = mPoint.Y
-                                partEvents.CreateEvent(dX1, dY1, mUCEditTarget.cboEditTarget.SelectedItem, Application, 1, -1)
-                                partEvents.CreateEvent(dX3, dY3, mUCEditTarget.cboEditTarget.SelectedItem, Application, 2, -1)
+                                pPointEvents.CreateEvent(dX1, dY1, mUCEditTarget.cboEditTarget.SelectedItem, Application, 1, -1)
+                                pPointEvents.CreateEvent(dX3, dY3, mUCEditTarget.cboEditTarget.SelectedItem, Application, 2, -1)
                             End If
                         End If
 
@@ -687,14 +687,14 @@ Public Class clsToolHEMSketcher
 
                             ' pDistance is still 0 here; the plain click only sets the starting
                             ' point.
-                            partEvents.GoXDistance(mPoint.X, mPoint.Y, Application, 1, pDistance)
+                            pPointEvents.GoXDistance(mPoint.X, mPoint.Y, Application, 1, pDistance)
                         ElseIf shift = 1 And (button = 1) Then 'Perform the measurement of linear distance 
                             If inputDist.DoModal("Enter Distance from Point", 0, 12, 0) Then
                                 pDistance = inputDist.Value
                                 ' Only the size of the entered distance is used, so -250 becomes
                                 ' 250. If the dialog is cancelled, nothing moves.
                                 pDistance = System.Math.Abs(pDistance)
-                                partEvents.GoXDistance(mPoint.X, mPoint.Y, Application, 2, pDistance)
+                                pPointEvents.GoXDistance(mPoint.X, mPoint.Y, Application, 2, pDistance)
                             End If
 
                         End If
@@ -709,7 +709,7 @@ Public Class clsToolHEMSketcher
                         ElseIf CurrTargetShapeType = esriGeometryType.esriGeometryPolygon Then
                             m_pSketchTool.OnMouseDown(button, shift, x, y)
                         ElseIf CurrTargetShapeType = esriGeometryType.esriGeometryPolyline Then
-                            partEvents.SplitEvent(mPoint.X, mPoint.Y, Application, 0)
+                            pPointEvents.SplitEvent(mPoint.X, mPoint.Y, Application, 0)
                         End If
                         Exit Sub
 

@@ -183,13 +183,13 @@ Public NotInheritable Class clsToolHEMSketcher10
             Dim pFeat As IFeature
             Dim pGeom As IPolygon
             Dim pFC As IFeatureClass
-            Dim keyinput As String
+            Dim sTask As String
             Dim pCmdItem As ESRI.ArcGIS.Framework.ICommandItem
 
-            keyinput = mUCEditTask.cboEditTask.SelectedItem
+            sTask = mUCEditTask.cboEditTask.SelectedItem
             ' These matches are exact and case-sensitive, unlike the upper-cased test in Enabled.
             ' The combo item text must match these strings exactly.
-            Select Case keyinput
+            Select Case sTask
                 Case "Create Area Event - Partial Waterbody"
 
                     pFC = GetFCFromTOC("EVENT", mUCEditTarget.cboEditTarget.SelectedItem, Nothing)
@@ -338,7 +338,7 @@ Public NotInheritable Class clsToolHEMSketcher10
         Try
             Dim pEv As PointEvents
             Dim pPt As IPoint
-            Dim keyinput As String
+            Dim sTask As String
             Dim pCmdItem As ESRI.ArcGIS.Framework.ICommandItem
 
             ' Only the left button acts. The Shift mask is 0 for none, 1 for Shift, 2 for Ctrl and
@@ -347,8 +347,8 @@ Public NotInheritable Class clsToolHEMSketcher10
                 pEv = New PointEvents
 
                 pPt = m_csc.Location
-                keyinput = mUCEditTask.cboEditTask.SelectedItem
-                Select Case keyinput
+                sTask = mUCEditTask.cboEditTask.SelectedItem
+                Select Case sTask
                     Case "Create Point Event"
                         pEv.CreateEvent(pPt.X, pPt.Y, mUCEditTarget.cboEditTarget.SelectedItem, Application, 0, -1)
 
@@ -555,7 +555,7 @@ Public NotInheritable Class clsToolHEMSketcher10
                             Dim iRetLineEvt As Integer
                             iRetLineEvt = MsgBox("Convert results to a line event?", MsgBoxStyle.YesNo, "HEM: Create Event?")
                             ' MsgBox returns 6 for Yes.
-                            If iRetLineEvt = 6 Then ' 6 is Yes
+                            If iRetLineEvt = MsgBoxResult.Yes Then
                                 dStartX = MeasureStartX
                                 dStartY = MeasureStartY
                                 MeasureEndX = pPt.X
