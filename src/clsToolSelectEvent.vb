@@ -95,10 +95,10 @@ Public Class clsToolSelectEvent
             ' Any exception falls through without Return, so the getter yields False and the tool
             ' is disabled.
             Try
-                Dim m_UID As New ESRI.ArcGIS.esriSystem.UID
-                m_UID.Value = "{F8842F20-BB23-11D0-802B-0000F8037368}"
+                Dim pUID As New ESRI.ArcGIS.esriSystem.UID
+                pUID.Value = "{F8842F20-BB23-11D0-802B-0000F8037368}"
                 ' The returned extension is used as the editor to read the edit state.
-                m_pEditor = Application.FindExtensionByCLSID(m_UID)
+                m_pEditor = Application.FindExtensionByCLSID(pUID)
 
                 'the tool is only available while editing
                 If m_pEditor.EditState = esriEditState.esriStateNotEditing Then
@@ -130,8 +130,7 @@ Public Class clsToolSelectEvent
                 Cursor = m_Cursor.Handle.ToInt64
             Catch ex As ArgumentException
 
-                Dim mCursor As Cursor = Cursors.Arrow
-                Cursor = mCursor.Handle.ToInt64
+                Cursor = Cursors.Arrow.Handle.ToInt64
             End Try
         End Get
     End Property
@@ -184,12 +183,12 @@ Public Class clsToolSelectEvent
 
             Dim bWBLayerSelectable As Boolean = False
             ' Task names are compared case-sensitively below, unlike in Enabled, which uses UCase.
-            Dim currTOCName As String = mUCEditTask.cboEditTask.SelectedItem
+            Dim sTask As String = mUCEditTask.cboEditTask.SelectedItem
             Dim pWBLayer As IFeatureLayer
             ' For Split Event on a polygon target, the waterbody layer is made unselectable so the
             ' box picks only event features. It is restored after selection, and only if it was
             ' selectable before.
-            If currTOCName = "Split Event" And CurrTargetShapeType = esriGeometryType.esriGeometryPolygon Then
+            If sTask = "Split Event" And CurrTargetShapeType = esriGeometryType.esriGeometryPolygon Then
                 pWBLayer = GetLayerFromTOC("NHDWATERBODY", "", Nothing)
                 If Not pWBLayer Is Nothing Then bWBLayerSelectable = pWBLayer.Selectable
                 If bWBLayerSelectable Then pWBLayer.Selectable = False

@@ -420,12 +420,12 @@ Public Class frmCandidates
                         MsgBox("Must select two events to Merge.", MsgBoxStyle.Information, "HEM: Merge Events")
                         Exit Sub
                     End If
-                    Dim EventFlashMulti As PointEvents
+                    Dim pMergeEvents As PointEvents
                     Me.Hide()
                     System.Windows.Forms.Application.DoEvents()
 
-                    EventFlashMulti = New PointEvents
-                    EventFlashMulti.MergeEvents(CurrentTarget, m_MultiSelColl, GetHEMApp)
+                    pMergeEvents = New PointEvents
+                    pMergeEvents.MergeEvents(CurrentTarget, m_MultiSelColl, GetHEMApp)
                     Exit Sub
 
                 ElseIf cmdOK.Text = "Split" Then
@@ -583,14 +583,14 @@ Public Class frmCandidates
             Dim pFeat As IFeature, pTopoOp As ITopologicalOperator, pUnionedGeom As IGeometry
             Dim pCand As clsCandidate 'pFeature candidate object
             Dim k As Integer
-            Dim pMxApp As IMxDocument
+            Dim pMxDoc As IMxDocument
 
             If lstCandidates.SelectedItems.Count = 0 Then
                 MsgBox("Must have a feature selected in the Candidate window.", MsgBoxStyle.Information, "HEM Tools")
                 Exit Sub
             End If
 
-            pMxApp = GetHEMApp.Document
+            pMxDoc = GetHEMApp.Document
 
             If CandidateType = "ROUTE" Or CandidateType = "EVENT_AREA_PARTIAL" Then
                 pCand = m_Candidate
@@ -653,7 +653,7 @@ Public Class frmCandidates
             pEnv = Nothing
             pTopoOp = Nothing
             pFeat = Nothing
-            pMxApp = Nothing
+            pMxDoc = Nothing
             pGeom = Nothing
             pCand = Nothing
 

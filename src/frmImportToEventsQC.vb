@@ -71,7 +71,7 @@ Public Class frmImportToEventsQC
             Dim pMap As ESRI.ArcGIS.Carto.IMap
             pMxDoc = m_pApp.Document
             pMap = pMxDoc.FocusMap
-            Dim pDS As IDataset = DirectCast(m_pEvtFC, IDataset)
+            Dim pDS As IDataset = m_pEvtFC
             Dim pFLayer As IFeatureLayer = New FeatureLayer
 
             pFLayer.FeatureClass = m_pEvtFC
@@ -159,7 +159,7 @@ Public Class frmImportToEventsQC
             If TypeOf pGxObj Is IGxDataset Then
                 pGxDs = pGxObj
                 m_pEvtFC = pGxDs.Dataset
-                pDS = DirectCast(m_pEvtFC, IDataset)
+                pDS = m_pEvtFC
                 m_pQCWS = pDS.Workspace
             Else
                 txtQCWS.Text = ""
@@ -171,8 +171,7 @@ Public Class frmImportToEventsQC
             ' multi-route checks in cmdApply_Click.
             m_bMulti = False
             If m_pEvtFC.ShapeType = esriGeometryType.esriGeometryPolyline Then
-                Dim bMulti As Boolean = IsMultiEvent(m_pEvtFC)
-                If bMulti Then m_bMulti = True
+                If IsMultiEvent(m_pEvtFC) Then m_bMulti = True
             End If
             txtQCWS.Text = pDS.BrowseName()
             lblQCWksp.Text = "Workspace: " & m_pQCWS.PathName
@@ -583,10 +582,10 @@ Public Class frmImportToEventsQC
                 Exit Sub
             End If
             Dim pFCOut As IFeatureClass
-            Dim sUniqueID As String = ""
+            Dim sTarget As String = ""
             Dim bMultiEvent As Boolean = False
-            sUniqueID = mUCEditTarget.cboEditTarget.SelectedItem
-            pFCOut = GetFCFromTOC("EVENT", sUniqueID, Nothing)
+            sTarget = mUCEditTarget.cboEditTarget.SelectedItem
+            pFCOut = GetFCFromTOC("EVENT", sTarget, Nothing)
             If pFCOut Is Nothing Then
                 MsgBox("No target event featureclass found in map document.", _
                     MsgBoxStyle.Information, "HEM Error")
@@ -639,7 +638,7 @@ Public Class frmImportToEventsQC
                 & vbNewLine & "QC Workspace: " & m_pQCWS.PathName _
                 & vbNewLine & "QC Class:  " & pDS.BrowseName _
                 & vbNewLine & "Target Workspace: " & EditWorkspace.PathName _
-                & vbNewLine & "Target Class:  " & sUniqueID _
+                & vbNewLine & "Target Class:  " & sTarget _
                 & vbNewLine & vbNewLine)
             UpdateReport("Thresholds:" _
                 & vbNewLine & "   Max Distance: " & txtDistance.Text _
@@ -798,7 +797,7 @@ Public Class frmImportToEventsQC
                 sPermID = GetNewGuid()
             End If
             ' Multi-route events carry a from and a to reach code; single-route events carry one
-            ' ReachCode. The same split applies when writing at 1523.
+            ' ReachCode. The same split applies when writing below.
             If m_bMulti Then
                 sFromRC = CStr(pQCFeat.Value(pQCFeat.Fields.FindField("FReachCode")))
                 sToRC = CStr(pQCFeat.Value(pQCFeat.Fields.FindField("TReachCode")))
@@ -1260,7 +1259,7 @@ Public Class frmImportToEventsQC
             pCAC = CDbl(txtCAC.Text)
             pLength = CDbl(txtLength.Text)
             pArea = CDbl(txtARea.Text)
-            ' Each branch opens a parenthesis that is closed at 1919. With distance 5 and length
+            ' Each branch opens a parenthesis that is closed below. With distance 5 and length
             ' 10 a polyline class gets "(HEMMaxDist <= 5 AND HEMLengthPercChange <= 10) AND
             ' HEMImpSucc = 1".
             If m_pEvtFC.ShapeType = esriGeometryType.esriGeometryPoint Then
@@ -1360,7 +1359,7 @@ Public Class frmImportToEventsQC
             If Not pFeat.Fields.FindField("HEMLengthPercChange") = -1 Then
                 If Not IsDBNull(pFeat.Value(pFeat.Fields.FindField("HEMLengthPercChange"))) Then
                     pAreaPerChg = CDbl(pFeat.Value(pFeat.Fields.FindField("HEMLengthPercChange")))
-                    ' Values are rounded to 2 places here and MaxDist to 4 at 2029; for example,
+                    ' Values are rounded to 2 places here and MaxDist to 4 below; for example,
                     ' 12.34567 becomes 12.35. A value of -1 marks a missing or null field.
                     pAreaPerChg = Round(pAreaPerChg, 2)
                 Else

@@ -19,7 +19,7 @@ Imports System
 Public Class frmLinkField
 
     Private m_sLinkFld As String
-    Private m_pX As ESRI.ArcGIS.Geodatabase.esriFieldType
+    Private m_pLinkFieldType As ESRI.ArcGIS.Geodatabase.esriFieldType
     Private m_pFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
 
     Public Sub New()
@@ -41,10 +41,10 @@ Public Class frmLinkField
 
     Public Property LinkFieldType() As ESRI.ArcGIS.Geodatabase.esriFieldType
         Get
-            LinkFieldType = m_pX
+            LinkFieldType = m_pLinkFieldType
         End Get
         Set(ByVal Value As ESRI.ArcGIS.Geodatabase.esriFieldType)
-            m_pX = Value
+            m_pLinkFieldType = Value
         End Set
     End Property
 

@@ -865,14 +865,14 @@ Public Class frmMetaCreateSess
     End Sub
     'check whether source citation already created in table
     Private Function SourceCiteExists(ByVal sDuuID As String, ByVal lOID As String) As Boolean
-        Dim m_pQueryFilter As IQueryFilter
+        Dim pQueryFilter As IQueryFilter
         Dim iCnt As Integer
         Try
-            m_pQueryFilter = New QueryFilter
+            pQueryFilter = New QueryFilter
             ' Both values are concatenated unquoted, so the query expects numeric DUUID and OID
             ' fields.
-            m_pQueryFilter.WhereClause = "DUUID = " & sDuuID & " AND " & SourceCitationTable.OIDFieldName & " = " & lOID
-            iCnt = SourceCitationTable.RowCount(m_pQueryFilter)
+            pQueryFilter.WhereClause = "DUUID = " & sDuuID & " AND " & SourceCitationTable.OIDFieldName & " = " & lOID
+            iCnt = SourceCitationTable.RowCount(pQueryFilter)
             If iCnt > 0 Then
                 SourceCiteExists = True
             Else

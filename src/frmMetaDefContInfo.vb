@@ -138,15 +138,13 @@ Public Class frmMetaDefContInfo
 
             For Each ctlField In Me.fraContInfo.Controls
                 If TypeOf ctlField Is System.Windows.Forms.TextBox Then
-                    Dim txtNameAddress As System.Windows.Forms.TextBox = ctlField
-                    txtNameAddress.Text = ""
+                    ctlField.Text = ""
                 End If
             Next ctlField
 
             For Each ctlField In Me.fraDefMetadata.Controls
                 If TypeOf ctlField Is System.Windows.Forms.TextBox Then
-                    Dim txtNameAddress As System.Windows.Forms.TextBox = ctlField
-                    txtNameAddress.Text = ""
+                    ctlField.Text = ""
                 End If
             Next ctlField
 

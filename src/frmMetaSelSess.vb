@@ -123,7 +123,7 @@ Public Class frmMetaSelSess
     Private Function GetEditor() As IEditor
         Dim pUID As New UID
         pUID.Value = "esriEditor.Editor"
-        Return CType(m_pApp.FindExtensionByCLSID(pUID), IEditor)
+        Return m_pApp.FindExtensionByCLSID(pUID)
     End Function
 
     ''' <summary>

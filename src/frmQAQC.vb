@@ -165,7 +165,7 @@ Public Class frmQAQC
     Private Sub cmdSendBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSendBack.Click
         Dim pFeat As IFeature
         Dim Candidate As clsCandidate
-        Dim NewCommandBar As ICommandItem
+        Dim pSketchTool As ICommandItem
         Try
             pFeat = GetSelectedFeature()
             If pFeat Is Nothing Then Exit Sub
@@ -195,8 +195,8 @@ Public Class frmQAQC
 
             SelEventComplete = True
 
-            NewCommandBar = m_pApp.Document.CommandBars.Find("HEM_Event_Sketch_Tool_10", False, False)
-            m_pApp.CurrentTool = NewCommandBar
+            pSketchTool = m_pApp.Document.CommandBars.Find("HEM_Event_Sketch_Tool_10", False, False)
+            m_pApp.CurrentTool = pSketchTool
 
             ClearSyncElement()
 

@@ -734,9 +734,7 @@ Public Class frmRepairCont
             pQF = New QueryFilter
             pQF.WhereClause = "ReachCode = '" & Replace(m_sRch, "'", "''") & "'"
             pFeatCur = m_pRtFC.Search(pQF, False)
-            Dim pGeom As IPolyline
-            pGeom = GetGeomFromCur(pFeatCur)
-            GetRoutePolyline = pGeom
+            GetRoutePolyline = GetGeomFromCur(pFeatCur)
 
         Catch ex As COMException
             showErrorMessage(True, ex, "COM Error.")
