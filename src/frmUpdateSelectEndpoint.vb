@@ -7,16 +7,16 @@ Public Class frmUpdateSelectEndpoint
     Dim m_PointEnd As IPoint
     Dim m_PointStart As IPoint
 
-    Private m_bBol As Boolean
+    Private m_bDefaultStart As Boolean
     ''' <summary>
     ''' True preselects Start Point on load; False preselects End Point.
     ''' </summary>
     Public Property DefaultStartEndPoint() As Boolean
         Get
-            Return m_bBol
+            Return m_bDefaultStart
         End Get
         Set(ByVal Value As Boolean)
-            m_bBol = Value
+            m_bDefaultStart = Value
         End Set
     End Property
 

@@ -53,12 +53,12 @@ Public Class frmUpdateToGUID
             'define the sql and workspace environments
             pSQLsyntax = pDS.Workspace
             Dim strName As String = pDS.Name
-            Dim strUserName As String = ""
+            Dim strTableName As String = ""
             Dim strDBName As String = ""
             Dim strOwner As String = ""
             ' The owner parsed from the tracking table's qualified name is used to find every
             ' event table, so all of them are looked up under that one owner.
-            pSQLsyntax.ParseTableName(strName, strDBName, strOwner, strUserName)
+            pSQLsyntax.ParseTableName(strName, strDBName, strOwner, strTableName)
 
             'upgrade all of the metadata tables
             If UpgradeMetaTables(m_pTrackTab) = False Then
@@ -303,10 +303,10 @@ ShowReport:
             pWorkspace = pDS.Workspace
             pSQLsyntax = pWorkspace
             Dim strName As String = pDS.Name
-            Dim strUserName As String = ""
+            Dim strTableName As String = ""
             Dim strDBName As String = ""
             Dim strOwner As String = ""
-            pSQLsyntax.ParseTableName(strName, strDBName, strOwner, strUserName)
+            pSQLsyntax.ParseTableName(strName, strDBName, strOwner, strTableName)
             ' Looked up after cmdOK has run UpgradeMetaTables, so this is the rebuilt
             ' HEMFeatureToMetadata table.
             pNewTab = mdlShared.GetTableByName2("HEMFeatureToMetadata", pWorkspace, strOwner, False)
@@ -633,7 +633,7 @@ ShowReport:
         Dim pCursor As ICursor
         Dim pRow As IRow
         Dim pQF As IQueryFilter
-        Dim sGUID As String
+        Dim sOrigID As String
 
         Try
             pCursor = pTab.Update(Nothing, False)
@@ -641,8 +641,8 @@ ShowReport:
             While Not pRow Is Nothing
                 ' A null ID can't be assigned to the String and throws, so the function returns
                 ' False and UpdateID stops before any ID field is deleted.
-                sGUID = pRow.Value(pRow.Fields.FindField("ID"))
-                pRow.Value(pRow.Fields.FindField("HEMTempID")) = sGUID
+                sOrigID = pRow.Value(pRow.Fields.FindField("ID"))
+                pRow.Value(pRow.Fields.FindField("HEMTempID")) = sOrigID
                 pCursor.UpdateRow(pRow)
                 pRow = pCursor.NextRow
             End While
@@ -933,10 +933,10 @@ ShowReport:
             pWorkspace = pDS.Workspace
             pSQLsyntax = pWorkspace
             Dim strName As String = pDS.Name
-            Dim strUserName As String = ""
+            Dim strTableName As String = ""
             Dim strDBName As String = ""
             Dim strOwner As String = ""
-            pSQLsyntax.ParseTableName(strName, strDBName, strOwner, strUserName)
+            pSQLsyntax.ParseTableName(strName, strDBName, strOwner, strTableName)
 
             'if the track table does not already have the field, add a field for the the track table
             'to record the date the HEM Metadata Tables were upgraded. 

@@ -128,7 +128,7 @@ Partial Module mdlShared
             pWS2 = pDS.Workspace
             ' The companion table name is the event class name plus "_M", e.g. Events gives
             ' Events_M.
-            strDBFeatClass = CStr(pDS.Name) & "_M"
+            strDBFeatClass = pDS.Name & "_M"
 
             'Use the sql synatx object to parse the table name
             strDB = ""
@@ -173,11 +173,11 @@ Partial Module mdlShared
         Dim pGeoDS As ESRI.ArcGIS.Geodatabase.IGeoDataset
         Dim pQF As ESRI.ArcGIS.Geodatabase.IQueryFilter
         Dim pTmpLine As ESRI.ArcGIS.Geometry.IPolyline
-        Dim pTime As ESRI.ArcGIS.Geometry.ITopologicalOperator2
+        Dim pTopoOp As ESRI.ArcGIS.Geometry.ITopologicalOperator2
 
         Try
             pGeoDS = pFC
-            pTime = New ESRI.ArcGIS.Geometry.Polyline
+            pTopoOp = New ESRI.ArcGIS.Geometry.Polyline
             ' The bag takes the class's spatial reference so the union runs in the same reference
             ' as the stored segments.
             pGeomBag.SpatialReference = pGeoDS.SpatialReference
@@ -201,12 +201,12 @@ Partial Module mdlShared
 
             ' The union merges every segment in the bag into this polyline, so touching segments
             ' of one reach become one line.
-            pTime.ConstructUnion(pGeomBag)
+            pTopoOp.ConstructUnion(pGeomBag)
             ' Clearing IsKnownSimple makes Simplify actually run on the union result rather than
             ' trusting it as already simple.
-            pTime.IsKnownSimple_2 = False
-            pTime.Simplify()
-            pTmpLine = pTime
+            pTopoOp.IsKnownSimple_2 = False
+            pTopoOp.Simplify()
+            pTmpLine = pTopoOp
 
             GetHEMRouteGeometry = pTmpLine
 

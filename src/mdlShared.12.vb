@@ -42,8 +42,8 @@ Partial Module mdlShared
         Dim reach As String
         Dim pFeatClass As IFeatureClass
         Dim pFClass As IFeatureClass
-        Dim pCurFeatClass As IClone
-        Dim pOrigFeatClass As IClone
+        Dim pCurField As IClone
+        Dim pOrigField As IClone
         Dim i As Integer
         Dim temp As String
         Dim ComValue, AreaValue As Long
@@ -115,12 +115,12 @@ Partial Module mdlShared
                                 temp <> "TREACHCODE" And temp <> "FREACHCODE" And _
                             temp <> "FMEASURE" And temp <> "TMEASURE" And temp <> "REACHSMDATE" And _
                             temp <> UCase(pFClass.LengthField.Name) Then
-                            pOrigFeatClass = CType(pOrigFeat.Fields.Field(i), IClone)
-                            pCurFeatClass = CType(pNewFeat.Fields.Field(pNewFeat.Fields.FindField(temp)), IClone)
+                            pOrigField = CType(pOrigFeat.Fields.Field(i), IClone)
+                            pCurField = CType(pNewFeat.Fields.Field(pNewFeat.Fields.FindField(temp)), IClone)
                             ' A value is copied only when the two field definitions compare equal.
                             ' A field with the same name but a different type, length or other
                             ' property is left at the new feature's value.
-                            If pOrigFeatClass.IsEqual(pCurFeatClass) Then 'Still want to query for if they are equal, because field var type may be non adjustable or something
+                            If pOrigField.IsEqual(pCurField) Then 'Still want to query for if they are equal, because field var type may be non adjustable or something
                                 If temp = "PERMANENT_IDENTIFIER" Then 'Must handle the GUID case exactly
                                     ' MERGE keeps the original's identifier. SPLIT writes back the
                                     ' value read from the new feature. Every other type issues a
@@ -176,9 +176,9 @@ Partial Module mdlShared
                             pOrigFeat.Fields.Field(i).Type <> esriFieldType.esriFieldTypeOID Then
                         If pNewFeat.Fields.FindField(temp) > -1 Then
 
-                            pOrigFeatClass = CType(pOrigFeat.Fields.Field(i), IClone)
-                            pCurFeatClass = CType(pNewFeat.Fields.Field(pNewFeat.Fields.FindField(temp)), IClone)
-                            If pOrigFeatClass.IsEqual(pCurFeatClass) Then 'Still want to query for if they are equal, because field var type may be non adjustable or something
+                            pOrigField = CType(pOrigFeat.Fields.Field(i), IClone)
+                            pCurField = CType(pNewFeat.Fields.Field(pNewFeat.Fields.FindField(temp)), IClone)
+                            If pOrigField.IsEqual(pCurField) Then 'Still want to query for if they are equal, because field var type may be non adjustable or something
                                 If temp = "PERMANENT_IDENTIFIER" Then 'Must handle the GUID case exactly
                                     ' UPDATE and MERGE keep the original identifier. A blank or
                                     ' whitespace-only one is replaced by a new GUID so the field
@@ -493,22 +493,22 @@ Partial Module mdlShared
             Dim pSQLSynt As ISQLSyntax
             Dim pTab As ITable
             Dim pTableName As String
+            Dim DBName As String
             Dim OwnerName As String
-            Dim ObjectName As String
             Dim TableName As String
 
             pDS = CType(pFC, IDataset)
             pSQLSynt = CType(pDS.Workspace, ISQLSyntax)
 
             pTableName = pDS.Name
+            DBName = ""
             OwnerName = ""
-            ObjectName = ""
             TableName = ""
 
-            ' Splits a possibly owner-qualified name so the bare object name can be passed to the
+            ' Splits a possibly owner-qualified name so the owner name can be passed to the
             ' lookup.
-            pSQLSynt.ParseTableName(pTableName, OwnerName, ObjectName, TableName)
-            pTab = GetTableByName2(pDS.BrowseName & "_M", pDS.Workspace, ObjectName, blnUseCache)
+            pSQLSynt.ParseTableName(pTableName, DBName, OwnerName, TableName)
+            pTab = GetTableByName2(pDS.BrowseName & "_M", pDS.Workspace, OwnerName, blnUseCache)
 
             GetMTabForEvtFC = pTab
         Catch eCOM As System.Runtime.InteropServices.COMException

@@ -523,12 +523,10 @@ Partial Module mdlShared
                 classExtensionUID.Value = "esriGeoDatabase.Object"
 
                 'Create the Table and save a local reference.
-                Dim createTable As ITable
                 ' The field lengths are fixed at creation time: EVENT_NAME 50, EVENT_TYPE 15, the
                 ' two Y/N flags 1, and COMMENTS 200. Values longer than these are rejected on
                 ' insert.
-                createTable = pFWS.CreateTable("HEM_EVENT_TABLES", newFields, classExtensionUID, Nothing, ConfigKeyword)
-                pTable = createTable
+                pTable = pFWS.CreateTable("HEM_EVENT_TABLES", newFields, classExtensionUID, Nothing, ConfigKeyword)
             End If
 
             If Not pTable Is Nothing Then

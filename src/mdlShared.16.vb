@@ -45,7 +45,7 @@ Public Function CreateMetadataTableSet_OLD(ByVal pFWS As IFeatureWorkspace, ByVa
         Dim pDS As IDataset
         Dim strbase As String
         Dim strTable As String
-        Dim strDummy As String
+        Dim strOwner As String
         Dim strTableName As String
         Dim pTabFeatMeta As ITable
         Dim pTabMeta As ITable
@@ -63,14 +63,14 @@ Public Function CreateMetadataTableSet_OLD(ByVal pFWS As IFeatureWorkspace, ByVa
         pDS = pTab
         Dim pSS As ISQLSyntax = pDS.Workspace
         strTable = pDS.Name
-        strDummy = ""
-        pSS.ParseTableName(strTable, strbase, strDummy, strTableName)
+        strOwner = ""
+        pSS.ParseTableName(strTable, strbase, strOwner, strTableName)
 
         ' see if the tables we want are there - if so, return true
-        pTabFeatMeta = GetTableByName2(c_sFeat2Meta, pFWS, strDummy, False)
-        pTabMeta = GetTableByName2(c_sMetadata, pFWS, strDummy, False)
-        pTabSrcCite = GetTableByName2(c_sSrcCite, pFWS, strDummy, False)
-        pTabMetaIDs = GetTableByName2(c_sMetaIDs, pFWS, strDummy, False)
+        pTabFeatMeta = GetTableByName2(c_sFeat2Meta, pFWS, strOwner, False)
+        pTabMeta = GetTableByName2(c_sMetadata, pFWS, strOwner, False)
+        pTabSrcCite = GetTableByName2(c_sSrcCite, pFWS, strOwner, False)
+        pTabMetaIDs = GetTableByName2(c_sMetaIDs, pFWS, strOwner, False)
         ' All four tables present means success with no change. Any single missing table sends the
         ' whole set through the creation steps below.
         If pTabFeatMeta Is Nothing Or pTabMeta Is Nothing Or pTabSrcCite Is Nothing Or pTabMetaIDs Is Nothing Then
@@ -165,7 +165,7 @@ Public Function CreateMetadataTableSet_OLD(ByVal pFWS As IFeatureWorkspace, ByVa
 
         Const c_sOldMeta As String = "NHDMetadata"
         Dim pTabOldMeta As ITable
-        pTabOldMeta = GetTableByName2(c_sOldMeta, pFWS, strDummy, False)
+        pTabOldMeta = GetTableByName2(c_sOldMeta, pFWS, strOwner, False)
         If Not pTabOldMeta Is Nothing Then
             Dim pQF As IQueryFilter
             Dim pCur As ICursor
@@ -267,7 +267,7 @@ Public Function CreateMetadataTableSet(ByVal pFWS As IFeatureWorkspace, ByVal pT
         Dim pDS As IDataset
         Dim strbase As String
         Dim strTable As String
-        Dim strDummy As String
+        Dim strOwner As String
         Dim strTableName As String
 
         Dim pTabFeatMeta As ITable
@@ -283,15 +283,15 @@ Public Function CreateMetadataTableSet(ByVal pFWS As IFeatureWorkspace, ByVal pT
         ' throw and the COM or general handler below reports the error and returns False.
         Dim pSS As ISQLSyntax = pDS.Workspace
         strTable = pDS.Name
-        strDummy = ""
+        strOwner = ""
         ' ParseTableName splits the name of pTab into database, owner and table. The owner lands
-        ' in strDummy and is the owner under which the four metadata tables are looked up below.
-        pSS.ParseTableName(strTable, strbase, strDummy, strTableName)
+        ' in strOwner and is the owner under which the four metadata tables are looked up below.
+        pSS.ParseTableName(strTable, strbase, strOwner, strTableName)
 
-        pTabFeatMeta = GetTableByName2(c_sFeat2Meta, pFWS, strDummy, False)
-        pTabMeta = GetTableByName2(c_sMetadata, pFWS, strDummy, False)
-        pTabSrcCite = GetTableByName2(c_sSrcCite, pFWS, strDummy, False)
-        pTabMetaIDs = GetTableByName2(c_sMetaIDs, pFWS, strDummy, False)
+        pTabFeatMeta = GetTableByName2(c_sFeat2Meta, pFWS, strOwner, False)
+        pTabMeta = GetTableByName2(c_sMetadata, pFWS, strOwner, False)
+        pTabSrcCite = GetTableByName2(c_sSrcCite, pFWS, strOwner, False)
+        pTabMetaIDs = GetTableByName2(c_sMetaIDs, pFWS, strOwner, False)
         ' When all four tables already exist, nothing is created and True is returned. The GoTo
         ' leaves the Try, so the Finally block still clears ConfigKeyword and ConfigKeySet.
         If pTabFeatMeta Is Nothing Or pTabMeta Is Nothing Or pTabSrcCite Is Nothing Or pTabMetaIDs Is Nothing Then

@@ -75,14 +75,14 @@ Partial Public Module mdlShared
         Dim pEnv As IEnvelope
         Try
             Dim pGraphicsContainer As IGraphicsContainer
-            Dim pindMap As IMap
+            Dim pMap As IMap
             Dim pMxDoc As IMxDocument
             Dim pElement As IElement
             Dim pElementProps As IElementProperties
 
             pMxDoc = Application.Document
-            pindMap = pMxDoc.FocusMap
-            pGraphicsContainer = pindMap
+            pMap = pMxDoc.FocusMap
+            pGraphicsContainer = pMap
             pGraphicsContainer.Reset()
             pElement = pGraphicsContainer.Next
             Do Until pElement Is Nothing
@@ -136,14 +136,14 @@ Partial Public Module mdlShared
             End If
 
             Dim pGraphicsContainer As IGraphicsContainer
-            Dim pindMap As IMap
+            Dim pMap As IMap
             Dim pMxDoc As IMxDocument
             Dim pElement As IElement
             Dim pElementProps As IElementProperties
 
             pMxDoc = Application.Document
-            pindMap = pMxDoc.FocusMap
-            pGraphicsContainer = pindMap
+            pMap = pMxDoc.FocusMap
+            pGraphicsContainer = pMap
             pGraphicsContainer.Reset()
             pElement = pGraphicsContainer.Next
             Do Until pElement Is Nothing

@@ -129,12 +129,11 @@ Partial Module mdlShared
 			Dim prefix As String
 			If wksp.Type = esriWorkspaceType.esriRemoteDatabaseWorkspace Then
 				Dim syntax As ISQLSyntax = wksp
-				Dim user, table, owner As String
+				Dim table, owner, db As String
 				' ParseTableName fills its outputs in the order database, owner, table. So the
-				' variable named table holds the owner, and the UPDATE targets
-				' owner.HEMMetadataIDs.
-				syntax.ParseTableName(dat.Name, owner, table, user)
-				prefix = table + "."
+				' UPDATE targets owner.HEMMetadataIDs.
+				syntax.ParseTableName(dat.Name, db, owner, table)
+				prefix = owner + "."
 			Else
 				prefix = ""
 			End If
@@ -323,16 +322,16 @@ Partial Module mdlShared
 		Try
 			'Find Metadata Info for selected features
 			'Find Metadata records for selected events
-			Dim sOwner As String = "", sFC As String = "", sVersion As String = ""
+			Dim sDB As String = "", sOwner As String = "", sTable As String = ""
 			pDSet = pFeat.Class
 			Dim sFCName As String = pDSet.Name
 			Dim pSynTax As ISQLSyntax = pDSet.Workspace
-			pSynTax.ParseTableName(sFCName, sOwner, sFC, sVersion)
+			pSynTax.ParseTableName(sFCName, sDB, sOwner, sTable)
 
 
 			'Make sure all needed tables are present to proceed:  Feature2Meta and MetadataTable, Assign to global var 
 			If MetadataTab Is Nothing Then
-				MetadataTab = GetTableByName2(c_sMetadata, pDSet.Workspace, sFC, False)
+				MetadataTab = GetTableByName2(c_sMetadata, pDSet.Workspace, sOwner, False)
 				If MetadataTab Is Nothing Then
 					MsgBox("Could not find HEMMetadata table. No metadata will be displayed.", MsgBoxStyle.Information, "HEM Metadata")
 					Return False
@@ -342,7 +341,7 @@ Partial Module mdlShared
 				' The tables are cached in module variables. They are looked up again whenever the
 				' feature comes from a different workspace than the cached table.
 				If pDSet.Workspace IsNot pDset2.Workspace Then
-					MetadataTab = GetTableByName2(c_sMetadata, pDSet.Workspace, sFC, False)
+					MetadataTab = GetTableByName2(c_sMetadata, pDSet.Workspace, sOwner, False)
 					If MetadataTab Is Nothing Then
 						MsgBox("Could not find HEMMetadata table. No metadata will be displayed.", MsgBoxStyle.Information, "HEM Metadata")
 						Return False
@@ -350,7 +349,7 @@ Partial Module mdlShared
 				End If
 			End If
 			If Feat2MetaTab Is Nothing Then
-				Feat2MetaTab = GetTableByName2(c_sFeat2Meta, pDSet.Workspace, sFC, False)
+				Feat2MetaTab = GetTableByName2(c_sFeat2Meta, pDSet.Workspace, sOwner, False)
 				If Feat2MetaTab Is Nothing Then
 					MsgBox("Could not find HEMFeatureToMetadata table. No metadata will be displayed.", MsgBoxStyle.Information, "HEM Metadata")
 					Return False
@@ -358,7 +357,7 @@ Partial Module mdlShared
 			Else
 				pDset2 = CType(Feat2MetaTab, IDataset)
 				If pDSet.Workspace IsNot pDset2.Workspace Then
-					Feat2MetaTab = GetTableByName2(c_sFeat2Meta, pDSet.Workspace, sFC, False)
+					Feat2MetaTab = GetTableByName2(c_sFeat2Meta, pDSet.Workspace, sOwner, False)
 					If Feat2MetaTab Is Nothing Then
 						MsgBox("Could not find HEMFeatureToMetadata table. No metadata will be displayed.", MsgBoxStyle.Information, "HEM Metadata")
 						Return False
@@ -366,7 +365,7 @@ Partial Module mdlShared
 				End If
 			End If
 			If SrcCiteTab Is Nothing Then
-				SrcCiteTab = GetTableByName2(c_sSrcCite, pDSet.Workspace, sFC, False)
+				SrcCiteTab = GetTableByName2(c_sSrcCite, pDSet.Workspace, sOwner, False)
 				If SrcCiteTab Is Nothing Then
 					MsgBox("Could not find HEMSourceCitation table. No metadata will be displayed.", MsgBoxStyle.Information, "HEM Metadata")
 					Return False
@@ -374,7 +373,7 @@ Partial Module mdlShared
 			Else
 				pDset2 = CType(SrcCiteTab, IDataset)
 				If pDSet.Workspace IsNot pDset2.Workspace Then
-					SrcCiteTab = GetTableByName2(c_sSrcCite, pDSet.Workspace, sFC, False)
+					SrcCiteTab = GetTableByName2(c_sSrcCite, pDSet.Workspace, sOwner, False)
 					If SrcCiteTab Is Nothing Then
 						MsgBox("Could not find HEMSourceCitation table. No metadata will be displayed.", MsgBoxStyle.Information, "HEM Metadata")
 						Return False

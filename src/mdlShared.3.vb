@@ -71,11 +71,11 @@ Partial Public Module mdlShared
                         sql = pDS.Workspace
                         Dim sTable As String = pDS.Name
                         Dim sCat As String = ""
-                        Dim sSchem As String = ""
+                        Dim sTableName As String = ""
                         ' This splits a qualified name into database, owner and table. For example
-                        ' "gis.HYDRO.NHDFlowline" gives sCat "gis", sSchema "HYDRO", sSchem
+                        ' "gis.HYDRO.NHDFlowline" gives sCat "gis", sSchema "HYDRO", sTableName
                         ' "NHDFlowline".
-                        sql.ParseTableName(sTable, sCat, sSchema, sSchem)
+                        sql.ParseTableName(sTable, sCat, sSchema, sTableName)
                     End If
                 Else
                     sSchema = ""
@@ -262,7 +262,7 @@ Partial Public Module mdlShared
             ' transformation.
             dPixels = pDispTrans.FromPoints(3.6)
             ' This floor stops the buffer distance shrinking toward zero when zoomed far in.
-            If dPixels < CDbl(0.000125) Then dPixels = CDbl(0.000125)
+            If dPixels < 0.000125 Then dPixels = 0.000125
             ' Any existing sync outline is removed first, so only one sync element is on the map
             ' at a time.
             If sType = "SYNC" Or sType = "SYNCDB" Then
@@ -393,10 +393,10 @@ Partial Public Module mdlShared
             Dim sTable As String = pDSet.Name
             Dim sCat As String = ""
             Dim sSchema As String = ""
-            Dim sSchem As String = ""
+            Dim sTableName As String = ""
             ' The owner parsed from the layer's qualified name is used to find NHDReachCode_ComID
             ' under the same owner.
-            sql.ParseTableName(sTable, sCat, sSchema, sSchem)
+            sql.ParseTableName(sTable, sCat, sSchema, sTableName)
             pTable = GetTableByName2("NHDReachCode_ComID", pDSet.Workspace, sSchema, True)
             If pTable Is Nothing Then
                 'NHDVersion 1 does not have Table NHDReachCode_ComID

@@ -361,7 +361,7 @@ Partial Module mdlShared
         Dim pEditor As IEditor
         Dim oUID As UID
         Dim pWS As IWorkspace
-        Dim strSortOrder As String
+        Dim strTableName As String
         Dim strSource As String
         Dim strWhere As String
         Dim pPolyline As IPolyline
@@ -405,7 +405,7 @@ Partial Module mdlShared
             strSource = pDataset.Name
             ' The owner parsed from the qualified name is used to find the "<browse name>_M" table
             ' in the same workspace.
-            pSQLSyntax.ParseTableName(strSource, pName, pOwner, strSortOrder)
+            pSQLSyntax.ParseTableName(strSource, pName, pOwner, strTableName)
             pTableM = GetTableByName2(strDSName & "_M", pWS, pOwner, True)
 
             SetHourglass(True)
@@ -441,7 +441,7 @@ Partial Module mdlShared
                         If pFeature.Fields.FindField("TReachCode") > -1 Then pFeature.Value(pFeature.Fields.FindField("TReachCode")) = "NA"
                         If pFeature.Fields.FindField("FMeasure") > -1 Then pFeature.Value(pFeature.Fields.FindField("FMeasure")) = pStartFlag.GetPointMeas
                         If pFeature.Fields.FindField("TMeasure") > -1 Then pFeature.Value(pFeature.Fields.FindField("TMeasure")) = -1
-                        CalcAttributes(CType(pFeature, IObject), "", strPermID)
+                        CalcAttributes(pFeature, "", strPermID)
                         pFeature.Store()
                         strSelMult = strSelMult & "'" & strPermID & "',"
                     End If

@@ -556,9 +556,8 @@ Partial Public Module mdlShared
                 pEMFlag.ReachSMDate = pDate
             End If
 
-            pFlag = CType(pEMFlag, IEdgeFlagDisplay)
             pFlag.Percentage = pPct
-            Return CType(pFlag, IFlagDisplay)
+            Return pFlag
         Catch ex As COMException
 
             showErrorMessage(True, ex, "COM Error.")

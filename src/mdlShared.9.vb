@@ -45,7 +45,7 @@ Partial Module mdlShared
             Dim pSNF As ISimpleNetworkFeature
             Dim pClosestPt As IPoint
             Dim dDist As Double
-            Dim lVSubID As Long, lFID As Long
+            Dim lOID As Long, lClassID As Long
 
             ' A complex feature can hold several edge elements, so the one nearest the point is
             ' looked up. A simple edge feature has exactly one EID.
@@ -61,7 +61,7 @@ Partial Module mdlShared
             pNF2 = pNF
             pElem = pNF2.GeometricNetwork.Network
             ' Only the sub ID is kept. The feature class ID and feature ID are discarded.
-            pElem.QueryIDs(lEID, esriElementType.esriETEdge, lFID, lVSubID, lSubID)
+            pElem.QueryIDs(lEID, esriElementType.esriETEdge, lClassID, lOID, lSubID)
 
             If TypeOf pNF Is IComplexNetworkFeature Then
                 pCEF = pNF

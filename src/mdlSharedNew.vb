@@ -257,7 +257,7 @@ Public Module mdlSharedNew
 
         Dim pFCursor As IFeatureCursor
         Dim pFeat As IFeature
-        Dim pFer As IFeatureBuffer
+        Dim pFBuffer As IFeatureBuffer
         Dim pFCursorIns As IFeatureCursor
 
         Try
@@ -287,12 +287,12 @@ Public Module mdlSharedNew
 
             pFeat = pFCursor.NextFeature
             Do While Not pFeat Is Nothing
-                pFer = pTargetFC.CreateFeatureBuffer
+                pFBuffer = pTargetFC.CreateFeatureBuffer
                 ' Returning False from inside the loop skips the Flush below.
-                If Not CopyFeature(pFeat, pFer, False) Then
+                If Not CopyFeature(pFeat, pFBuffer, False) Then
                     Return False
                 End If
-                pFCursorIns.InsertFeature(pFer)
+                pFCursorIns.InsertFeature(pFBuffer)
                 pFeat = pFCursor.NextFeature
             Loop
 
@@ -403,7 +403,7 @@ Public Module mdlSharedNew
                                 Optional ByVal pFDSInput As IFeatureDataset = Nothing) As IFeatureClass
 
         Dim pHEMTrackICur As ICursor
-        Dim pTakeOperations As ITransactions = Nothing
+        Dim pTransactions As ITransactions = Nothing
         Try
 
             If Not pApp Is Nothing Then
@@ -593,8 +593,8 @@ Public Module mdlSharedNew
                     ' The feature class and the _M table exist before the transaction starts. A
                     ' failure while writing the tracking row leaves them in place, and the
                     ' function returns Nothing.
-                    pTakeOperations = pWksp
-                    pTakeOperations.StartTransaction()
+                    pTransactions = pWksp
+                    pTransactions.StartTransaction()
                     Dim pHEMTrack As ITable = GetHEMTrackTable(pWksp, Nothing, True)
                     pHEMTrackICur = pHEMTrack.Insert(True)
                     Dim pRowBuff As IRowBuffer
@@ -615,7 +615,7 @@ Public Module mdlSharedNew
                     End If
                     pHEMTrackICur.InsertRow(pRowBuff)
                     pHEMTrackICur.Flush()
-                    pTakeOperations.CommitTransaction()
+                    pTransactions.CommitTransaction()
                     Return pFC
                 End If
             End If
@@ -630,8 +630,8 @@ Public Module mdlSharedNew
         Finally
             pHEMTrackICur = Nothing
             System.GC.Collect()
-            If pTakeOperations IsNot Nothing AndAlso pTakeOperations.InTransaction Then
-                pTakeOperations.AbortTransaction()
+            If pTransactions IsNot Nothing AndAlso pTransactions.InTransaction Then
+                pTransactions.AbortTransaction()
             End If
             ' Restores the default mouse cursor on every exit path.
             System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -652,43 +652,34 @@ Public Module mdlSharedNew
 
             Dim pDom As IDomain = Nothing
             If pDomainName = "ReachResolution" Then
-                Dim pdomCurrency As ICodedValueDomain = New CodedValueDomain
-                pNewDom = pdomCurrency
+                Dim pdomCV As ICodedValueDomain = New CodedValueDomain
+                pNewDom = pdomCV
 
-                Dim pDomPre As IDomain = pNewDom
-
-                pDomPre.FieldType = esriFieldType.esriFieldTypeInteger
-                pDomPre.Name = pDomainName
-                pDomPre.Description = pDomainName
+                pNewDom.FieldType = esriFieldType.esriFieldTypeInteger
+                pNewDom.Name = pDomainName
+                pNewDom.Description = pDomainName
                 ' On a split both parts get the default value; on a merge the result gets the
                 ' default value.
-                pDomPre.SplitPolicy = esriSplitPolicyType.esriSPTDefaultValue
-                pDomPre.MergePolicy = esriMergePolicyType.esriMPTDefaultValue
+                pNewDom.SplitPolicy = esriSplitPolicyType.esriSPTDefaultValue
+                pNewDom.MergePolicy = esriMergePolicyType.esriMPTDefaultValue
 
-                pDomPre = Nothing
-
-                Dim pdomCV As ICodedValueDomain = pdomCurrency
                 pdomCV.AddCode(1, "Local")
                 pdomCV.AddCode(2, "High")
                 pdomCV.AddCode(3, "Medium")
 
                 pdomCV = Nothing
             ElseIf pDomainName = "Event Feature Class Reference" Then
-                Dim pdomCurrency As ICodedValueDomain = New CodedValueDomain
-                pNewDom = pdomCurrency
-                Dim pDomPre As IDomain = pNewDom
+                Dim pdomCV As ICodedValueDomain = New CodedValueDomain
+                pNewDom = pdomCV
 
-                pDomPre.FieldType = esriFieldType.esriFieldTypeInteger
-                pDomPre.Name = pDomainName
-                pDomPre.Description = pDomainName
+                pNewDom.FieldType = esriFieldType.esriFieldTypeInteger
+                pNewDom.Name = pDomainName
+                pNewDom.Description = pDomainName
                 ' Unlike ReachResolution, a split feature keeps the same class reference on both
                 ' parts.
-                pDomPre.SplitPolicy = esriSplitPolicyType.esriSPTDuplicate
-                pDomPre.MergePolicy = esriMergePolicyType.esriMPTDefaultValue
+                pNewDom.SplitPolicy = esriSplitPolicyType.esriSPTDuplicate
+                pNewDom.MergePolicy = esriMergePolicyType.esriMPTDefaultValue
 
-                pDomPre = Nothing
-
-                Dim pdomCV As ICodedValueDomain = pdomCurrency
                 pdomCV.AddCode(1, "NHDArea")
                 pdomCV.AddCode(2, "NHDFlowline")
                 pdomCV.AddCode(3, "NHDLine")
@@ -766,21 +757,21 @@ Public Module mdlSharedNew
             Dim lMetaID As Long = 0
 
             Dim pMetaQF As IQueryFilter
-            Dim pNNHDMETADATA As ITable = pFeatWksp.OpenTable(c_sMetadata)
-            Dim pNHDSourceCiteTable As ITable = pFeatWksp.OpenTable(c_sSrcCite)
-            Dim pNewMetFeatTable As ITable = pFeatWksp.OpenTable(c_sFeat2Meta)
-            Dim pNNNHDMETADATA As ITable = pFeatWksp.OpenTable(c_sNHDMetadata)
+            Dim pHemMetaTable As ITable = pFeatWksp.OpenTable(c_sMetadata)
+            Dim pHemSrcCiteTable As ITable = pFeatWksp.OpenTable(c_sSrcCite)
+            Dim pHemFeat2MetaTable As ITable = pFeatWksp.OpenTable(c_sFeat2Meta)
+            Dim pNHDMetaTable As ITable = pFeatWksp.OpenTable(c_sNHDMetadata)
             Dim pNHDSrcCiteTable As ITable = pFeatWksp.OpenTable(c_sNHDSrcCite)
             Dim pNHDFeat2MetaTable As ITable = pFeatWksp.OpenTable(c_sNHDFeat2Meta)
-            pNHDMetaICur = pNNNHDMETADATA.Insert(True)
+            pNHDMetaICur = pNHDMetaTable.Insert(True)
             pNHDSrcCiteICur = pNHDSrcCiteTable.Insert(True)
             pNHDFeat2MetaICur = pNHDFeat2MetaTable.Insert(True)
-            pNewMetFeatTable = pFeatWksp.OpenTable(c_sFeat2Meta)
+            pHemFeat2MetaTable = pFeatWksp.OpenTable(c_sFeat2Meta)
             Dim pMetQueryFilter As IQueryFilter
             pMetQueryFilter = New QueryFilter
             ' Quotes inside values are doubled for the SQL literal: a'b becomes 'a''b'.
             pMetQueryFilter.WhereClause = "Permanent_Identifier = " & "'" & Replace(sPermID, "'", "''") & "'"
-            pHemFeat2MetaICur = pNewMetFeatTable.Search(pMetQueryFilter, True)
+            pHemFeat2MetaICur = pHemFeat2MetaTable.Search(pMetQueryFilter, True)
             Dim pMetFRow As IRow
             pMetFRow = pHemFeat2MetaICur.NextRow
             Do While Not pMetFRow Is Nothing
@@ -792,19 +783,19 @@ Public Module mdlSharedNew
                 sMetaProcessID = pMetFRow.Value(pMetFRow.Fields.FindField("Meta_ProcessID"))
                 pMetaQF = New QueryFilter
                 pMetaQF.WhereClause = "Meta_ProcessID = " & "'" & Replace(sMetaProcessID, "'", "''") & "'"
-                pHemMetaICur = pNNHDMETADATA.Search(pMetaQF, True)
+                pHemMetaICur = pHemMetaTable.Search(pMetaQF, True)
                 Dim pRowMetaRow As IRow
                 pRowMetaRow = pHemMetaICur.NextRow
                 If Not pRowMetaRow Is Nothing Then
                     Dim pMetRQF As IQueryFilter
                     pMetRQF = New QueryFilter
                     pMetRQF.WhereClause = "Meta_ProcessID = " & "'" & Replace(sMetaProcessID, "'", "''") & "'"
-                    iRowCt = pNNNHDMETADATA.RowCount(pMetRQF)
+                    iRowCt = pNHDMetaTable.RowCount(pMetRQF)
                     ' NHDMetadata gets one row per Meta_ProcessID, however many features share it.
                     If iRowCt = 0 Then
                         'add to nhd tables
                         Dim pMetaRowBuffer As IRowBuffer
-                        pMetaRowBuffer = pNNNHDMETADATA.CreateRowBuffer
+                        pMetaRowBuffer = pNHDMetaTable.CreateRowBuffer
                         If Not CopyHEMMetadataRow(pRowMetaRow, pMetaRowBuffer) Then
                             Return False
                         End If
@@ -832,7 +823,7 @@ Public Module mdlSharedNew
                     Dim pSrcCQFilter As IQueryFilter
                     pSrcCQFilter = New QueryFilter
                     pSrcCQFilter.WhereClause = "Meta_ProcessID = " & "'" & Replace(sMetaProcessID, "'", "''") & "'"
-                    pHemSrcCiteICur = pNHDSourceCiteTable.Search(pSrcCQFilter, True)
+                    pHemSrcCiteICur = pHemSrcCiteTable.Search(pSrcCQFilter, True)
 
                     Dim pRowSrcCRow As IRow
                     pRowSrcCRow = pHemSrcCiteICur.NextRow
