@@ -601,7 +601,7 @@ Public Class clsImportPoints
 
             ' The flag is drawn at once, and then only the flag's envelope is refreshed, not
             ' the whole view.
-            pScreenDisplay.StartDrawing(pScreenDisplay.hDC, -1)
+            pScreenDisplay.StartDrawing(pScreenDisplay.hDC, esriScreenCache.esriNoScreenCache)
 
             pFeatDraw.Draw(Nothing, pScreenDisplay, Nothing, False, Nothing, esriDrawStyle.esriDSNormal)
             pScreenDisplay.FinishDrawing()

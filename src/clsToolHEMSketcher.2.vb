@@ -307,7 +307,7 @@ Public Class clsToolHEMSketcher
                     ' OnMouseDown. A rejected split is rolled back with UndoOperation. Both paths
                     ' clear the temporary graphics.
                     If CurrTargetShapeType = esriGeometryType.esriGeometryPolygon Then
-                        If AcceptAreaSpit(m_pEditor) = False Then
+                        If AcceptAreaSplit(m_pEditor) = False Then
                             m_pEditor.UndoOperation()
                             ClearElements()
                         Else
@@ -550,7 +550,7 @@ Public Class clsToolHEMSketcher
                                     Threading.Thread.Sleep(100)
 
                                     pScreenDisp = mdlShared.GetAV().ScreenDisplay
-                                    pScreenDisp.StartDrawing(pScreenDisp.hDC, -1)
+                                    pScreenDisp.StartDrawing(pScreenDisp.hDC, esriScreenCache.esriNoScreenCache)
                                     pScreenDisp.SetSymbol(pMarkerSymbol)
                                     pScreenDisp.DrawPoint(pdisplayPt)
                                     pScreenDisp.FinishDrawing()

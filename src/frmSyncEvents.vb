@@ -145,7 +145,7 @@ Public Class frmSyncEvents
 
         Dim pEvtFeat As IFeature
         Dim Candidate As clsCandidate
-        Dim NewCommandBar As ICommandItem
+        Dim pSketchTool As ICommandItem
         Dim strTab As String
         Dim strReachCode As String
 
@@ -189,8 +189,8 @@ Public Class frmSyncEvents
             SelEventComplete = True
 
             ' Specify the sketch tool and set it as the current tool:
-            NewCommandBar = Me.Application.Document.CommandBars.Find("HEM_Event_Sketch_Tool_10", False, False)
-            Me.Application.CurrentTool = NewCommandBar
+            pSketchTool = Me.Application.Document.CommandBars.Find("HEM_Event_Sketch_Tool_10", False, False)
+            Me.Application.CurrentTool = pSketchTool
 
             ' Clear any lingering sketch symbols:
             ClearSyncElement()
@@ -1018,7 +1018,7 @@ Public Class frmSyncEvents
             For lCount = 1 To lTimes
                 Call System.Threading.Thread.Sleep(lMillisecs)
                 pScreenDisplay = GetAV.ScreenDisplay
-                pScreenDisplay.StartDrawing(pScreenDisplay.hDC, -1)
+                pScreenDisplay.StartDrawing(pScreenDisplay.hDC, esriScreenCache.esriNoScreenCache)
                 pScreenDisplay.SetSymbol(pSym)
                 If pDrawGeom.GeometryType = esriGeometryType.esriGeometryPolyline Then
                     pScreenDisplay.DrawPolyline(pDrawGeom)

@@ -299,7 +299,7 @@ Namespace ESRI.ArcGIS.Display
     End Enum
 
     Public Enum esriScreenCache
-        esriNoScreenCache = 0
+        esriNoScreenCache = -1
     End Enum
 
     Public Enum esriTextHorizontalAlignment
