@@ -289,7 +289,7 @@ Public Class clsToolHEMSketcher
                             ' A rejected area split is rolled back with UndoOperation, which
                             ' undoes the editor's last operation, and the split graphics are
                             ' cleared.
-                            If AcceptAreaSpit(m_pEditor) = False Then
+                            If AcceptAreaSplit(m_pEditor) = False Then
                                 m_pEditor.UndoOperation()
                                 ClearElements()
                                 Exit Sub

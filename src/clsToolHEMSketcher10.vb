@@ -214,7 +214,7 @@ Public NotInheritable Class clsToolHEMSketcher10
                     ProcessNewAreaEvent(pFeat, m_editor)
                 Case "Split Event"
                     If CurrTargetShapeType = esriGeometryType.esriGeometryPolygon Then
-                        If AcceptAreaSpit(m_editor) = False Then
+                        If AcceptAreaSplit(m_editor) = False Then
                             ' When the area split is not accepted, the last edit operation is
                             ' undone and the split events are not updated.
                             m_editor.UndoOperation()

@@ -449,7 +449,7 @@ Partial Module mdlShared
     ''' finds all of them. They are drawn in red for the user to confirm. Returns True only on Yes,
     ''' and False on any error.
     ''' </summary>
-    Public Function AcceptAreaSpit(ByVal pEditor As ESRI.ArcGIS.Editor.IEditor) As Boolean
+    Public Function AcceptAreaSplit(ByVal pEditor As ESRI.ArcGIS.Editor.IEditor) As Boolean
         Dim pEditLayers As IEditLayers
         Dim pFeatureClass As IFeatureClass
         Dim pFeatureCursor As IFeatureCursor
