@@ -19,8 +19,8 @@ Imports ESRI.ArcGIS.DataSourcesFile
 Imports ESRI.ArcGIS.GeoDatabaseUI
 
 ''' <summary>
-''' The Guid attribute and ClassId below must hold the same value, because ArcMap locates this
-''' command by that CLSID.
+''' ComClass makes the ClassId below the class's CLSID, by which ArcMap locates this
+''' command.
 ''' </summary>
 <ComClass(clsCmdRepairCont.ClassId, clsCmdRepairCont.InterfaceId, clsCmdRepairCont.EventsId), _
 ProgId("DORDEZO.clsCmdRepairCont")> _
@@ -72,7 +72,7 @@ Public NotInheritable Class clsCmdRepairCont
 #End Region
 
     ''' <summary>
-    ''' Must equal the Guid attribute on the class.
+    ''' The class's CLSID, through ComClass.
     ''' </summary>
     Public Const ClassId As String = "1ff9c7b8-0560-4709-9238-d0f450918d5a"
     Public Const InterfaceId As String = "adeb11a7-137a-457a-b9bb-087190f28b8d"

@@ -16,7 +16,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The Guid attribute, ProgId and ClassId must agree.
+''' The ProgId and the ClassId, which ComClass makes the CLSID, must agree.
 ''' </summary>
 <ComClass(clsCmdSetSrcFeatID.ClassId, clsCmdSetSrcFeatID.InterfaceId, clsCmdSetSrcFeatID.EventsId)> _
 <ProgId("DORDEZO.clsCmdSetSrcFeatID")> _
