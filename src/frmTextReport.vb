@@ -65,11 +65,7 @@ Public Class frmTextReport
             Dim mc As System.Text.RegularExpressions.MatchCollection = exp.Matches(pRTB.Text)
 
             For Each m As System.Text.RegularExpressions.Match In mc
-                If m.Index = 0 Then
-                    pRTB.Select(m.Index, m.Length)
-                Else
-                    pRTB.Select(m.Index, m.Length)
-                End If
+                pRTB.Select(m.Index, m.Length)
                 ' The styles never combine. Each set flag replaces the selection font, so
                 ' underline overrides italics, which overrides bold.
                 If bBold Then pRTB.SelectionFont = fBold
