@@ -666,15 +666,15 @@ Public NotInheritable Class clsCmdImportSelFlowlines
             Return True
 
         Catch ex1 As System.Runtime.InteropServices.COMException
-            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
+            If IsInEditOp(m_pEditor.EditWorkspace) Then m_pEditor.AbortOperation()
             mdlShared.showErrorMessage(True, ex1, "COM Error.")
             Return False
         Catch ex2 As System.Exception
-            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
+            If IsInEditOp(m_pEditor.EditWorkspace) Then m_pEditor.AbortOperation()
             mdlShared.showErrorMessage(True, ex2, "HEM Error")
             Return False
         Finally
-            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.StopOperation("HEM: Update Line Event")
+            If IsInEditOp(m_pEditor.EditWorkspace) Then m_pEditor.StopOperation("HEM: Update Line Event")
         End Try
 
     End Function

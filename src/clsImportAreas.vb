@@ -478,10 +478,10 @@ Public NotInheritable Class clsImportAreas
         Catch ex As Runtime.InteropServices.COMException
             ' Features stored before the failure remain, since each was committed in its own
             ' operation.
-            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
+            If IsInEditOp(m_pEditor.EditWorkspace) Then m_pEditor.AbortOperation()
             Call ShowErrorMessage(True, ex, "COM Error.")
         Catch ex As Exception
-            If CType(m_pEditor.EditWorkspace, IWorkspaceEdit2).IsInEditOperation Then m_pEditor.AbortOperation()
+            If IsInEditOp(m_pEditor.EditWorkspace) Then m_pEditor.AbortOperation()
             Call ShowErrorMessage(True, ex, "HEM Error")
         Finally
             Call SetHourglass(False)

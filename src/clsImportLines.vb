@@ -502,21 +502,15 @@ Public NotInheritable Class clsImportLines
 		Catch ex As COMException
 			' Aborts any open edit operation after a failure. Lines already stored in earlier
 			' operations remain in the target.
-			AbortOpenOperation()
+			If IsInEditOp(m_pEditor.EditWorkspace) Then m_pEditor.AbortOperation()
 			showErrorMessage(True, ex, "COM Error.")
 		Catch ex As Exception
-			AbortOpenOperation()
+			If IsInEditOp(m_pEditor.EditWorkspace) Then m_pEditor.AbortOperation()
 			showErrorMessage(True, ex, "HEM Error")
 		Finally
 			If Not pFtCur Is Nothing AndAlso Marshal.IsComObject(pFtCur) Then Marshal.ReleaseComObject(pFtCur)
 		End Try
 
-	End Sub
-
-	Private Sub AbortOpenOperation()
-		Dim pWsEdit As IWorkspaceEdit2
-		pWsEdit = TryCast(m_pEditor.EditWorkspace, IWorkspaceEdit2)
-		If Not pWsEdit Is Nothing AndAlso pWsEdit.IsInEditOperation Then m_pEditor.AbortOperation()
 	End Sub
 
 End Class

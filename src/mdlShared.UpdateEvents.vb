@@ -507,7 +507,7 @@ Partial Module mdlShared
 
     End Function
 
-    Private Function IsInEditOp(ByVal pWorkspace As IWorkspace) As Boolean
+    Public Function IsInEditOp(ByVal pWorkspace As IWorkspace) As Boolean
         Dim pWSEdit2 As IWorkspaceEdit2 = TryCast(pWorkspace, IWorkspaceEdit2)
         Return pWSEdit2 IsNot Nothing AndAlso pWSEdit2.IsInEditOperation
     End Function
