@@ -194,6 +194,7 @@ Partial Module mdlShared
 					sPermID = CStr(pFeature.Value(pFeature.Fields.FindField("PERMANENT_IDENTIFIER")))
 				'Set IDs and create Feature2Metadata Records
 				lComID = CalcIDValues(pFeature, sPermID, False)
+				pFeature.Store()
 
 				pEditor.StopOperation("Set Metadata")
 
@@ -210,9 +211,11 @@ Partial Module mdlShared
 			MsgBox("Metadata records assigned to " & iCount & " HEM events.", MsgBoxStyle.Information, "HEM: Metadata")
 
 		Catch ex As System.Runtime.InteropServices.COMException
+			If IsInEditOp(pEditor.EditWorkspace) Then pEditor.AbortOperation()
 			showErrorMessage(True, ex, "COM Error.")
 
 		Catch ex As Exception
+			If IsInEditOp(pEditor.EditWorkspace) Then pEditor.AbortOperation()
 			showErrorMessage(True, ex, "HEM Error")
 		End Try
 	End Sub

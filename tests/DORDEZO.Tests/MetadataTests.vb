@@ -220,6 +220,19 @@ Public Class MetadataTests
         Assert.Equal(-5, CInt(Val(pLink, "DuuID")))
         Assert.Equal("{META-1}", Val(pLink, "Meta_ProcessID"))
         Assert.Equal("{P1}", Val(pLink, "Permanent_Identifier"))
+        Assert.Equal(-200, CInt(Val(m_pLayer.FeatureClass.GetFeature(m_pEvent.OID), "ComID")))
+
+        ' An event without a Permanent_Identifier fails, and its edit operation is not left open.
+        Dim pNoID As IFeature = m_pLayer.FeatureClass.CreateFeature
+        pNoID.Shape = m_pEvent.ShapeCopy
+        pNoID.Store()
+        CType(m_pLayer, IFeatureSelection).Clear()
+        CType(m_pLayer, IFeatureSelection).Add(pNoID)
+        Using d As New DialogAnswerer()
+            m_pCmds(3).OnClick()
+            Assert.StartsWith("HEM Error: ", d.Seen.Single())
+        End Using
+        Assert.False(CType(m_pWS, IWorkspaceEdit2).IsInEditOperation)
     End Sub
 
     <Fact>
