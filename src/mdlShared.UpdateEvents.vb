@@ -341,13 +341,12 @@ Partial Module mdlShared
                         AddFields(pNewFeatureBuffer, pFeatureUpdate)
                         If pFeatureUpdate.Fields.FindField("COMID") > -1 Then
                             ' The first record reuses the original COMID, and later ones take
-                            ' GetNextID(1). In this function logEventID only feeds the metadata
-                            ' log.
+                            ' GetNextID(1). logEventID also feeds the metadata log.
                             If i = 1 Then
                                 logEventID = pFeatureUpdate.Value(pFeatureUpdate.Fields.FindField("COMID"))
                             Else
                                 logEventID = GetNextID(1)
-
+                                pNewFeatureBuffer.Value(pNewFeatureBuffer.Fields.FindField("COMID")) = logEventID
                             End If
 
                         End If
