@@ -588,12 +588,13 @@ Public Class clsSyncPolyline
     End Function
     ''' <summary>
     ''' Reads downstream candidates from the cursor. The target ID wins at once. Otherwise a
-    ''' candidate with the same GNIS ID is taken, or, with no GNIS ID given, the first one not
-    ''' already used. Returns an empty string when nothing is chosen.
+    ''' candidate with the same GNIS ID is taken, or, with no GNIS ID given or none matching it,
+    ''' the first one not already used. Returns an empty string when nothing is chosen.
     ''' </summary>
     Private Function PickDownstreamID(ByVal pCur As ICursor, ByVal sOrigGNIS As String, ByVal sEndPermID As String) As String
         Dim sToID As String
         Dim sOrigID As String
+        Dim pToIDColl As New Collection
 
         Try
             sToID = ""
@@ -602,6 +603,7 @@ Public Class clsSyncPolyline
             Do Until pRow Is Nothing
 
                 sToID = pRow.Value(pRow.Fields.FindField("To_Permanent_Identifier"))
+                pToIDColl.Add(sToID)
 
                 If sToID = sEndPermID Then
                     Return sToID
@@ -625,8 +627,10 @@ Public Class clsSyncPolyline
             Loop
 
             If Not sOrigGNIS = "" Then
-                'go through list again and just return the first one
-                Return PickDownstreamID(pCur, "", sEndPermID)
+                'go through list again and just return the first one not already used
+                For Each sToID In pToIDColl
+                    If Not PermIDUsedAlready(m_pUsedPermIDColl, sToID) Then Return sToID
+                Next
             End If
             Return ""
 
