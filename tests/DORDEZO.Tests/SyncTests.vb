@@ -10,7 +10,7 @@ Imports ESRI.ArcGIS.Geometry
 ''' (frmSyncEvents) and in batch (frmSyncDatabase), then reviewed in QA/QC (frmQAQC).
 ''' The hydrography (feature dataset Hydrography, NAD83 degrees) has flowline R1 digitized east
 ''' from x -75.000 (M 100) to -74.990 (M 0) along y 42.0, flowing into R2 (to -74.980) and R3 (to
-''' -74.970) (NHDFlow);
+''' -74.970) (NHDFlow), and also into R4 (south to y 41.99); R1 is named G1, R2 and R3 G2, R4 G3;
 ''' waterbodies W1 (x -74.970..-74.960) and W2 (-74.960..-74.950), both y 42.00..42.01.
 ''' NHDReachCode_ComID dates every reach 2020-01-01. The events: a point 0.0003 north of R1 at
 ''' x -74.996 (measure 60; 55 on the old reach), a line 0.0002 north of R1 from x -74.998 to -74.993 (measures 80 to
@@ -42,8 +42,9 @@ Public Class SyncTests
 
         Dim fl As IFeatureClass = NewClass(pFDS, "NHDFlowline", esriGeometryType.esriGeometryPolyline)
         AddFeature(fl, Line(Pt(-75.0, 42, 100), Pt(-74.99, 42, 0)), "R1", "P1")
-        AddFeature(fl, Line(Pt(-74.99, 42, 100), Pt(-74.98, 42, 0)), "R2", "P2")
-        AddFeature(fl, Line(Pt(-74.98, 42, 100), Pt(-74.97, 42, 0)), "R3", "P3")
+        AddFeature(fl, Line(Pt(-74.99, 42, 100), Pt(-74.98, 42, 0)), "R2", "P2", "G2")
+        AddFeature(fl, Line(Pt(-74.98, 42, 100), Pt(-74.97, 42, 0)), "R3", "P3", "G2")
+        AddFeature(fl, Line(Pt(-74.99, 42, 100), Pt(-74.99, 41.99, 0)), "R4", "P4", "G3")
         Dim wb As IFeatureClass = NewClass(pFDS, "NHDWaterbody", esriGeometryType.esriGeometryPolygon)
         AddFeature(wb, Box(-74.97, -74.96), "W1", "PW1")
         AddFeature(wb, Box(-74.96, -74.95), "W2", "PW2")
@@ -61,16 +62,16 @@ Public Class SyncTests
             r.Store()
         Next
 
-        ' Flow: R1 into R2 into R3.
+        ' Flow: R1 into R2 into R3, and R1 into R4.
         pFields = New Fields
         pFields.AddField(NewField("OBJECTID", esriFieldType.esriFieldTypeOID))
         pFields.AddField(NewField("From_Permanent_Identifier", esriFieldType.esriFieldTypeString))
         pFields.AddField(NewField("To_Permanent_Identifier", esriFieldType.esriFieldTypeString))
         Dim pFlow As ITable = CType(m_pWS, IFeatureWorkspace).CreateTable("NHDFlow", pFields, Nothing, Nothing, "")
-        For i As Integer = 1 To 2
+        For Each sFlow As String In New String() {"P1P2", "P2P3", "P1P4"}
             Dim r As IRow = pFlow.CreateRow()
-            r.Value(1) = "P" & i
-            r.Value(2) = "P" & (i + 1)
+            r.Value(1) = sFlow.Substring(0, 2)
+            r.Value(2) = sFlow.Substring(2)
             r.Store()
         Next
 
@@ -104,6 +105,7 @@ Public Class SyncTests
         If m_pEditor.EditState = esriEditState.esriStateEditing Then m_pEditor.StopEditing(False)
         m_pEditor.Shutdown()
         SyncQCIsOn = False
+        MetaIDTab = Nothing
         RouteLocationCandidateOpt = m_sCandidateOpt
         RouteLocationSuppMtd = m_sSuppMtd
     End Sub
@@ -148,12 +150,12 @@ Public Class SyncTests
         Return pFDS.CreateFeatureClass(sName, pFields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
     End Function
 
-    Private Shared Sub AddFeature(ByVal fc As IFeatureClass, ByVal g As IGeometry, ByVal sRch As String, ByVal sPID As String)
+    Private Shared Sub AddFeature(ByVal fc As IFeatureClass, ByVal g As IGeometry, ByVal sRch As String, ByVal sPID As String, Optional ByVal sGNIS As String = "G1")
         Dim f As IFeature = fc.CreateFeature()
         f.Shape = g
         f.Value(fc.FindField("ComID")) = fc.FeatureCount(Nothing)
         f.Value(fc.FindField("Permanent_Identifier")) = sPID
-        f.Value(fc.FindField("GNIS_ID")) = "G1"
+        f.Value(fc.FindField("GNIS_ID")) = sGNIS
         f.Value(fc.FindField("ReachCode")) = sRch
         f.Store()
     End Sub
@@ -291,7 +293,9 @@ Public Class SyncTests
         Assert.Equal(80, CDbl(pLine.Value(pLine.Fields.FindField("TMeasure"))), 6)
         Assert.Equal("EM,EP", Listed(grid))
 
-        ' Auto-Match the long line: one event per reach.
+        ' Auto-Match the long line: one event per reach, each new one with a new ComID.
+        Assert.NotNull(GetHEMTrackTable(CType(m_pWS, IFeatureWorkspace), Nothing, True))
+        MetaIDTab = GetTableByName("HEMMetadataIDs", m_pWS, "")
         Using d As New DialogAnswerer()
             ClickRow(grid, "EM")
             Ctl(Of Button)(f, "cmdAutoMatch").PerformClick()
@@ -299,6 +303,8 @@ Public Class SyncTests
             Assert.StartsWith("HEM: Update Line Event: Update Event has resulted in an event that spans multiple routes.", d.Seen(0))
         End Using
         Assert.Equal("R1 0-50 0.005|R2 0-100 0.01|R3 50-100 0.005", Pieces(m_pLines, "Permanent_Identifier <> 'EL'"))
+        ' EL keeps its ComID 76; EM's first piece keeps 77, the others take the counter's next.
+        Assert.Equal("76|77|-200|-201", Rows(CType(m_pLines, ITable), "ComID"))
         Assert.Equal("EP", Listed(grid))
 
         ' Zoom to the point, then Auto-Match it: onto R1 at measure 60, with R1's date.
