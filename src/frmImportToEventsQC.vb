@@ -703,15 +703,16 @@ Public Class frmImportToEventsQC
                     Do Until pFeat Is Nothing
                         lblApplyStatus.Text = "Table: " & sLyr & "   Record " & CStr(lCount) & " of " & lTotalApp
                         ' Each feature gets its own edit operation. ApplyImports catches its own
-                        ' errors and returns False, so StopOperation is still reached for a failed
-                        ' feature and the loop goes on.
+                        ' errors and returns False, so a failed feature's operation is aborted,
+                        ' keeping no half-built feature, and the loop goes on.
                         pEditor.StartOperation()
                         If ApplyImports(pFeat, pFCOut) = True Then
                             lSuccess = lSuccess + 1
+                            pEditor.StopOperation("Apply Import Events")
                         Else
                             lFail = lFail + 1
+                            pEditor.AbortOperation()
                         End If
-                        pEditor.StopOperation("Apply Import Events")
                         ' The pauses add time per feature. For example, 1,000 approved features
                         ' add 75 seconds on top of the work itself.
                         System.Threading.Thread.Sleep(75)
@@ -748,11 +749,11 @@ Public Class frmImportToEventsQC
             Exit Sub
         Catch ex As System.Runtime.InteropServices.COMException
             Call showErrorMessage(True, ex, "COM Error.")
-            pEditor.StopOperation("Apply Sync Events")
+            If IsInEditOp(pEditor.EditWorkspace) Then pEditor.AbortOperation()
             Exit Sub
         Catch ex As Exception
             Call showErrorMessage(True, ex, "HEM Error")
-            pEditor.StopOperation("Apply Sync Events")
+            If IsInEditOp(pEditor.EditWorkspace) Then pEditor.AbortOperation()
             Exit Sub
         Finally
 
@@ -961,6 +962,8 @@ Public Class frmImportToEventsQC
                                     ' old = null, new = 0
                                     If IsDBNull(pOldFeat.Value(i)) Then
                                         pNewFeat.Value(pNewFeat.Fields.FindField(sFN)) = 0
+                                    Else
+                                        pNewFeat.Value(pNewFeat.Fields.FindField(sFN)) = pOldFeat.Value(i)
                                     End If
                                 Else
                                     pNewFeat.Value(pNewFeat.Fields.FindField(sFN)) = pOldFeat.Value(i)

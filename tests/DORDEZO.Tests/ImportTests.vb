@@ -291,6 +291,12 @@ Public Class ImportTests
         AddFeature(pPts.FeatureClass, Pt(130, 0.5), "SITE_ID", "S-1")
         AddFeature(pPts.FeatureClass, Pt(160, 2), "SITE_ID", "S-2")
         AddFeature(pPts.FeatureClass, Pt(150, 5000), "SITE_ID", "S-3")
+        ' The target's Offset does not allow nulls, as before Update to GUID.
+        Dim pTarget As IFeatureClass = CType(m_pWS, IFeatureWorkspace).OpenFeatureClass("HEMPointEvents")
+        Dim pOffset As IFieldEdit = CType(NewField("Offset", esriFieldType.esriFieldTypeDouble), IFieldEdit)
+        pOffset.IsNullable = False
+        pTarget.DeleteField(pTarget.Fields.Field(pTarget.FindField("Offset")))
+        pTarget.AddField(CType(pOffset, IField))
         Dim pQCWS As IWorkspace = NewWorkspace()
         Dim sReport As String = ""
         StartEditing("Create Point Event", "HEMPointEvents")
@@ -348,7 +354,8 @@ Public Class ImportTests
             Assert.Equal(4, d.Seen.Count)
         End Using
 
-        ' Applied in a session on the target, linking SITE_ID to Source_FeatureID.
+        ' Applied in a session on the target, linking SITE_ID to Source_FeatureID, with its offset.
+        SetValues(pQCFC.GetFeature(1), "Offset", 2.5)
         StartEditing("Create Point Event", "HEMPointEvents")
         Using d As New DialogAnswerer()
             d.Answer(Later(Sub(f)
@@ -364,7 +371,7 @@ Public Class ImportTests
             Assert.Equal(2, d.Seen.Count)
         End Using
         Assert.Contains("Approved Records: 1" & vbNewLine & "        Successfully applied: 1", sReport)
-        Assert.Equal("R2,70,S-1", Rows(CType(m_pWS, IFeatureWorkspace).OpenFeatureClass("HEMPointEvents"), "ReachCode", "Measure", "Source_FeatureID"))
+        Assert.Equal("R2,70,S-1,2.5", Rows(pTarget, "ReachCode", "Measure", "Source_FeatureID", "Offset"))
     End Sub
 
 End Class
