@@ -1281,10 +1281,10 @@ Public Class frmSyncEvents
             RefreshGridRow()
 
         Catch COMExc As COMException
-            pEditor.StopOperation("HEM: Auto Match Error")
+            If IsInEditOp(pEditor.EditWorkspace) Then pEditor.AbortOperation()
             showErrorMessage(True, COMExc, "COM Error.")
         Catch excep As Exception
-            pEditor.StopOperation("HEM: Auto Match Error")
+            If IsInEditOp(pEditor.EditWorkspace) Then pEditor.AbortOperation()
             showErrorMessage(True, excep, "HEM Error")
         Finally
             pFC = Nothing
