@@ -877,9 +877,9 @@ Partial Public Module mdlShared
                 Exit Sub
             End If
             ' Keys are read in this order, and any CBool failure (for example on the empty string
-            ' GetHEMConfigByKey returns after a read error) jumps to the empty Catch. Every
-            ' property assigned below the failing key then keeps its previous value, which may
-            ' still be empty.
+            ' GetHEMConfigByKey returns after a read error) jumps to the Catch, which reports it.
+            ' Every property assigned below the failing key then keeps its previous value, which
+            ' may still be empty.
             MetadataUseDefaultContInfo = CBool(GetHEMConfigByKey(HEMConfig.MetadataUseDefaultContInfo))
             MetadataAutoStart = CBool(GetHEMConfigByKey(HEMConfig.MetadataAutoStart))
             MetadataReqFields = GetHEMConfigByKey(HEMConfig.MetadataRequiredFields)
@@ -891,7 +891,7 @@ Partial Public Module mdlShared
             RouteLocationSuppMtd = GetHEMConfigByKey(HEMConfig.RouteLocationSuppMtd)
             RouteLocationRound = CBool(GetHEMConfigByKey(HEMConfig.RouteLocationRound))
         Catch ex As Exception
-
+            showErrorMessage(True, ex, "Error Reading HEM Configuration")
         End Try
 
     End Sub

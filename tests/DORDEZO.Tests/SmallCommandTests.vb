@@ -248,6 +248,12 @@ Public Class SmallCommandTests
             Assert.Equal("NEAREST", GetHEMConfigByKey(HEMConfig.RouteLocationCandidateOpt))
             Assert.False(ValidateAreaEvents)
             Assert.Equal("NEAREST", RouteLocationCandidateOpt)
+            ' A setting left without a value is reported when the settings are read again.
+            SetHEMConfigByKey(HEMConfig.MetadataAutoStart, "")
+            Using d As New DialogAnswerer()
+                ReadConfigProperties()
+                Assert.StartsWith("Error Reading HEM Configuration: ", d.Seen.Single())
+            End Using
         Finally
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", sOldHome)
             ValidateAreaEvents = True
